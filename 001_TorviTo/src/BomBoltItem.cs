@@ -519,13 +519,4 @@ namespace TorviTo
     }
 
 
-    public class BomLogicItemBolt : BomLogicItem
-    {
-        public BomLogicItemBolt(LogicItemType nType, BomItem bomItem) : base(nType, bomItem) { }
-        public override void fillAttributes( ref BomLogicAttributeSet attrSet, ref BomUnits bomUnits )
-        {
-            base.fillAttributes( ref attrSet, ref bomUnits);
-        }
-    }
-
 }

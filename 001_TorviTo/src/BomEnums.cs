@@ -106,7 +106,14 @@ namespace TorviTo
         kDstvTagA_BoltS,
         kDstvTagA_BoltE,
         kDstvTagA_Other,
-        kLast
+        kLast,
+
+        // The same slots under the names BomDstvTemplate uses.
+        kHeader = kDstvTag_Header, kQuad = kDstvTagH_Beam, kCircle = kDstvTagH_Plate, kZpart = kDstvTagZ_Header,
+        kWChamfer = kDstvTagW_Beam, kWRound = kDstvTagW_Plate, kSCut = kDstvTagS_Bolt, kSLine = kDstvTagS_BoltS,
+        kSSquare = kDstvTagS_BoltE, kSRound = kDstvTagS_Other, kNotch = kDstvTagN_Beam, kNthRound = kDstvTagA_Beam,
+        kNnthRound = kDstvTagA_Plate, kNthLine = kDstvTagA_Bolt, kNthFixedPoint = kDstvTagA_BoltS,
+        kNthCorner = kDstvTagA_BoltE, kNthRB = kDstvTagA_Other
     };
 
     public enum eModelExtractOptions
@@ -142,7 +149,8 @@ namespace TorviTo
     {
         kAdvance,
         kUser,
-        kProject
+        kProject,
+        kSystem = kAdvance
     };
 
     public enum eSortType
@@ -225,6 +233,42 @@ namespace TorviTo
     {
         kTxtDetail,
         kTxtHeader,
-        kPicture
+        kPicture,
+        kReportDetail = kTxtDetail,
+        kReportHeader = kTxtHeader
+    };
+
+    /// <summary>
+    /// Options of a DSTV list, added to the visible-items mask. The mask is read by eSteelObjects
+    /// bit (BomUtils.IsItemPresent), so each option is the bit of the objects it brings in.
+    /// </summary>
+    public enum ePresenteItemOptions
+    {
+        kItemQuantityOption = 1 << (int)eSteelObjects.kBentBeam,
+        kItemMaterialOption = 1 << (int)eSteelObjects.kPlate,
+        kItemAssemblyPosNum = 1 << (int)eSteelObjects.kBoltPattern,
+        kRemoveItemDuplicate = 1 << (int)eSteelObjects.kBoltPatternOnSite,
+        kVisibleProfileSurface = 1 << (int)eSteelObjects.kGrating,
+        kSummationOption = 1 << (int)eSteelObjects.kFoldedElement,
+        kUseExplodedBoltAssemblyOption = 1 << (int)eSteelObjects.kExplodedBolt,
+        kUseSpecialBoltAssemblyExploding = 1 << (int)eSteelObjects.kMappingBolt
+    };
+
+    /// <summary>Prompt numbers (ErrorMessages) of the copy-template dialog.</summary>
+    public enum DialogPromptId
+    {
+        kOkText = 27005,
+        kCancelText = 27006,
+        kCloneTemplateText = 27061,
+        kAdvanceItemText = 27124,
+        kUserItemText = 27125,
+        kProjectItemText = 27126,
+        kCloneDestSourceText = 27128
+    };
+
+    /// <summary>Prompt numbers (ErrorMessages) of the DSTV template texts.</summary>
+    public enum ePromptId
+    {
+        kConnectedFolderZPart = 27186
     };
 }

@@ -1,5 +1,4 @@
 using DSCROOTSCOMLib;
-using BomHelper;
 
 namespace TorviTo
 {

@@ -1,6 +1,5 @@
 using System.Xml;
 using DSCROOTSCOMLib;
-using BomHelper;
 
 namespace TorviTo
 {

@@ -824,7 +824,9 @@ namespace TorviTo
 
                         Byte[] arrMaxPaperWidth = new System.Text.ASCIIEncoding().GetBytes(chMaxPaperWidth);
 
-                        gr.AddMetafileComment(arrMaxPaperWidth);
+                        // Mono's GDI+ records no metafile comments (nor any metafile content).
+                        try { gr.AddMetafileComment(arrMaxPaperWidth); }
+                        catch (NotImplementedException) { }
 
                         rpt.Document.Pages[i].Draw(gr, rect);
 

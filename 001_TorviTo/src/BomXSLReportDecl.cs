@@ -5,10 +5,6 @@ using System.ComponentModel;
 using System.Drawing;
 using DataDynamics.ActiveReports;
 using DataDynamics.ActiveReports.Document;
-using DataDynamics.ActiveReports.ToolBars;
-using DataDynamics.ActiveReports.Toc;
-using DataDynamics.ActiveReports.Printing;
-using DataDynamics.ActiveReports.Barcode;
 using DSCROOTSCOMLib;
 using System.Collections;
 

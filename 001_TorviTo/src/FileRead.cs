@@ -825,7 +825,7 @@ namespace TorviTo
                             {
                                 BomTemplate bomTemplate2 = new BomTemplate(temp3, (eReportLocation)(temp2), mes.getModelExtractKey(),
                                                        strDirectory, strName);
-                                bomTemplate2.ShowBom(eModelExtractOptions.kUseFromDb, (eOperation)(commCode), m_strLicence);
+                                bomTemplate2.ShowBom(eModelExtractOptions.kUseFromDb, eOperation.kViewer, m_strLicence);
                                 nTemplateKey = temp3;
                                 _Location = (eReportLocation)(temp2);
                                 m_UpdDerivedObject = bomTemplate2.UpdDerivedObject();

@@ -6,10 +6,8 @@ using System.Windows.Forms;
 
 using System.Data.Odbc;
 using DotNetRoots;
-using ActiveReportsWrapper;
 
 
-using AstReportNameSpace;
 
 namespace TorviTo
 {

@@ -6,8 +6,6 @@ namespace TorviTo {
   using System.IO;
   using Microsoft.Win32;
 	using DSCROOTSCOMLib;
-  using ActiveReports;
-  using ActiveReports.CustomControls;
   using System.Drawing;
   using System.Windows.Forms;
 

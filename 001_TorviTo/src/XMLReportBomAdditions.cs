@@ -5,8 +5,6 @@ namespace TorviTo
 	using System.Xml;
 	using Microsoft.Win32;
 	using DSCROOTSCOMLib;
-	using ActiveReports;
-	using ActiveReports.CustomControls;
 	using System.Windows.Forms;
 
 	/// <summary>

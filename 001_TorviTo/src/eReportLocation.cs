@@ -12,14 +12,7 @@ using TorviTo.Properties;
 
 namespace TorviTo
 {
-  public enum eReportLocation
-  {
-      kAdvance,
-      kUser,
-      kProject
-  }
-
-    public static class BomDbAccess
+    public static partial class BomDbAccess
     {
         private static AdvanceProjectAccess m_advanceProject = null;
         private static UserProjectAccess m_userProject = null;

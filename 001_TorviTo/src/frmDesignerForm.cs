@@ -1708,7 +1708,7 @@ namespace TorviTo
             }
 
             DataRowCollection rowsAlias = null;
-            BomDbAccess.LoadTokensFromAstorProject(eTokenType.kTxtDetail, ref rowsAlias);
+            BomDbAccess.LoadTokensFromValvonixProject(eTokenType.kTxtDetail, ref rowsAlias);
             string runName = BomDbAccess.GetTokenDisplayString(strGroupCriterion, ref rowsAlias);
             groupingRunname = runName;
             groupingXPath = groupSection.DataField;

@@ -1,10 +1,8 @@
 using System;
 using System.Drawing;
 using System.Windows.Forms;
-using DataDynamics.ActiveReports.Export;
 using DataDynamics.ActiveReports.Export.Pdf;
 using DataDynamics.ActiveReports.Export.Html;
-using DataDynamics.ActiveReports.Export.Xml;
 using DataDynamics.ActiveReports.Export.Text;
 using DataDynamics.ActiveReports.Export.Xls;
 using DataDynamics.ActiveReports.Export.Tiff;

@@ -164,7 +164,7 @@ namespace TorviTo
 			if (crtField.m_bIsTextBox)
 			{
 				eTokenType kType = (m_bHeader) ? eTokenType.kReportHeader : eTokenType.kReportDetail;
-				BomDbAccess.LoadTokensFromAstorProject(kType, ref m_tokenCollection);
+				BomDbAccess.LoadTokensFromValvonixProject(kType, ref m_tokenCollection);
 				m_MappingList = BomDbAccess.getMappingsRunNameList();
 			}
 			else
@@ -175,7 +175,7 @@ namespace TorviTo
 				txtUserText.Visible = false;
 				pictureBox1.Image = pictureBox1.InitialImage;
 				pictureBox1.Visible = true;
-				BomDbAccess.LoadTokensFromAstorProject(eTokenType.kPicture, ref m_tokenCollection);
+				BomDbAccess.LoadTokensFromValvonixProject(eTokenType.kPicture, ref m_tokenCollection);
 			}
 
 		}
@@ -282,7 +282,7 @@ namespace TorviTo
 							m_OutputFormatCollection.Clear();
 					}
 					else
-						m_OutputFormatCollection = BomDbAccess.LoadTokensFormatFromAstorProject(strOutputFormatTable);
+						m_OutputFormatCollection = BomDbAccess.LoadTokensFormatFromValvonixProject(strOutputFormatTable);
 					OutputFormatList.Items.Clear();
 					if (m_OutputFormatCollection != null)
 					{

@@ -50,7 +50,7 @@ namespace TorviTo
 			m_ReportDefinitionXml = _reportXml ;
 
 			// Loads the token table from the current Ast-Bom-system database
-			BomDbAccess.LoadTokensFromAstorProject(eTokenType.kTxtDetail,
+			BomDbAccess.LoadTokensFromValvonixProject(eTokenType.kTxtDetail,
 				ref m_TokenCollection) ;
 
 			// Initialize lists

@@ -142,30 +142,36 @@ namespace AstCUIHandler
                         // Images are replaced only when both resource names are given, so the
                         // small and large icons always change together.
                         if (!string.IsNullOrEmpty(Data.sNewSmallBitmap) && !string.IsNullOrEmpty(Data.sNewLargeBitmap))
-                        {
-                            // LOAD_LIBRARY_AS_DATAFILE lets Bitmap.FromResource read bitmaps from
-                            // the module without loading it as code.
-                            IntPtr hModule = LoadLibraryEx(Data.sResourceDllName, IntPtr.Zero, LOAD_LIBRARY_AS_DATAFILE);
-                            try
-                            {
-                                BitmapSource oSmallBitmap = ConvertBitmap(System.Drawing.Bitmap.FromResource(hModule, Data.sNewSmallBitmap));
-                                BitmapSource oLargeBitmap = ConvertBitmap(System.Drawing.Bitmap.FromResource(hModule, Data.sNewLargeBitmap));
-                                // Both images must convert before either one is assigned, so a
-                                // button never ends up with only one new icon.
-                                if ((oSmallBitmap != null) && (oLargeBitmap != null))
-                                {
-                                    item.Image = oSmallBitmap;
-                                    item.LargeImage = oLargeBitmap;
-                                }
-                            }
-                            catch (Exception) { }
-                            FreeLibrary(hModule);
-                        }
+                            ReplaceImages(item, Data);
                     }
                 }
             }
             catch (Exception) { }
             m_RibbonData.Clear();
+        }
+
+        // The WPF imaging stays out of DoReplaceToolbarRibbon: where PresentationCore is missing
+        // (mono), only this method fails when it is compiled, and the caption, tooltip and macro
+        // changes are still made.
+        static void ReplaceImages(Autodesk.Windows.RibbonItem item, RibbonData Data)
+        {
+            // LOAD_LIBRARY_AS_DATAFILE lets Bitmap.FromResource read bitmaps from
+            // the module without loading it as code.
+            IntPtr hModule = LoadLibraryEx(Data.sResourceDllName, IntPtr.Zero, LOAD_LIBRARY_AS_DATAFILE);
+            try
+            {
+                BitmapSource oSmallBitmap = ConvertBitmap(System.Drawing.Bitmap.FromResource(hModule, Data.sNewSmallBitmap));
+                BitmapSource oLargeBitmap = ConvertBitmap(System.Drawing.Bitmap.FromResource(hModule, Data.sNewLargeBitmap));
+                // Both images must convert before either one is assigned, so a
+                // button never ends up with only one new icon.
+                if ((oSmallBitmap != null) && (oLargeBitmap != null))
+                {
+                    item.Image = oSmallBitmap;
+                    item.LargeImage = oLargeBitmap;
+                }
+            }
+            catch (Exception) { }
+            FreeLibrary(hModule);
         }
 
         static BitmapSource ConvertBitmap( Bitmap dImg )

@@ -245,7 +245,7 @@ namespace AstDocReport {
 
                 RTFDocumentReport Rtf1 = new RTFDocumentReport(xmlR1, ReportPath);
                 Rtf1.SupportMathMlAndGreekLetters = m_bMakeGreekSubstitutions && m_bSupportMathMl;
-                Rtf1.ParseXML();
+                bStatement = Rtf1.ParseXML();
             }
             catch (System.Exception)
             {
@@ -522,6 +522,10 @@ namespace AstDocReport {
 
             return bStatement;
         }
+        public bool AddParagraph(string txt)
+        {
+            return AddParagraph(txt, ParagraphStatus.kNone);
+        }
         /// <summary>
         /// also add a subsection for this section. Returns true at success.
         /// </summary>
@@ -677,5 +681,13 @@ namespace AstDocReport {
 
         /// <remarks/>
         kPicture = 5,
+
+        // The names the design modules of 008 and 010 use, each on the status it means.
+        kNormal = kNone, KNormal = kNone, eNormal = kNone, ePSNormal = kNone, PS_Normal = kNone, ePrnStatus_Normal = kNone, eTextParagraph = kNone, EXECUTIVE_BRIEF_RESULT = kNone, astParaStatusInfo = kNone,
+        kOk = kCheckOK, KOk = kCheckOK, OK = kCheckOK, Succeeded = kCheckOK, Verified = kCheckOK, JOINT_OK = kCheckOK, ejsOK = kCheckOK, jrStatusOk = kCheckOK,
+        kError = kCheckFailed, KBad = kCheckFailed, NotOK = kCheckFailed,
+        KWarning = kWarning, astParaStatusWarning = kWarning,
+        kBold = kNoneBold, KBoldFont = kNoneBold,
+        KPicture = kPicture,
     }
 }

@@ -7,7 +7,6 @@ using System.IO;
 using System.Windows.Forms;
 using AutoConnectionConfig.dsAdvanceTableAdapters;
 using DSCROOTSCOMLib;
-using DotNetRoots.Advance_Steel.Utility.Localization;
 
 namespace AutoConnectionConfig
 {
@@ -1439,7 +1438,7 @@ namespace AutoConnectionConfig
                if (!DbTools.createTable(DotNetRoots.DataSources.getDBConnectionString(eDSN.kProjectDatabase),tableName))
                {
                   bCreated = false;
-                  m_bAstorAddinDatabaseCriticalError = true;
+                  m_bAstorProjectDatabaseCriticalError = true;
                   break;
                }
             }
@@ -1778,8 +1777,9 @@ namespace AutoConnectionConfig
                   // The opened database name plus ".mdb" must equal the drawing's project path,
                   // compared without case. A DSN that fails to open counts as not valid.
                   string projDsnPath = projConn.Database + ".mdb";
-                  // projdsn is already valid
-                  if (projDatbsToCompar.Equals(projDsnPath, StringComparison.InvariantCultureIgnoreCase))
+                  // projdsn is already valid (the SQLite driver names the file as the data source)
+                  if (projDatbsToCompar.Equals(projDsnPath, StringComparison.InvariantCultureIgnoreCase)
+                     || projDatbsToCompar.Equals(projConn.DataSource, StringComparison.InvariantCultureIgnoreCase))
                      return true;
                }
                catch (System.SystemException)
@@ -1888,7 +1888,7 @@ namespace AutoConnectionConfig
             {
                if (!DbTools.createTable(DotNetRoots.DataSources.getDBConnectionString(eDSN.kProjectDatabase),tableName))
                {
-                  m_bAstorAddinDatabaseCriticalError = true;
+                  m_bAstorProjectDatabaseCriticalError = true;
                   return false;
                }
             }

@@ -1,5 +1,4 @@
 using System.Collections;
-using DSTVSectionArea;
 
 namespace AutoConnectionConfig
 {

@@ -438,7 +438,7 @@ namespace AutoConnectionConfig
                 // reach the caller.
                 conn.Open();
 
-                System.Data.DataTable tablesDataSchema = conn.GetSchema("Tables");
+                System.Data.DataTable tablesDataSchema = getTablesSchema(conn);
                 bool foundTable;
                 foreach (string tableName in m_tablesName)
                 {
@@ -478,6 +478,23 @@ namespace AutoConnectionConfig
             #endregion
         }
         /// <summary>
+        /// The ODBC "Tables" schema, column 2 holding the table name. Mono's System.Data lacks the ODBC
+        /// schema description and throws; the names are then read from the SQLite catalog.
+        /// </summary>
+        private static System.Data.DataTable getTablesSchema(OdbcConnection conn)
+        {
+            try
+            {
+                return conn.GetSchema("Tables");
+            }
+            catch (ArgumentNullException)
+            {
+                System.Data.DataTable tables = new System.Data.DataTable();
+                new OdbcDataAdapter("SELECT NULL, NULL, name FROM sqlite_master WHERE type = 'table'", conn).Fill(tables);
+                return tables;
+            }
+        }
+        /// <summary>
         /// check if a table exist in a data base
         /// </summary>
         /// <param name="_tableName">the table name</param>
@@ -493,7 +510,7 @@ namespace AutoConnectionConfig
             {
                 OdbcConnection cc = new OdbcConnection(_dsn);
                 cc.Open();
-                tablesDataSchema = cc.GetSchema("Tables");
+                tablesDataSchema = getTablesSchema(cc);
                 cc.Close();
             }
             catch (SystemException )

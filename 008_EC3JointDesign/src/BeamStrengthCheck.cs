@@ -1,4 +1,3 @@
-using BaseSteelDesignCodes;
 using System;
 
 namespace EC3JointDesign

@@ -1,10 +1,12 @@
 using System;
-using AstDS;
 
 namespace EC3JointDesign
 {
 	internal class BoltStrengthCheck
 	{
+        /// <summary>Indices of BoltHorizontalLeftOffset: the first and the second connected part.</summary>
+        public enum eBoltHorizontalOffset { eFirstRow = 0, eSecondRow = 1 };
+
         #region m_ Variable definition and BoltStrengthCheck constructor
 
         private UnitFormattableString m_UnitFormattableString;

@@ -1,9 +1,7 @@
 using System;
 using System.Runtime.InteropServices;
-using DSCRootsCOMLib;
 using System.Windows.Forms;
 using AstSTEELAUTOMATIONLib;
-using AstReportLib;
 
 using System.Drawing;
 using System.Drawing.Imaging;
@@ -302,7 +300,8 @@ namespace EC3JointDesign
             // materials and creates the formatter used for load case names.
             setDefaultValues(true, out bShowLoadCaseName);
             setInputBeamData(Report);
-            AddJointPicture(Report);
+            // The sketch comes from the host's bitmap library; without it the report goes on without the sketch.
+            try { AddJointPicture(Report); } catch (Exception) { }
 
             #region get joint's parameters
 
@@ -943,9 +942,9 @@ namespace EC3JointDesign
 
             double dSecondaryBeamHeightAtShortening = secondaryBeam.getProfType().getGeometricalData(eProfCommonData.PROFILE_HEIGHT);
             double dSecondaryBeamHeightAtShorteningSimple = secondaryBeam.getProfType().getGeometricalData(eProfCommonData.PROFILE_WEB_HEIGHT);
-            ICS3d cs, cs1;
-            eBeamEnd end, outerCSendType;
-            secondaryBeam.getCutOuterCS(false, mainBeam, out cs, out cs1, out end, out outerCSendType);
+            ICS3d cs = null, cs1 = null;
+            eBeamEnd end = default(eBeamEnd), outerCSendType = default(eBeamEnd);
+            secondaryBeam.getCutOuterCS(false, mainBeam, ref cs, ref cs1, ref end, ref outerCSendType);
             // This finds the real web depth where the cut plane meets the beam by intersecting the
             // solid with its axis line. The result only feeds the Simple value; the full profile
             // height is returned unless the catch branch scales it.

@@ -256,7 +256,8 @@ namespace EC3JointDesign
 			setInputBeamData(Report);
 
 			// include joint picture
-			AddJointPicture(Report);
+			// The sketch comes from the host's bitmap library; without it the report goes on without the sketch.
+			try { AddJointPicture(Report); } catch (Exception) { }
 
 			#region Check connection
 

@@ -274,7 +274,8 @@ namespace EC3JointDesign
 			// This creates m_UnitFormattableString, which GenericString returns. Every
 			// GenericString.Format call below depends on this line running first.
 			setInputBeamData(Report);
-			AddJointPicture(Report);
+			// The sketch comes from the host's bitmap library; without it the report goes on without the sketch.
+			try { AddJointPicture(Report); } catch (Exception) { }
 
 			// compute the bolts pattern on diagonal 1
 			RectangularBoltPattern BoltPatternOnBrace1, BoltPatternOnBrace2;
@@ -804,7 +805,7 @@ namespace EC3JointDesign
 			bool bBeamRotated;
 			Utils.isMainBeamRotated(beamDiagonal, (IBeam)m_joint.InputObjects[(object)0], out bBeamRotated, true);
 
-			double dProfileSolidArea = ((DSCGEOMCOMLib.IAugPolygon3d)beamDiagonal.getProfType().
+			double dProfileSolidArea = ((DSCGEOMCOMLib.AugPolygon3d)beamDiagonal.getProfType().
 					getOuterAugPolygon(true, 0.0, false, false)).Area;
 			ProfileData profileData = new ProfileData();
 			Utils.setProfileData(beamDiagonal, ref profileData);

@@ -315,7 +315,8 @@ namespace EC3JointDesign
             // the report format and m_dSecBeamHeight, which the steps below read.
             setDefaultValues(true, out bUsedForChecking);
             setInputBeamData(Report);
-            AddJointPicture(Report);
+            // The sketch comes from the host's bitmap library; without it the report goes on without the sketch.
+            try { AddJointPicture(Report); } catch (Exception) { }
 
             JointFillerData fillerData = new JointFillerData();
             // Reads every joint parameter once. The end-plate length, width and projections are

@@ -1,12 +1,6 @@
 using System;
 using System.Linq;
 using EC3JointDesign.Properties;
-using DSCProfilesAccessCOM;
-using DSCGEOMCOM;
-using stdole;
-using ConnectionUtilities;
-using StdConnectionUtilities;
-using CES;
 
 namespace EC3JointDesign
 {

@@ -457,7 +457,8 @@ namespace EC3JointDesign
             // effort arrays and the material fields.
             setDefaultValues(true, out bShowLoadCaseName);
             setInputBeamData(Report);
-            AddJointPicture(Report);
+            // The sketch comes from the host's bitmap library; without it the report goes on without the sketch.
+            try { AddJointPicture(Report); } catch (Exception) { }
 
             // some data
             JointFillerData fillerData = new JointFillerData();

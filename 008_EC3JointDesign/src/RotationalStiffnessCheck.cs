@@ -1,12 +1,6 @@
 using System;
 using System.Windows.Forms;
 using AstSTEELAUTOMATIONLib;
-using Steel.DesignSystem;
-using Steel.DesignElement;
-using Steel.DesignDataType;
-using Steel.DesignPlugins;
-using Ast.SteelAutomation;
-using DNRBASE =DotNetRoots.Convenience;
 using AstDocReport;
 
 namespace EC3JointDesign

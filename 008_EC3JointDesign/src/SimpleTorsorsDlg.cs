@@ -5,11 +5,12 @@ using System.Windows.Forms;
 using DSCROOTSCOMLib;
 using AstSTEELAUTOMATIONLib;
 using ValsaVel;
+using IUnit = AstSTEELAUTOMATIONLib.IUnit;
+using IUnitsManager = AstSTEELAUTOMATIONLib.IUnitsManager;
 using DSCGEOMCOMLib;
 using System.Resources;
 using System.Data.SqlClient;
 using System.Data.OleDb;
-using DotNetRoots.Utils.DatabaseAccess;
 
 namespace EC3JointDesign
 {

@@ -199,7 +199,8 @@ namespace EC3JointDesign
             readFillerData(ref fillerData);
 
             setInputBeamData(Report);
-            AddJointPicture(Report);
+            // The sketch comes from the host's bitmap library; without it the report goes on without the sketch.
+            try { AddJointPicture(Report); } catch (Exception) { }
 
             RectangularBoltPattern BoltPattern;
             // These placeholders are used only when no bolted connection to the column is
@@ -484,7 +485,7 @@ namespace EC3JointDesign
             bool isMainBeamRotated = false;
             Utils.isMainBeamRotated((IBeam)m_joint.InputObjects[1], (IBeam)m_joint.InputObjects[0], out isMainBeamRotated, true);
 
-            double dArea = ((DSCGEOMCOMLib.IAugPolygon3d)((IBeam)m_joint.InputObjects[1]).getProfType().getOuterAugPolygon(true, 0, false, false)).Area;
+            double dArea = ((DSCGEOMCOMLib.AugPolygon3d)((IBeam)m_joint.InputObjects[1]).getProfType().getOuterAugPolygon(true, 0, false, false)).Area;
             ProfileData profData = new ProfileData();
             Utils.setProfileData((IBeam)m_joint.InputObjects[1], ref profData);
             BracingStrengthCheck bracingCheck = new BracingStrengthCheck(EC3Joints.SingleGusset, new UnitsManager(m_joint.Units), Report,

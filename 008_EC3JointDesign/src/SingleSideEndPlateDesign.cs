@@ -3,7 +3,6 @@ using AstSTEELAUTOMATIONLib;
 using EC3JointDesign;
 using ValsaVel;
 using System.Runtime.InteropServices;
-using Ast.Steel.Nsa.Loading;
 using System.Windows.Forms;
 
 namespace EC3JointDesign

@@ -591,17 +591,17 @@ namespace EC3JointDesign
             // Moment column
             torsorsGrid.set_ColumnType(2, ValsaVel.eColumnType.EDIT_COMBO);
             torsorsGrid.set_DataTypeForColumn(2, ValsaVel.eColumnDataType.FLOAT_TYPE);
-            torsorsGrid.set_ColumnUnits(2, ValsaVel.eColumnUnitType.UFORCE);
+            torsorsGrid.set_ColumnUnits(2, ValsaVel.eColumnUnitType.kUnitMoment);
 
             // Axial force column
             torsorsGrid.set_ColumnType(3, ValsaVel.eColumnType.EDIT_COMBO);
             torsorsGrid.set_DataTypeForColumn(3, ValsaVel.eColumnDataType.FLOAT_TYPE);
-            torsorsGrid.set_ColumnUnits(3, ValsaVel.eColumnUnitType.UNONE);
+            torsorsGrid.set_ColumnUnits(3, ValsaVel.eColumnUnitType.UFORCE);
 
             // Shear column
             torsorsGrid.set_ColumnType(4, ValsaVel.eColumnType.EDIT_COMBO);
             torsorsGrid.set_DataTypeForColumn(4, ValsaVel.eColumnDataType.FLOAT_TYPE);
-            torsorsGrid.set_ColumnUnits(4, ValsaVel.eColumnUnitType.UNONE);
+            torsorsGrid.set_ColumnUnits(4, ValsaVel.eColumnUnitType.UFORCE);
 
             // Get inputbeams to access effort sets
             IBeam pInputBeam_Main, pInputBeam_Second;

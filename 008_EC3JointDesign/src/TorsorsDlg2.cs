@@ -3,6 +3,9 @@ using System.Windows.Forms;
 using AstSTEELAUTOMATIONLib;
 using DSCROOTSCOMLib;
 using ValsaVel;
+using IUnit = AstSTEELAUTOMATIONLib.IUnit;
+using IUnitsManager = AstSTEELAUTOMATIONLib.IUnitsManager;
+using AxASTCONTROLSLib;
 
 namespace EC3JointDesign
 {

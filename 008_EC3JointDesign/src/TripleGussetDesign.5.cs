@@ -1,6 +1,7 @@
 using System;
 using AstDocReport;
 using AstSTEELAUTOMATIONLib;
+using IUnhideMemberData3 = AstSTEELAUTOMATIONLib.IProfType;
 
 namespace EC3JointDesign
 {

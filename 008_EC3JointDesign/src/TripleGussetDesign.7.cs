@@ -2,7 +2,8 @@ using System;
 using AstSTEELAUTOMATIONLib;
 using DSCGEOMCOMLib;
 using DSCPROFILESACCESSCOMLib;
-using DSCRootsCOMLib;
+using eProfCommonData = AstSTEELAUTOMATIONLib.eProfCommonData;
+using IProfType = AstSTEELAUTOMATIONLib.IProfType;
 using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 using AstDocReport;
@@ -10,100 +11,6 @@ namespace EC3JointDesign
 {
 	public partial class TripleGussetDesign : AstSTEELAUTOMATIONLib.INodeStressAppModule, INodeStressAppModuleExtension
 	{
-		struct JointFillerData
-		{
-			public double dPlateThickness;
-			public double dDist2Diag1;
-			public double dDist2Diag2;
-			public double dDist2Diag3;
-			public double dGap;
-			public int nShape;
-			public int nGussetPlCentered;
-			public double dGDDiameter;
-			public string sGDBoltsStandard;
-			public string sGDBoltsMaterial;
-			public string sGDBoltsSet;
-			public int nGDNoLinesDiag1, nGDNoColumnsDiag1;
-			public int nGDNoLinesDiag2, nGDNoColumnsDiag2;
-			public int nGDNoLinesDiag3, nGDNoColumnsDiag3;
-			public double dDistBoltDiag1;
-			public double dIntermedDistLines1;
-			public double dDistBoltGusset1;
-			public double dEdgeDist1;
-			public double dIntermedDistCols1;
-			public double dDistBoltDiag2;
-			public double dIntermedDistLines2;
-			public double dDistBoltGusset2;
-			public double dEdgeDist2;
-			public double dIntermedDistCols2;
-			public double dDistBoltDiag3;
-			public double dIntermedDistLines3;
-			public double dDistBoltGusset3;
-			public double dEdgeDist3;
-			public double dIntermedDistCols3;
-			public double dWeldLength1;
-			public double dWeldLength2;
-			public double dWeldLength3;
-			public int nDiagGussetWeldLocation1;
-			public int nDiagGussetWeldLocation2;
-			public int nDiagGussetWeldLocation3;
-			public double dDiagGussetWeldTh1;
-			public double dDiagGussetWeldTh2;
-			public double dDiagGussetWeldTh3;
-			public double dBeamGussetWeldTh;
-
-			public double dProjection1, dProjection2, dProjection3, dProjection4;
-			public int nParallelGussetPlate;
-			public double dHeight;
-			public double dProjection8, dProjection9;
-			public double dProjection5, dProjection6, dProjection7;
-			public double dLength;
-
-			public double dStiffThickness;
-			public int nStiffener;
-
-			public int nBGConnectionType;
-			public double dBGDiameter;
-			public string sBGBoltsStandard;
-			public string sBGBoltsMaterial;
-			public string sBGBoltsSet;
-			public int nBoltsInGroup1Along, nBoltsInGroup2Along;
-			public double dDist4Gr1;
-			public double dDist4Gr2;
-			public int nBoltsPositionAlong;
-			public double dDistBtwGroups; // distance between groups along
-			public double dDistGussetBoltAlong;
-			public double dOffset;
-
-			public int nCreateBoltsInside;
-			public double dTrusquinage;
-			public int nNoBoltsAcross;
-			public double dDistBtwBoltsAcross;
-			public double dDistGussetBoltAcross;
-
-			public int nCreateEndPlatePg9;
-			public int nBoltLayout;
-			public double dThicknessPg9;
-
-			public int nWidthLayoutPg9;
-			public double dWidthPg9, dWidthOffset1Pg9, dWidthOffset2Pg9;
-			public int nHeightLayoutPg9;
-			public double dHeightPg9, dHeightOffset1Pg9, dHeightOffset2Pg9;
-			public int nBoltsOnGaugeLine;
-			public double dGauge;
-			public double dEdgeDistance1, dEdgeDistance2;
-			public double dOffset1;
-			public int nNumberOfBolts;
-			public double dIntermediateDistance;
-			public double dEdgeDistance3, dEdgeDistance4;
-			public double dOffset2;
-			public double dBoltsDiameter;
-			public string sBoltsStandard, sBoltsMaterial, sBoltsSet;
-			public int nSlottedParts;
-			public int nSlotDirection;
-			public double dSlotOffset;
-			public double dSlotLength;
-		};
 
 		#region Interface: INodeStressAppModule
 

@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using AstSTEELAUTOMATIONLib;
 using DSCGEOMCOMLib;
 using DSCPROFILESACCESSCOMLib;
+using eProfCommonData = AstSTEELAUTOMATIONLib.eProfCommonData;
 
 namespace EC3JointDesign
 {
@@ -257,7 +258,8 @@ namespace EC3JointDesign
             JointFillerData fillerData = new JointFillerData();
             readFillerData( ref fillerData );
             setInputBeamData(JointReport);
-            AddJointPicture(JointReport);
+            // The sketch comes from the host's bitmap library; without it the report goes on without the sketch.
+            try { AddJointPicture(JointReport); } catch (Exception) { }
 
             RectangularBoltPattern rectBoltPatternBRs, rectBoltPatternMidBR, rectBoltPatternInvBR;
             // These default patterns stay in use only when the branch below does not replace them
@@ -357,7 +359,7 @@ namespace EC3JointDesign
                 if ((rectBoltPatternMidBR.nv != 0) && (rectBoltPatternMidBR.nh != 0))
                     joint_status |= checkBolts(JointReport, rectBoltPatternMidBR, 
                         fillerData, i, 2);
-                else if (fillerData.nDiagGussetWeldLocation1 != (int)DiagGussetWeldLocation.eLocation_NOWELD)
+                else if (fillerData.nDiagGussetWeldLocation2 != (int)DiagGussetWeldLocation.eLocation_NOWELD)
                     joint_status |= checkWeldOnBracing(JointReport, rectBoltPatternMidBR, 
                         fillerData, dDiagPosHeight[1], dGussetheight[1],
                         dDiaglWeldLength[1], dDiaglWeldThickness[1], i, 2);
@@ -369,7 +371,7 @@ namespace EC3JointDesign
                 if ((rectBoltPatternInvBR.nv != 0) && (rectBoltPatternInvBR.nh != 0))
                     joint_status |= checkBolts(JointReport, rectBoltPatternInvBR, 
                         fillerData, i, 3);
-                else if (fillerData.nDiagGussetWeldLocation1 != (int)DiagGussetWeldLocation.eLocation_NOWELD)
+                else if (fillerData.nDiagGussetWeldLocation3 != (int)DiagGussetWeldLocation.eLocation_NOWELD)
                     joint_status |= checkWeldOnBracing(JointReport, rectBoltPatternInvBR, 
                         fillerData, dDiagPosHeight[2], dGussetheight[2],
                         dDiaglWeldLength[2], dDiaglWeldThickness[2], i, 3);

@@ -33,7 +33,7 @@ namespace EC3JointDesign
     using ePolyValidity = DSCGEOMCOMLib.ePolyValidity;
     using eDSN = DSCROOTSCOMLib.eDSN;
 
-    internal class Utils
+    internal static class Utils
     {
         // Values
 
@@ -225,7 +225,7 @@ namespace EC3JointDesign
             }
         }
 
-        public static object getJointParameter(StressModuleJoint pCurJoint, string sKey, object defaultValue)
+        public static object getJointParameter(this StressModuleJoint pCurJoint, string sKey, object defaultValue)
         {
             object result = defaultValue;
             bool bIsKeyAlreadyExisting = false;
@@ -426,7 +426,7 @@ namespace EC3JointDesign
             ptMiddle.Add(vDist);
         }
 
-        public static void isMainBeamRotated(IBeam mainBeam, IBeam secBeam, out bool bSecBeamFacesMainsWeb, bool bOnMinAngleSide)
+        public static void isMainBeamRotated(IBeam mainBeam, IBeam secBeam, out bool bSecBeamFacesMainsWeb, bool bOnMinAngleSide = true)
         {
             ICS3d secMainCs = null, secOtherCs = null;
             eBeamEnd secMainEnd = default(eBeamEnd), secOtherEnd = default(eBeamEnd);
@@ -670,7 +670,7 @@ namespace EC3JointDesign
             return a;
         }
 
-        public static object getJointNSAModuleSpecificData(StressModuleJoint pCurJoint, INodeStressAppModule NSAModule, string sKey, object defaultValue)
+        public static object getJointNSAModuleSpecificData(this StressModuleJoint pCurJoint, INodeStressAppModule NSAModule, string sKey, object defaultValue)
         {
             object result = defaultValue;
             // default value
@@ -2263,10 +2263,10 @@ namespace EC3JointDesign
                         double alphaTmp, cTmp, aTmp, bTmp, kTmp;
                         double distTmp;
                         alphaTmp = dataReader.GetDouble(0);
-                        cTmp = dataReader.GetDouble(1);
+                        kTmp = dataReader.GetDouble(1);
                         aTmp = dataReader.GetDouble(2);
                         bTmp = dataReader.GetDouble(3);
-                        kTmp = dataReader.GetDouble(4);
+                        cTmp = dataReader.GetDouble(4);
                         // Each row's coefficients give a curve value at dLambda2. The alpha kept
                         // is the one whose curve lies closest to dLambda1, and on ties the first
                         // row wins.

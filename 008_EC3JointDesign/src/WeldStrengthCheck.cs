@@ -4,6 +4,9 @@ namespace EC3JointDesign
 {
     class WeldStrengthCheck
     {
+        /// <summary>Values of WeldPosition for gusset joints: 1 gusset to column, 2 gusset to end plate.</summary>
+        public enum eWeldPosition { eHorizontalPosition = 1, eInverseHorizontalPosition = 2 };
+
         private UnitFormattableString m_UnitFormattableString;
 
         private JointDesignReport m_Report;

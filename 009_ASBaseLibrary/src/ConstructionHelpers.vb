@@ -32,6 +32,15 @@ Public Class ConstructionHelpers
     End Sub
 
     ''' <summary>
+    ''' The joint stored by Initialise, for the other helpers of this assembly.
+    ''' </summary>
+    Friend Shared ReadOnly Property Joint() As a.Joint
+        Get
+            Return m_Joint
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Returns a newly created Point3d at (X, Y, Z) on every call. No instance is shared between
     ''' callers.
     ''' </summary>
@@ -128,9 +137,10 @@ Public Class ConstructionHelpers
     ''' <summary>
     ''' Creates a role named RoleName on the joint stored by Initialise and sets its class type.
     ''' When AllEditable is True, the fixed attribute list below is written. When it is False, no
-    ''' attribute code is written. In both cases the new role is returned.
+    ''' attribute code is written. In both cases the new role is returned. Left out, the class type
+    ''' is 0 and AllEditable is False.
     ''' </summary>
-    Public Shared Function ConstructRole(ByVal RoleName As String, ByVal ClassType As AstSTEELAUTOMATIONLib.eClassType, ByVal AllEditable As Boolean) As a.Role
+    Public Shared Function ConstructRole(ByVal RoleName As String, Optional ByVal ClassType As AstSTEELAUTOMATIONLib.eClassType = 0, Optional ByVal AllEditable As Boolean = False) As a.Role
 
         Dim NewRole As a.Role
         ' Relies on Initialise having stored a joint, as described at m_Joint.

@@ -1,10 +1,5 @@
-using AST;
-using AST.Loads;
-using AstStandards;
 using System;
 using System.Linq;
-using AstUtilities.Profiles;
-using AstUnits;
 
 
 namespace CyvaBex

@@ -1,5 +1,4 @@
 using System;
-using STEELAUTOMATIONLib;
 using System.Windows.Forms;
 using DSCPROFILESACCESSCOMLib;
 using DSCGEOMCOMLib;

@@ -1,4 +1,3 @@
-using emt = DotNetRoots.Engine.eMessageType;
 namespace CyvaBex
 {
 	/// <summary>

@@ -3,9 +3,9 @@ using AstSTEELAUTOMATIONLib;
 using System.Windows.Forms;
 using ValsaVel;
 using DSCROOTSCOMLib;
-using DOTNETROOTSLib;
 using DSCGEOMCOMLib;
 using DSCPROFILESACCESSCOMLib;
+using eProfCommonData = AstSTEELAUTOMATIONLib.eProfCommonData;
 
 namespace CyvaBex
 {

@@ -2,7 +2,6 @@ using System;
 using System.Linq;
 using AstSTEELAUTOMATIONLib;
 using System.Windows.Forms;
-using AstAPIReferenceUtilities;
 
 namespace CyvaBex
 {

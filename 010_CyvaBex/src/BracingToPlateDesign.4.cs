@@ -1,9 +1,8 @@
 using System;
 using System.Windows.Forms;
 using AstSTEELAUTOMATIONLib;
-using Utils = NationalAnnex.Utils;
-using NationalAnnex;
 using DSCPROFILESACCESSCOMLib;
+using eProfCommonData = AstSTEELAUTOMATIONLib.eProfCommonData;
 namespace CyvaBex
 {
     /// <summary>                                                                          
@@ -27,7 +26,7 @@ namespace CyvaBex
                 XProfile.createProfType(fillerData.sSectionTypeC_BB_BW_WB_M1, fillerData.sSectionSizeC_BB_BW_WB_M1);
 
                 // Angle leg thickness comes from the section entered for member 1.
-                ThicknessX = XProfile.getGeometricalData(eProfCommonData.know_t1); //endplate or angle
+                ThicknessX = XProfile.getGeometricalData(DSCPROFILESACCESSCOMLib.eProfCommonData.know_t1); //endplate or angle
             }
 
             int i;
@@ -108,7 +107,7 @@ namespace CyvaBex
                 XProfile.createProfType(fillerData.sSectionTypeC_BB_BW_WB_M2, fillerData.sSectionSizeC_BB_BW_WB_M2);
 
                 // Angle leg thickness comes from the section entered for member 2.
-                ThicknessX = XProfile.getGeometricalData(eProfCommonData.know_t1);
+                ThicknessX = XProfile.getGeometricalData(DSCPROFILESACCESSCOMLib.eProfCommonData.know_t1);
             }
 
 
@@ -230,7 +229,7 @@ namespace CyvaBex
             dFu[1] = m_PlateMaterial.Fu;
 
             // Index 0 is the angle and index 1 is the gusset. dFu above follows the same order.
-            dPlateThickness[0] = XProfile.getGeometricalData(eProfCommonData.know_t1);
+            dPlateThickness[0] = XProfile.getGeometricalData(DSCPROFILESACCESSCOMLib.eProfCommonData.know_t1);
             dPlateThickness[1] = fillerData.dGussetThickness;
 
             BoltStrengthCheck BoltCheck = new BoltStrengthCheck(NAJoints.BracingToPlate, new UnitsManager(m_joint.Units), Report, m_NAStandard, m_DesignSystem, BoltPattern, dFu, dPlateThickness, false, 0);

@@ -1,8 +1,8 @@
 using AstSTEELAUTOMATIONLib;
 using System.Windows.Forms;
-using DSCRootsCOMLib;
 using DSCGEOMCOMLib;
 using DSCPROFILESACCESSCOMLib;
+using eProfCommonData = DSCPROFILESACCESSCOMLib.eProfCommonData;
 using ValsaVel;
 using System.Drawing.Printing;
 using System.Data.SqlClient;

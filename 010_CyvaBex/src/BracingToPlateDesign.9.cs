@@ -1,9 +1,7 @@
 using System;
 using Microsoft.Win32;
 using ACM = AstSTEELAUTOMATIONLib;
-using DSCProfilesAccessLib;
 using AstDocReport;
-using DSCRootsLib;
 using System.Data.Sql;
 using System.Data.SqlClient;
 using System.Windows.Forms;

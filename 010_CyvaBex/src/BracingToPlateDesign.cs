@@ -1,12 +1,11 @@
 using System; 
-using Utils = DotNetRoots.Utils;
-using Math = DotNetRoots.Math;
 using System.Runtime;
 
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using System.Windows.Forms.Design;
 using DSCPROFILESACCESSCOMLib;
+using eProfCommonData = DSCPROFILESACCESSCOMLib.eProfCommonData;
 using AstSTEELAUTOMATIONLib;
 using INodeStressAppModule = AstSTEELAUTOMATIONLib.INodeStressAppModule;
 

@@ -1,4 +1,3 @@
-using DnODraw;
 using AstSTEELAUTOMATIONLib;
 using ValsaVel;
 using MsgBox = System.Windows.Forms.MessageBox;

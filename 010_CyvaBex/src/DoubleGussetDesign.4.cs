@@ -9,7 +9,6 @@ using ValsaVel;
 using DSCGEOMCOMLib;
 using DSCROOTSCOMLib;
 
-using isolDotNetRoots;
 
 namespace CyvaBex
 {

@@ -4,21 +4,15 @@ using System.Windows.Forms;
 
 using AstSTEELAUTOMATIONLib;
 using DSCGEOMCOMLib;
-using DSCRootsCOMLib;
 using DSCPROFILESACCESSCOMLib;
+using eProfCommonData = AstSTEELAUTOMATIONLib.eProfCommonData;
 using ValsaVel;
 using DotNetRoots;
-using Roots = DotNetRoots.Interfaces;
 
 using AstDocReport;
-using CyvaBex.Calculation.Weld;
-using CyvaBex.Calculation.Profile;
-using CyvaBex.Calculation.Bolts;
 
 namespace CyvaBex
 {
-    using MemberConnection;
-    using GenericRepresentation;
     using System.Runtime.Remoting.Metadata.W3cXsd2001;
 
     /// <summary>

@@ -1507,9 +1507,9 @@ namespace CyvaBex
             // shortened body at the face.
             AxisXDS.Multiply(-0.001); //for infinite plane, to avoid a not find shortening feature
             Org.Add((IVector3d)AxisXDS);
-            ((DSCGEOMCOMLib.IPlane)Plane1).CreateFromPointAndNormal((DSCGEOMCOMLib.Point3d)Org, (DSCGEOMCOMLib.Vector3d)Norm);
-            ((DSCGEOMCOMLib.IPlane)Plane2).CreateFromPointAndNormal((DSCGEOMCOMLib.Point3d)Beam.PhysicalCSMid.Origin, (DSCGEOMCOMLib.Vector3d)Beam.PhysicalCSMid.XAxis);
-            ((DSCGEOMCOMLib.IPlane)Plane3).CreateFromPointAndNormal((DSCGEOMCOMLib.Point3d)Beam.PhysicalCSMid.Origin, (DSCGEOMCOMLib.Vector3d)Beam.PhysicalCSMid.ZAxis);
+            ((DSCGEOMCOMLib.plane)Plane1).CreateFromPointAndNormal((DSCGEOMCOMLib.Point3d)Org, (DSCGEOMCOMLib.Vector3d)Norm);
+            ((DSCGEOMCOMLib.plane)Plane2).CreateFromPointAndNormal((DSCGEOMCOMLib.Point3d)Beam.PhysicalCSMid.Origin, (DSCGEOMCOMLib.Vector3d)Beam.PhysicalCSMid.XAxis);
+            ((DSCGEOMCOMLib.plane)Plane3).CreateFromPointAndNormal((DSCGEOMCOMLib.Point3d)Beam.PhysicalCSMid.Origin, (DSCGEOMCOMLib.Vector3d)Beam.PhysicalCSMid.ZAxis);
             IPoint3d PtInters = (IPoint3d)Beam.PhysicalCSMid.Origin;
             string beamType = Utils.getBeamType(Beam);
             if (beamType == "W" || beamType == "C" || beamType == "U" || beamType == "T") {
@@ -1521,8 +1521,8 @@ namespace CyvaBex
             DSCGEOMCOMLib.Line3d Line2D = new DSCGEOMCOMLib.Line3dClass();
             AxisZDSPt = (IVector3d)Beam.PhysicalCSMid.ZAxis;
             AxisZDSPt.Project((IPlane)Plane1);
-            ((DSCGEOMCOMLib.ILine3d)Line1D).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)PtInters, (DSCGEOMCOMLib.Vector3d)AxisZDSPt);
-            ((DSCGEOMCOMLib.ILine3d)Line2D).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)Beam.PhysicalCSMid.Origin, (DSCGEOMCOMLib.Vector3d)AxisZDSPt);
+            ((DSCGEOMCOMLib.Line3d)Line1D).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)PtInters, (DSCGEOMCOMLib.Vector3d)AxisZDSPt);
+            ((DSCGEOMCOMLib.Line3d)Line2D).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)Beam.PhysicalCSMid.Origin, (DSCGEOMCOMLib.Vector3d)AxisZDSPt);
             IAstModeler AstperAvmX2Y3, AstperAvm;
             AstperAvmX2Y3 = Beam.getAstModeler(eBodyContext.eBCINTERNALB);
             AstperAvm = Beam.getAstModeler(eBodyContext.eBCINTERNALC);
@@ -1549,7 +1549,7 @@ namespace CyvaBex
             // Each cope length is measured along the beam axis from the uncoped outline corner to
             // the coped body, on top and at the bottom.
             if (IntPointsR1.Count > 0) {
-                ((DSCGEOMCOMLib.ILine3d)Line1D).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)IntPointsR1[0], (DSCGEOMCOMLib.Vector3d)AxisXDS);
+                ((DSCGEOMCOMLib.Line3d)Line1D).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)IntPointsR1[0], (DSCGEOMCOMLib.Vector3d)AxisXDS);
                 IPoint3dArray IntPoints = AstperAvmX2Y3.intersectWithLine((ILine3d)Line1D);
                 if (IntPoints.Count > 0) {
                     Utils.SortPoints(ref IntPoints, AxisXDS);
@@ -1557,7 +1557,7 @@ namespace CyvaBex
                     AxisZDS.Project((IPlane)Plane3);
                     dTopCopeLength = AxisZDS.Length;
                 }
-                ((DSCGEOMCOMLib.ILine3d)Line1D).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)IntPointsR1[IntPointsR1.Count - 1], (DSCGEOMCOMLib.Vector3d)AxisXDS);
+                ((DSCGEOMCOMLib.Line3d)Line1D).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)IntPointsR1[IntPointsR1.Count - 1], (DSCGEOMCOMLib.Vector3d)AxisXDS);
                 IPoint3dArray IntPoints2 = AstperAvmX2Y3.intersectWithLine((ILine3d)Line1D);
                 if (IntPoints2.Count > 0) {
                     Utils.SortPoints(ref IntPoints2, AxisXDS);
@@ -1786,20 +1786,20 @@ namespace CyvaBex
             IAstModeler AstperAvm2 = ((IBeam)m_joint.InputObjects[nSide]).getAstModeler(eBodyContext.eBCINTERNAL);
             IPoint3d PMainBeam = ((IBeam)m_joint.InputObjects[nSide]).PhysicalCSMid.Origin;
             try {
-                ((DSCGEOMCOMLib.ILine3d)Line).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)PMainBeam, (DSCGEOMCOMLib.Vector3d)((IBeam)m_joint.InputObjects[nSide]).PhysicalCSMid.XAxis);
+                ((DSCGEOMCOMLib.Line3d)Line).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)PMainBeam, (DSCGEOMCOMLib.Vector3d)((IBeam)m_joint.InputObjects[nSide]).PhysicalCSMid.XAxis);
                 IPoint3dArray IntPoints6 = AstperAvm6.intersectWithLine((ILine3d)Line);
                 IPoint3d FirstPInt = IntPoints6[0];
-                ((DSCGEOMCOMLib.ILine3d)Line).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)FirstPInt, (DSCGEOMCOMLib.Vector3d)Y);
+                ((DSCGEOMCOMLib.Line3d)Line).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)FirstPInt, (DSCGEOMCOMLib.Vector3d)Y);
                 IPoint3dArray IntPoints2 = AstperAvm2.intersectWithLine((ILine3d)Line);
                 Utils.SortPoints(ref IntPoints2, (IVector3d)ZAxis0);
                 if (IntPoints2.Count > 0) {
                     IPoint3d P2 = IntPoints2[0];
-                    ((DSCGEOMCOMLib.ILine3d)Line).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)FirstPInt, (DSCGEOMCOMLib.Vector3d)Z);
+                    ((DSCGEOMCOMLib.Line3d)Line).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)FirstPInt, (DSCGEOMCOMLib.Vector3d)Z);
                     IPoint3dArray IntPoints = AstperAvm6.intersectWithLine((ILine3d)Line);
                     Utils.SortPoints(ref IntPoints, (IVector3d)ZAxis0);
                     IPoint3d P1 = IntPoints[0];
                     DSCGEOMCOMLib.plane Plane3 = new DSCGEOMCOMLib.planeClass();
-                    ((DSCGEOMCOMLib.IPlane)Plane3).CreateFromPointAndNormal((DSCGEOMCOMLib.Point3d)P1, (DSCGEOMCOMLib.Vector3d)X6);
+                    ((DSCGEOMCOMLib.plane)Plane3).CreateFromPointAndNormal((DSCGEOMCOMLib.Point3d)P1, (DSCGEOMCOMLib.Vector3d)X6);
                     P2.Project((IPlane)Plane3, X6);
                     dOutput = (double)P2.DistanceTo(P1);
                 }
@@ -1814,7 +1814,7 @@ namespace CyvaBex
                 ModelPlane.CreateFromPointAndNormal(ModelOrigin, X6);
                 IPoint3d TestModelOrigin = ((IBeam)m_joint.InputObjects[nSide]).PhysicalCSMid.Origin;
                 Line = new DSCGEOMCOMLib.Line3dClass();
-                ((DSCGEOMCOMLib.ILine3d)Line).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)TestModelOrigin, (DSCGEOMCOMLib.Vector3d)((IBeam)m_joint.InputObjects[nSide]).PhysicalCSMid.XAxis);
+                ((DSCGEOMCOMLib.Line3d)Line).CreateFromVectorAndPoint((DSCGEOMCOMLib.Point3d)TestModelOrigin, (DSCGEOMCOMLib.Vector3d)((IBeam)m_joint.InputObjects[nSide]).PhysicalCSMid.XAxis);
                 IPoint3d ModelPoint = null;
                 ModelPlane.intersectWithLine((ILine3d)Line, ref ModelPoint);
                 bool bRotatedBeam2;

@@ -3,9 +3,7 @@ using System.Reflection;
 using System.Windows.Forms;
 using System.ComponentModel;
 using System.Drawing;
-using DotNetRoots.StructuralUtils.Utilities;
 using Ast = AstSTEELAUTOMATIONLib;
-using Dsc = DSCROOTSLib;
 
 namespace CyvaBex
 {

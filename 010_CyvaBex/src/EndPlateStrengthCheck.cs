@@ -1,7 +1,5 @@
 using System;
-using NABaseFormulas;
 using Ast = AstSTEELAUTOMATIONLib;
-using Dsc = DSCROOTSLib;
 
 namespace CyvaBex
 {

@@ -4,14 +4,12 @@ using System.Runtime.InteropServices;
 using System.IO;
 using System.Windows.Forms;
 using DotNetRoots;
-using ASTAPI.AST;
-using ASTAPI.Geometry;
-using ASTAPI.COMDATAACCESS;
-using ASTAPI.Exceptions;
 
 using AstSTEELAUTOMATIONLib;
 using DSCGEOMCOMLib;
 using DSCPROFILESACCESSCOMLib;
+using eProfCommonData = AstSTEELAUTOMATIONLib.eProfCommonData;
+using IProfType = AstSTEELAUTOMATIONLib.IProfType;
 using AstDocReport;
 
 namespace CyvaBex

@@ -5,7 +5,6 @@ using System.Windows.Forms;
 
 using AstSTEELAUTOMATIONLib;
 
-using COMPONENT_DLL;
 
 namespace CyvaBex
 {

@@ -1,10 +1,5 @@
 using System;
 using System.Windows.Forms;
-using ASTEELDOCREPORTLib;
-using ACISMODELLib;
-using AstUnitsOfMeasureLib;
-using AstUnitsOfMeasure;
-using ASTEELPROFILESACCESSLib;
 
 namespace CyvaBex
 {

@@ -1937,7 +1937,7 @@ namespace CyvaBex
 			getIntersectionPoint				( mainBeam, secBeam, out p );
 			
 			// Get line along secondary
-			vDownUp								= (AstSTEELAUTOMATIONLib.IVector3d)((DSCGEOMCOMLib.ICS3d)astCS).ZAxis;
+			vDownUp								= (AstSTEELAUTOMATIONLib.IVector3d)((DSCGEOMCOMLib.CS3d)astCS).ZAxis;
 
 			// Ensure plane meaningful work out in same direction as sectBeamLine using rules for projections onto planes/lines
 			AstSTEELAUTOMATIONLib.IVector3d vUpDown	= secBeam.getCSAtPoint(p).YAxis;

@@ -30,7 +30,7 @@ namespace CyvaBex
             m_pCurSMRule = pVal;
             // Units come from the joint and are set before any value is loaded into the cut-back
             // control.
-            axCutBack.Units = (IUnitsManager)((IStressModuleJoint)m_pCurSMRule.Joint).Units;
+            axCutBack.Units = (ValsaVel.IUnitsManager)((IStressModuleJoint)m_pCurSMRule.Joint).Units;
 
             // attrVal is reused across lookups, and each branch reads it only when the lookup
             // returned true.

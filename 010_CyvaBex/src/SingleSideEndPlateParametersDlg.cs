@@ -22,7 +22,7 @@ namespace CyvaBex
 		public void setJoint(AstSTEELAUTOMATIONLib.INodeStressAppModule pVal, bool bReadOnly)
 		{
 			m_pCurSMRule = pVal;
-			axClearance.Units = m_pCurSMRule.Joint.Units;
+			axClearance.Units = (ValsaVel.IUnitsManager)m_pCurSMRule.Joint.Units;
 
 			object val = null;
 			// A stored override wins; otherwise the built-in default is shown. The casts expect a

@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using AstSTEELAUTOMATIONLib;
 using DSCGEOMCOMLib;
 using DSCPROFILESACCESSCOMLib;
+using eProfCommonData = AstSTEELAUTOMATIONLib.eProfCommonData;
 
 namespace CyvaBex
 {

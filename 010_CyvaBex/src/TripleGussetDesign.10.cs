@@ -1,7 +1,6 @@
 using System;
 using AstSTEELAUTOMATIONLib;
 using ValsaVel;
-using DSCRootsCOMLib;
 
 namespace CyvaBex
 {

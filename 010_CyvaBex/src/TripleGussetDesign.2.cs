@@ -1,6 +1,5 @@
 using System;
 using System.Windows.Forms;
-using DotNetRoots.Utilities;
 using AstSTEELAUTOMATIONLib;
 
 namespace CyvaBex

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 
 using AstSTEELAUTOMATIONLib;
 
-using DSC.IO;
 
 namespace CyvaBex
 {

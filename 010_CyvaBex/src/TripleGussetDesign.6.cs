@@ -3,8 +3,8 @@ using System.Windows.Forms;
 using System.Xml.Serialization;
 using DSCGEOMCOMLib;
 using DSCPROFILESACCESSCOMLib;
+using eProfCommonData = AstSTEELAUTOMATIONLib.eProfCommonData;
 using DotNetRoots;
-using DotNetRoots.Utils;
 using AstSTEELAUTOMATIONLib;
 using ValsaVel;
 

@@ -3,8 +3,6 @@ using System.Linq;
 using System.Windows.Forms;
 using AstSTEELAUTOMATIONLib;
 using DSCGEOMCOMLib;
-using DSCProfilesAccessCOMLib;
-using DSCRootsCOMLib;
 using System.Resources;
 
 

@@ -1,6 +1,5 @@
 using AstSTEELAUTOMATIONLib;
 using ValsaVel;
-using DSCRootsCOMLib;
 
 namespace CyvaBex
 {

@@ -1,5 +1,4 @@
 using System;
-using UnitFormattable;
 
 namespace EC3JointDesign
 {

@@ -167,6 +167,13 @@ namespace ValsaVel
         kProfileEdit = 4,
         
         kButton = 5,
+        
+        // The names the grid dialogs of 008 and 010 spell for an edit column.
+        EDIT_COMBO = kEditBox,
+        ctEdit = kEditBox,
+        ectMasked = kEditBox,
+        ctTextBox = kEditBox,
+        eCOL_TEXT = kEditBox,
     }
     
     public enum eColumnDataType
@@ -179,6 +186,16 @@ namespace ValsaVel
         kInteger = 2,
         
         kString = 3,
+        
+        // The names the grid dialogs of 008 and 010 spell for text and double columns.
+        STRING = kString,
+        gdtTextOnly = kString,
+        cdtText = kString,
+        FLOAT_TYPE = kDouble,
+        gdtDouble = kDouble,
+        ecdtDouble = kDouble,
+        cdtDouble = kDouble,
+        eTypeReal = kDouble,
     }
     
     public enum eColumnUnitType
@@ -199,6 +216,17 @@ namespace ValsaVel
         kUnitForce = 6,
         
         kUnitMoment = 7,
+        
+        // The names the grid dialogs of 008 and 010 spell for force and moment (force times length) columns.
+        UFORCE = kUnitForce,
+        utForce = kUnitForce,
+        ecutUnitOfForce = kUnitForce,
+        cutForce = kUnitForce,
+        eColUnitForce = kUnitForce,
+        utMoment = kUnitMoment,
+        ecutUnitOfMoment = kUnitMoment,
+        cutMoment = kUnitMoment,
+        eColUnitFMLength = kUnitMoment,
     }
     
     /// <summary>

@@ -15,6 +15,30 @@ namespace ValsaVel {
     [ClassInterface(ClassInterfaceType.None)]
     public class AstOCXGridClass : _DAstOCXGrid, AstOCXGrid, _DAstOCXGridEvents_Event {
 
+        [DispId(1)]
+        public virtual extern int ColumnCount { get; set; }
+        [DispId(2)]
+        public virtual extern int RowCount { get; set; }
+        [DispId(3)]
+        public virtual extern int FixedRowCount { get; set; }
+        [DispId(4)]
+        public virtual extern int FixedColumnCount { get; set; }
+        [DispId(5)]
+        public virtual extern IUnitsManager Units { get; set; }
+        [DispId(6)]
+        public virtual extern bool HeaderSort { get; set; }
+        [DispId(7)]
+        public virtual extern bool ListMode { get; set; }
+        [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
+        [SpecialName]
+        [DispId(8)]
+        public virtual extern int get_RowHeight(int nRow);
+
+        [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
+        [SpecialName]
+        [DispId(8)]
+        public virtual extern void set_RowHeight(int nRow, int p1);
+
         /// <summary>
         /// Each indexed property is a get_/set_ pair sharing one DispId. The pair must keep the
         /// same id, or the property splits into two separate dispatch members.

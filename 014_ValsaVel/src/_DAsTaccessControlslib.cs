@@ -45,6 +45,31 @@ namespace ValsaVel
     [ComImport]
     public interface _DAstOCXGrid
     {
+        // DispIds 1 to 8: the grid's properties, which the AxHost wrapper (006) reads and writes.
+        [DispId(1)]
+        int ColumnCount { get; set; }
+        [DispId(2)]
+        int RowCount { get; set; }
+        [DispId(3)]
+        int FixedRowCount { get; set; }
+        [DispId(4)]
+        int FixedColumnCount { get; set; }
+        [DispId(5)]
+        IUnitsManager Units { get; set; }
+        [DispId(6)]
+        bool HeaderSort { get; set; }
+        [DispId(7)]
+        bool ListMode { get; set; }
+        [MethodImpl(MethodImplOptions.InternalCall | MethodImplOptions.PreserveSig)]
+        [SpecialName]
+        [DispId(8)]
+        int get_RowHeight(int nRow);
+
+        [MethodImpl(MethodImplOptions.InternalCall | MethodImplOptions.PreserveSig)]
+        [SpecialName]
+        [DispId(8)]
+        void set_RowHeight(int nRow, int p1);
+
         /// <summary>
         /// The get_ and set_ pair shares DispId 9, so COM sees one property indexed by column. The
         /// setter's last argument is the new value and every argument before it is an index.

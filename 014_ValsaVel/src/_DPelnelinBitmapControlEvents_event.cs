@@ -2,6 +2,8 @@ using System;
 using System.Runtime.InteropServices;
 using System.Collections;
 using CultureInfo = System.Globalization.CultureInfo;
+using _DPelnelinBitmapControlEvents = ValsaVel._DAstBitmapControlEvents;
+using _DPelnelinBitmapControlEvents_Event = ValsaVel._DAstBitmapControlEvents_Event;
 
 namespace ValsaVel
 {

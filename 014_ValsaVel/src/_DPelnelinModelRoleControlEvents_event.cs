@@ -3,6 +3,9 @@ using System.Runtime.InteropServices;
 using System.Collections;
 using System.Threading;
 using CultureInfo = System.Globalization.CultureInfo;
+using _DPelnelinModelRoleControlEvents = ValsaVel._DAstModelRoleControlEvents;
+using _DPelnelinModelRoleControlEvents_Event = ValsaVel._DAstModelRoleControlEvents_Event;
+using _DPelnelinModelRoleControlEvents_SelChangeEventHandler = ValsaVel._DAstModelRoleControlEvents_SelChangeEventHandler;
 
 namespace ValsaVel
 {

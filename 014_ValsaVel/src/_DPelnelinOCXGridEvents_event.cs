@@ -3,6 +3,13 @@ using System.Runtime.InteropServices;
 using System.Collections;
 using System.Threading;
 using CultureInfo = System.Globalization.CultureInfo;
+using _DPelnelinOCXGridEvents = ValsaVel._DAstOCXGridEvents;
+using _DPelnelinOCXGridEvents_Event = ValsaVel._DAstOCXGridEvents_Event;
+using _DPelnelinOCXGridEvents_OnLButtonDblClkEventHandler = ValsaVel._DAstOCXGridEvents_OnLButtonDblClkEventHandler;
+using _DPelnelinOCXGridEvents_OnGridCellEditedEventHandler = ValsaVel._DAstOCXGridEvents_OnGridCellEditedEventHandler;
+using _DPelnelinOCXGridEvents_OnFillComboItemsEventHandler = ValsaVel._DAstOCXGridEvents_OnFillComboItemsEventHandler;
+using _DPelnelinOCXGridEvents_OnFillListItemsEventHandler = ValsaVel._DAstOCXGridEvents_OnFillListItemsEventHandler;
+using _DPelnelinOCXGridEvents_OnCheckBoxClickedEventHandler = ValsaVel._DAstOCXGridEvents_OnCheckBoxClickedEventHandler;
 
 namespace ValsaVel
 {

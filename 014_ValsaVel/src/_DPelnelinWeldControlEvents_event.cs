@@ -3,6 +3,9 @@ using System.Runtime.InteropServices;
 using System.Collections;
 using System.Threading;
 using CultureInfo = System.Globalization.CultureInfo;
+using _DPelnelinWeldControlEvents = ValsaVel._DAstWeldControlEvents;
+using _DPelnelinWeldControlEvents_Event = ValsaVel._DAstWeldControlEvents_Event;
+using _DPelnelinWeldControlEvents_SelChangeEventHandler = ValsaVel._DAstWeldControlEvents_SelChangeEventHandler;
 
 namespace ValsaVel
 {

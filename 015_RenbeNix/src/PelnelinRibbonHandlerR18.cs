@@ -110,35 +110,43 @@ namespace RenbeNix
 
 					// Replace the existing bitmaps?
 					if (!string.IsNullOrEmpty(sNewSmallBitmap) && !string.IsNullOrEmpty(sNewLargeBitmap))
-					{
-						// Replace the images -- only if we are changing
-						IntPtr hModule = LoadLibraryEx(sResourceDllName, IntPtr.Zero, (uint)LOAD_LIBRARY_AS_DATAFILE);
-
-						try
-						{
-							// .NET uses a Bitmap class for 16-bit images, and BitmapImage is needed for the Ribbon Button
-							BitmapSource smallImage = ConvertBitmap(Bitmap.FromResource(hModule, sNewSmallBitmap));
-							BitmapSource largeImage = ConvertBitmap(Bitmap.FromResource(hModule, sNewLargeBitmap));
-							// A failed load throws into the empty catch, so in that case the
-							// button keeps both of its old images.
-							if (smallImage != null && largeImage != null)
-							{
-								buttonItem.Image = smallImage;
-								buttonItem.LargeImage = largeImage;
-							}
-						}
-						catch (System.Exception)
-						{
-						}
-
-						// Free the resource DLL
-						FreeLibrary(hModule);
-					}
+						ReplaceImages(buttonItem, sResourceDllName, sNewSmallBitmap, sNewLargeBitmap);
 				}
 			}
 			catch (System.Exception)
 			{
 			}
+		}
+
+		/// <summary>
+		/// The WPF imaging stays out of ReplaceToolbarRibbon: where PresentationCore is missing
+		/// (mono), only this method fails when it is compiled, and the caption, tooltip and macro
+		/// changes are still made.
+		/// </summary>
+		private static void ReplaceImages(Autodesk.Windows.RibbonItem buttonItem, String sResourceDllName, String sNewSmallBitmap, String sNewLargeBitmap)
+		{
+			// Replace the images -- only if we are changing
+			IntPtr hModule = LoadLibraryEx(sResourceDllName, IntPtr.Zero, (uint)LOAD_LIBRARY_AS_DATAFILE);
+
+			try
+			{
+				// .NET uses a Bitmap class for 16-bit images, and BitmapImage is needed for the Ribbon Button
+				BitmapSource smallImage = ConvertBitmap(Bitmap.FromResource(hModule, sNewSmallBitmap));
+				BitmapSource largeImage = ConvertBitmap(Bitmap.FromResource(hModule, sNewLargeBitmap));
+				// A failed load throws into the empty catch, so in that case the
+				// button keeps both of its old images.
+				if (smallImage != null && largeImage != null)
+				{
+					buttonItem.Image = smallImage;
+					buttonItem.LargeImage = largeImage;
+				}
+			}
+			catch (System.Exception)
+			{
+			}
+
+			// Free the resource DLL
+			FreeLibrary(hModule);
 		}
 
 		/// <summary>

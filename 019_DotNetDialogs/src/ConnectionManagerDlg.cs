@@ -341,17 +341,15 @@ namespace DotNetDialogs
       g.DrawImage(Bitmap, new Rectangle(0, 0, NewWidth, NewHeight), new Rectangle(0, 0, Bitmap.Width, Bitmap.Height), GraphicsUnit.Pixel);
     }
     // The metadata of the source is copied onto the scaled image.
+    // Mono's libgdiplus sets no metadata on a bitmap made in memory; there the copy is skipped.
     foreach (System.Drawing.Imaging.PropertyItem Prop in Bitmap.PropertyItems)
-      res.SetPropertyItem(Prop);
+      try { res.SetPropertyItem(Prop); } catch (NotSupportedException) { }
     return (res);
   	}
 		private void UpdateTreeItemsImages()
 		{
 			try
 			{
-	  		// If the load fails, hmod is zero and every FromResource call falls through to the
-	  		// blank image.
-	  		IntPtr hmod = LoadLibraryEx("AstJoints.dll", IntPtr.Zero, LOAD_LIBRARY_AS_DATAFILE);
 	  		// A blank placeholder keeps one image for each item, so the indices stay aligned with
 	  		// FillTreeView.
 	  		Bitmap emptyBmp = new Bitmap(16, 15);
@@ -359,7 +357,7 @@ namespace DotNetDialogs
 				{	
 					try
 					{
-						imageList.Images.Add(Bitmap.FromResource(hmod, meKeyValuePair.Value.ToolbarBitmap));
+						imageList.Images.Add(ResourceAssembly.getBimapFromResourcesDLL(meKeyValuePair.Value.ToolbarBitmap));
 					}
 					catch(Exception)
 					{
@@ -371,7 +369,7 @@ namespace DotNetDialogs
 				{		
 					try
 					{
-						imageList.Images.Add(Bitmap.FromResource(hmod, meKeyValuePair.Value.ToolbarBitmap));
+						imageList.Images.Add(ResourceAssembly.getBimapFromResourcesDLL(meKeyValuePair.Value.ToolbarBitmap));
 					}
 					catch(Exception)
 					{
@@ -380,9 +378,6 @@ namespace DotNetDialogs
 				}
 				//colorFrom  192, 192, 192
 				imageList.TransparentColor = Color.FromArgb(192, 192, 192);
-				// Any exception before this point leaves the library loaded, because the outer
-				// catch does not free it.
-				FreeLibrary(hmod);
 			}
 	  	catch(Exception)
 			{}

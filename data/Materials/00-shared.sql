@@ -1,0 +1,14 @@
+-- Steel grades (eDSN.DSN_MATERIALS, kDSN_Section): strengths and modulus in N/mm2.
+CREATE TABLE Material ([Key] TEXT PRIMARY KEY, RunName TEXT, Fy REAL, Fu REAL, E REAL, Density REAL);
+
+INSERT INTO Material VALUES
+    ('S235', 'S235', 235, 360, 210000, 7850),
+    ('S275', 'S275', 275, 430, 210000, 7850),
+    ('S355', 'S355', 355, 490, 210000, 7850),
+    ('S450', 'S450', 440, 550, 210000, 7850),
+    ('S350GD', 'S350GD+Z', 350, 420, 210000, 7850),
+    ('S390GD', 'S390GD+Z', 390, 460, 210000, 7850),
+    ('S450GD', 'S450GD+Z', 450, 510, 210000, 7850),
+    ('A36', 'ASTM A36', 248.2, 400, 200000, 7850),
+    ('A572-50', 'ASTM A572 Grade 50', 344.7, 448.2, 200000, 7850),
+    ('A992', 'ASTM A992', 344.7, 448.2, 200000, 7850);

@@ -1,0 +1,55 @@
+// Stand-in for the host's automation type library (AstSTEELAUTOMATIONLib): the enum eWeldSeam as the rules
+// and design modules use it. Every member name the callers spell is here; names that mean the same
+// share a value.
+namespace AstSTEELAUTOMATIONLib
+{
+    /// <summary>Seam of a weld: 0 the first (upper) seam, 1 the second (lower) seam.</summary>
+    public enum eWeldSeam
+    {
+        kFirstSeam = 0,
+        kSecondSeam = 1,
+        AST_WELD_SEAM_1 = 0,
+        AST_WELD_SEAM_2 = 1,
+        EBOTTOM_RIGHT_WELD = 1,
+        eDownSeam = 1,
+        eFirstRow = 0,
+        eFirstSeam = 0,
+        eLastSeam = 1,
+        eLOWER = 1,
+        eLowerWeldSeam = 1,
+        eSeam1 = 0,
+        eSeam2 = 1,
+        eSeamPrincipale = 0,
+        eSeamSaldatura = 1,
+        eSecondRow = 1,
+        ETOP_LEFT_WELD = 0,
+        eUPPER = 0,
+        eUpperWeldSeam = 0,
+        eUpSeam = 0,
+        eWeldSeam1 = 0,
+        eWeldSeam2 = 1,
+        eWeldSeam_First = 0,
+        eWeldSeam_Second = 1,
+        eWeldSeamLower = 1,
+        eWeldSeamUpper = 0,
+        EWS_FIRST = 0,
+        EWS_SECOND = 1,
+        ewsSecondFillet = 1,
+        ewsTopFillet = 0,
+        FIRST_SEAM = 0,
+        gLowerWeld = 1,
+        gUpperWeld = 0,
+        LowerWeldSeam = 1,
+        MIDDLE_SEAM = 1,
+        SEAM_0 = 0,
+        SEAM_1 = 1,
+        SEAM_2 = 1,
+        SECOND_SEAM = 1,
+        START_SEAM = 0,
+        UpperWeldSeam = 0,
+        WELD_SEAM_ADDITIONAL = 1,
+        WELD_SEAM_MAIN = 0,
+        WELD_SEAM_ONE = 0,
+        WELD_SEAM_TWO = 1,
+    }
+}

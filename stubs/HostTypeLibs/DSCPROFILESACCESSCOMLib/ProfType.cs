@@ -1,0 +1,143 @@
+// Stand-in for the host's DSCPROFILESACCESSCOMLib type library: ProfType, one cross-section read from
+// the profile catalogue (data/Profiles: ProfileMasterTable names the table of each profile class, that
+// table holds one row per section). Lengths in mm, areas in mm2, moments of inertia in mm4.
+using System;
+using System.Collections.Generic;
+using System.Data.Odbc;
+using System.Runtime.InteropServices;
+using DotNetRoots;
+using DSCROOTSCOMLib;
+
+namespace DSCPROFILESACCESSCOMLib
+{
+    /// <summary>Quantities of a section. Each caller spells them its own way; names for the same
+    /// quantity share a value, numbered as AstSTEELAUTOMATIONLib.eProfCommonData: 1 height, 2 width,
+    /// 3 flange thickness, 4 web thickness, 5 root radius, 6 area. An angle's rows hold the longer leg
+    /// as height and the shorter as width; both thicknesses are its leg thickness.</summary>
+    public enum eProfCommonData
+    {
+        ProfCommonData_d = 1,
+        PROF_A = 1,
+        epcdHeight = 1,
+        PRFCMN_D = 1,
+        eProf_dIyz = 1,
+        PROFILE_LENGTH = 1,
+        eProfMaxFlange = 1,
+        ProfCommonData_B = 2,
+        PROF_B = 2,
+        epcdFlangeWidth = 2,
+        eProfWidth = 2,
+        PRFCMN_BF1 = 2,
+        PROFILE_WIDTH = 2,
+        eProfMinFlange = 2,
+        ProfCommonData_Tf = 3,
+        PROF_TF = 3,
+        PROFILE_THICKNESS = 3,
+        epcdFlangeThickness = 3,
+        eProfFlangeThickness = 3,
+        COMPROF_FlangeThickness = 3,
+        PRFCMN_TF1 = 3,
+        know_t1 = 3,
+        COMPROF_WebThickness = 4,
+        eProfWebThickness = 4,
+        PT_geo_Area = 6,
+    }
+
+    [Guid("6F0C1B7E-1D2A-4C11-9E5B-0A3E51D00101")]
+    public partial interface IProfTypeDSTVValues
+    {
+        double W1 { get; }
+        double W2 { get; }
+        double W3 { get; }
+    }
+
+    public partial class ProfTypeDSTVValuesClass : IProfTypeDSTVValues
+    {
+        public virtual double W1 { get; set; }
+        public virtual double W2 { get; set; }
+        public virtual double W3 { get; set; }
+    }
+
+    [Guid("6F0C1B7E-1D2A-4C11-9E5B-0A3E51D00102")]
+    public partial interface IProfType
+    {
+        void createProfType(string profileClass, string sectionName);
+        double getGeometricalData(eProfCommonData data);
+        IProfTypeDSTVValues getDSTVValues();
+    }
+
+    [ComImport, Guid("6F0C1B7E-1D2A-4C11-9E5B-0A3E51D00103"), CoClass(typeof(ProfTypeClass))]
+    public partial interface ProfType : IProfType
+    {
+    }
+
+    public partial class ProfTypeClass : ProfType
+    {
+        // column of the section tables for each quantity code
+        static readonly Dictionary<int, string> s_columns = new Dictionary<int, string>
+        {
+            { 1, "[h = Height]" },
+            { 2, "[b = Width]" },
+            { 3, "[tf = Flange thickness]" },
+            { 4, "[tw = Web thickness]" },
+            { 5, "[r = Root radius]" },
+            { 6, "[A = Sectional Area]" },
+        };
+
+        readonly Dictionary<string, double> m_values = new Dictionary<string, double>();
+        protected string m_profileClass, m_sectionName, m_typeName, m_tableName;
+
+        /// <summary>Reads the section: profileClass is the class's internal name or its type name
+        /// (ProfileMasterTable.ClassName or TypeNameText), sectionName the row's SectionName.</summary>
+        public virtual void createProfType(string profileClass, string sectionName)
+        {
+            m_values.Clear();
+            using (OdbcConnection connection = new OdbcConnection(DataSources.getDBConnectionString(eDSN.kPROFILES)))
+            {
+                connection.Open();
+                OdbcCommand master = new OdbcCommand("SELECT TableName, ClassName, TypeNameText FROM ProfileMasterTable WHERE ClassName = ? OR TypeNameText = ?", connection);
+                master.Parameters.AddWithValue("@ClassName", profileClass ?? "");
+                master.Parameters.AddWithValue("@TypeNameText", profileClass ?? "");
+                using (OdbcDataReader reader = master.ExecuteReader())
+                {
+                    if (!reader.Read())
+                        throw new ArgumentException("unknown profile class " + profileClass, "profileClass");
+                    m_tableName = reader.GetString(0);
+                    m_profileClass = reader.GetString(1);
+                    m_typeName = reader.GetString(2);
+                }
+                OdbcCommand section = new OdbcCommand("SELECT * FROM [" + m_tableName + "] WHERE SectionName = ?", connection);
+                section.Parameters.AddWithValue("@SectionName", sectionName ?? "");
+                using (OdbcDataReader reader = section.ExecuteReader())
+                {
+                    if (!reader.Read())
+                        throw new ArgumentException("unknown section " + sectionName + " of " + profileClass, "sectionName");
+                    for (int i = 0; i < reader.FieldCount; i++)
+                        if (!reader.IsDBNull(i) && reader.GetName(i) != "SectionName")
+                            m_values["[" + reader.GetName(i) + "]"] = Convert.ToDouble(reader.GetValue(i));
+                }
+            }
+            m_sectionName = sectionName;
+        }
+
+        double column(string name)
+        {
+            double value;
+            return m_values.TryGetValue(name, out value) ? value : 0.0;
+        }
+
+        public virtual double getGeometricalData(eProfCommonData data)
+        {
+            string name;
+            if (!s_columns.TryGetValue((int)data, out name))
+                throw new ArgumentOutOfRangeException("data");
+            return column(name);
+        }
+
+        /// <summary>The gauge distances W1..W3 of the section (DSTV).</summary>
+        public virtual IProfTypeDSTVValues getDSTVValues()
+        {
+            return new ProfTypeDSTVValuesClass { W1 = column("[W1]"), W2 = column("[W2]"), W3 = column("[W3]") };
+        }
+    }
+}

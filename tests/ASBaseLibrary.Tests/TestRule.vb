@@ -1,0 +1,38 @@
+''' <summary>
+''' A rule of the test: a few properties of each kind, the mezzanine floor's defaults table and the
+''' single trimmer connection's template table.
+''' </summary>
+Friend Class TestRule
+    Inherits ASRuleBase
+
+    Public Sub New(ByVal RuleVersion As Integer)
+        MyBase.New()
+        Version = RuleVersion
+        DefaultsTableName = "UK2_DFT_MezzanineFloor"
+        TemplateTableName = "UK2_TPT_TrimmerConnection_Single"
+        JointProperties.Add("StartGap", 50.0, ePersistency.Persistent, 1, New NonNegativeValidation)
+        JointProperties.Add("VerticalOffset", 0.0, ePersistency.Persistent, 1, New NumericValidation)
+        JointProperties.Add("BeamMaterial", "-", ePersistency.Dynamic, 1, Nothing, True, False)
+        JointProperties.Add("TieCoating", "-", ePersistency.Persistent, 1, Nothing, True, False)
+        JointProperties.Add("AddedInVersion2", 7, ePersistency.Persistent, 2)
+        JointProperties.Add("MainMember", "", ePersistency.Local, 1, Nothing, False, True, eTemplateMatching.AsTemplateTable)
+        JointProperties.Add("SecondaryMember", "", ePersistency.Local, 1, Nothing, False, True, eTemplateMatching.AsTemplateTable)
+        JointProperties.Add("Clearance", 0, ePersistency.Local, 1, Nothing, True, True)
+        JointProperties.Add("StandardCleat", False, ePersistency.Local, 2, Nothing, True, True)
+        JointProperties.Add("TrimmerCleatSize", "", ePersistency.Local, 4, Nothing, True, True)
+        JointProperties.Add("OffsetCleat", 5.0, ePersistency.Local, 3, Nothing, True, False)
+    End Sub
+End Class
+
+''' <summary>
+''' A page that counts how often the rule asks it to show its values.
+''' </summary>
+Friend Class CountingPage
+    Inherits ASPropertyPageBase
+
+    Public Updates As Integer
+
+    Public Overrides Sub UpdateDisplay()
+        Updates += 1
+    End Sub
+End Class

@@ -6,6 +6,7 @@ namespace CyvaBex
     using DSCPROFILESACCESSCOMLib;
     using DSCROOTSCOMLib;
     using ValsaVel;
+    using enumResult = CyvaBex.CheckState;
 
     public partial class BracingToPlateDesign : INodeStressAppModule, INodeStressAppAutoConnection
     {

@@ -304,7 +304,7 @@ namespace CyvaBex
             //rotation of 90ｰ type: HEA,HEB,HEM with column rotation 0 and 180 ｰ!
 
             bool bRotated;  //is column or base plate rotated? Only base plate could be rotated
-            bool bJointRotated = Utils.isMainBeamRotated(((IBeam)m_joint.InputObjects[0]), ((IBeam)m_joint.InputObjects[2]), out bRotated, true);
+            Utils.isMainBeamRotated(((IBeam)m_joint.InputObjects[0]), ((IBeam)m_joint.InputObjects[2]), out bRotated, true);
             // *new state: if column is a profile, original flange width is th ebase plate thickness regardless of orientation! 
 
             bool bPlateRotated;
@@ -314,7 +314,7 @@ namespace CyvaBex
                 dPlateThickness[1] = ((IPlate)m_joint.InputObjects[1]).Thickness;
             else
             {
-                bool bBasePlateRotated = Utils.isMainBeamRotated(((IBeam)m_joint.InputObjects[1]), ((IBeam)m_joint.InputObjects[2]), out bPlateRotated, true);//over the web or over the flange
+                Utils.isMainBeamRotated(((IBeam)m_joint.InputObjects[1]), ((IBeam)m_joint.InputObjects[2]), out bPlateRotated, true);//over the web or over the flange
                 if (!bPlateRotated)
                     dPlateThickness[1] = ((IBeam)m_joint.InputObjects[1]).getProfType().getGeometricalData(eProfCommonData.know_t2);
                 else
@@ -392,10 +392,10 @@ namespace CyvaBex
             //rotation of 90ｰ type: HEA,HEB,HEM with column rotation 0 and 180 ｰ!
 
             bool bRotatedColumn;  //is column or base plate rotated? Only base plate could be rotated
-            bool bBeamRotated = Utils.isMainBeamRotated(((IBeam)m_joint.InputObjects[0]), ((IBeam)m_joint.InputObjects[2]), out bRotatedColumn, true);
+            Utils.isMainBeamRotated(((IBeam)m_joint.InputObjects[0]), ((IBeam)m_joint.InputObjects[2]), out bRotatedColumn, true);
 
             bool bRotatedPlate;
-            bool bBeamRotated2 = Utils.isMainBeamRotated(((IBeam)m_joint.InputObjects[0]), ((IBeam)m_joint.InputObjects[2]), out bRotatedPlate, true);
+            Utils.isMainBeamRotated(((IBeam)m_joint.InputObjects[0]), ((IBeam)m_joint.InputObjects[2]), out bRotatedPlate, true);
 
             // The column flange thickness t2 is used unless the column is rotated, in which case
             // the web thickness t1 is used.

@@ -1221,7 +1221,7 @@ namespace CyvaBex
             // beam meets the main beam.
             for (int i = 0; i < (int)pSecBeam.getFeatures().Count; i++)
             {
-                if (pSecBeam.getFeatures()[i].Type == eAstFeaturType.eAstBeamShorteningFeat)
+                if (pSecBeam.getFeatures()[i].Type == eFeatureType.FeatureType_BeamShortening)
                 {
                     eBeamEnd eEnd = ((IBeamShortening)pSecBeam.getFeatures()[i]).BeamEnd;
                     if (eEnd == eBeamCapCSEnd)
@@ -1749,7 +1749,7 @@ namespace CyvaBex
                 double df = 0.75;
                 // LRFD: size = R / (0.75 × 0.6 × FEXX × cos45° × L). For example, R = 100000, FEXX
                 // = 413.685 and L = 360 give about 100000 / 47390 ≈ 2.1.
-                dfppW = Math.Sqrt(m_dfV[nTorsorsIndex]*m_dfV[nTorsorsIndex] + m_dfP[nTorsorsIndex]*m_dfP[nTorsorsIndex]) / (df * nWeldsCount * 0.60 * m_dfFEXX * Math.Cos(Utils.MAST_PI/4) * dfWeldLength);
+                dfppW = Math.Sqrt(m_dfV[nTorsorsIndex]*m_dfV[nTorsorsIndex] + m_dfP[nTorsorsIndex]*m_dfP[nTorsorsIndex]) / (df * nWeldsCount * 0.60 * m_dfFEXX * Math.Cos(Utils.PI/4) * dfWeldLength);
             }
             else
             {
@@ -1757,7 +1757,7 @@ namespace CyvaBex
                 //       From Specification terminology this coefficient is exx * 0.707 * Fw/thet/Omega
                 double dfOm = 2.0;
                 // ASD uses the same formula with 1/Ω = 1/2 in place of φ = 0.75.
-                dfppW = Math.Sqrt(m_dfV[nTorsorsIndex]*m_dfV[nTorsorsIndex] + m_dfP[nTorsorsIndex]*m_dfP[nTorsorsIndex]) / (nWeldsCount*0.60*m_dfFEXX*Math.Cos(Utils.MAST_PI/4)*dfWeldLength/dfOm);
+                dfppW = Math.Sqrt(m_dfV[nTorsorsIndex]*m_dfV[nTorsorsIndex] + m_dfP[nTorsorsIndex]*m_dfP[nTorsorsIndex]) / (nWeldsCount*0.60*m_dfFEXX*Math.Cos(Utils.PI/4)*dfWeldLength/dfOm);
             }
 
             // The size never drops below the stored or default size. It only grows to the computed
@@ -2079,7 +2079,7 @@ namespace CyvaBex
             Utils.isMainBeamRotated(secBeam, mainBeam, out bMainBeamRotated, true);
             if (bMainBeamRotated)
             {
-                pAngleCS.RotateCSAroundZ(-Utils.MAST_PI/2.0);
+                pAngleCS.RotateCSAroundZ(-Utils.PI/2.0);
             }
             
             vAngleTopDir.setFrom(pAngleCS.XAxis);

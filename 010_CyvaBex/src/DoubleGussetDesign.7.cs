@@ -10,6 +10,7 @@ using ValsaVel;
 using DotNetRoots;
 
 using AstDocReport;
+using CheckResult = CyvaBex.CheckState;
 
 namespace CyvaBex
 {

@@ -729,7 +729,7 @@ namespace CyvaBex
                 ThicknessArray[1] = ((AstSTEELAUTOMATIONLib.IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(AstSTEELAUTOMATIONLib.eProfCommonData.ProfCommonData_Tf);
             }
             BoltStrengthCheck BoltCheckOnMain = new BoltStrengthCheck(NAJoints.DoubleSideClipAngle, new UnitsManager(m_joint.Units), Report, m_NAStandard, m_DesignSystem,
-                BoltPattern, FuArray, ThicknessArray, true);
+                BoltPattern, FuArray, ThicknessArray, true, 0.0);
             // Four connected objects share the bolts through the main beam: two angles on each
             // side, fed from the four angle cleats.
             BoltCheckOnMain.NumberOfIdenticalConnObjs = 4;
@@ -768,7 +768,7 @@ namespace CyvaBex
                 BoltCheckOnMain.OnlyShearForceExists = true; // no axial capacity
             }
             BoltCheckOnMain.VerfiyConditions = false;
-            if (BoltCheckOnMain.VerifyConditions() == AstSTEELAUTOMATIONLib.eJointStatus.JOINT_STATUS_OK)
+            if (BoltCheckOnMain.VerifyConditions() == CheckState.kOK)
             {
                 retVal = AstSTEELAUTOMATIONLib.eJointStatus.JOINT_STATUS_OK;
             }
@@ -1541,7 +1541,7 @@ namespace CyvaBex
                         BoltStrengthCheck.OnlyShearForceExists = true; // no axial capacity
                     }
                     BoltStrengthCheck.VerfiyConditions = false;
-                    if (BoltStrengthCheck.VerifyConditions() == AstSTEELAUTOMATIONLib.eJointStatus.JOINT_STATUS_OK)
+                    if (BoltStrengthCheck.VerifyConditions() == CheckState.kOK)
                     {
                         retVal = AstSTEELAUTOMATIONLib.eJointStatus.JOINT_STATUS_OK;
                     }
@@ -1684,7 +1684,7 @@ namespace CyvaBex
                         BoltStrengthCheck.OnlyShearForceExists = true; // no axial capacity
                     }
                     BoltStrengthCheck.VerfiyConditions = false;
-                    if (BoltStrengthCheck.VerifyConditions() == AstSTEELAUTOMATIONLib.eJointStatus.JOINT_STATUS_OK)
+                    if (BoltStrengthCheck.VerifyConditions() == CheckState.kOK)
                     {
                         retVal = AstSTEELAUTOMATIONLib.eJointStatus.JOINT_STATUS_OK;
                     }

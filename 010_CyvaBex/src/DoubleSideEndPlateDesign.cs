@@ -1488,7 +1488,7 @@ namespace CyvaBex
             Beam.getCutOuterCS(true, StrBeam, ref CS4Beam1, ref CS4Beam2, ref be1, ref be2, true);
             //      get norm 4 Cope Cs
             for (int i = 0; i < (int)Beam.getFeatures().Count; i++) {
-                if (Beam.getFeatures()[i].Type == eAstFeatureTypes.eAstBeamShorteningFtr) {
+                if (Beam.getFeatures()[i].Type == eFeatureType.FeatureType_BeamShortening) {
                     if (((IBeamShortening)Beam.getFeatures()[i]).BeamEnd == be1) {
                         //Find CS to get the proper point of origin of the Plane2
                         Norm = ((IBeamShortening)Beam.getFeatures()[i]).Normal;

@@ -184,7 +184,7 @@ namespace CyvaBex
             RulePage page = m_joint.CreateRulePage();
 
             page.title = 88136;
-            page.hWnd = (long)(m_pTorsorsPage.Handle);		// our dialog's handle
+            page.hWnd = (int)(m_pTorsorsPage.Handle);		// our dialog's handle
 
             pagesRet.Add(page);
         }
@@ -198,7 +198,7 @@ namespace CyvaBex
             RulePage page = m_joint.CreateRulePage();
 
             page.title = 88140;
-            page.hWnd = (long)(m_pSettingsPage.Handle);		// our dialog's handle
+            page.hWnd = (int)(m_pSettingsPage.Handle);		// our dialog's handle
 
             pagesSettingsRet.Add(page);
         }
@@ -207,7 +207,7 @@ namespace CyvaBex
             m_SimpleTorsorsPage = new SimpleTorsorsDlg(false);
             m_SimpleTorsorsPage.setJoint(this);
 
-            pageRet.hWnd = (long)(m_SimpleTorsorsPage.Handle);		// our dialog's handle
+            pageRet.hWnd = (int)(m_SimpleTorsorsPage.Handle);		// our dialog's handle
         }
 
         public void FreeUserPages()

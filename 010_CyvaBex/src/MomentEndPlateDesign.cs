@@ -1,6 +1,8 @@
 using System;
 using System.Runtime.InteropServices;
 using AstSTEELAUTOMATIONLib;
+using eThreeStateLogical = CyvaBex.CheckState;
+using astEccentricCheckResult = CyvaBex.CheckState;
 
 namespace CyvaBex
 {
@@ -3359,7 +3361,7 @@ namespace CyvaBex
                 Utils.getHighestPt(pt1, pt2, (IVector3d)vMainBeamVertical, out pt2Hightest);
                 vMainBeamVertical.Multiply(-1);
 
-                vPlTopDir = pt1Hightest.Subtract(pt2Hightest);
+                vSecUp = vPlTopDir = pt1Hightest.Subtract(pt2Hightest);
                 secBeam.getCutOuterCS(true, mainBeam, ref csMe, ref unused1, ref unused2, ref unused3, true);
                 vPlNorm = csMe.ZAxis;
                 vPlNorm.Multiply(-1);

@@ -82,8 +82,8 @@ namespace CyvaBex {
 				c.Enabled = !bReadOnly;
 			}
 
-			((AxHost)axBolts).Enabled = !bReadOnly;
-			((AxHost)axClearance).Enabled = !bReadOnly;
+			axBolts.Enabled = !bReadOnly;
+			axClearance.Enabled = !bReadOnly;
 		}
 		
 		/// <summary>

@@ -89,7 +89,7 @@ namespace CyvaBex
             // The positive test and the tolerance test together keep tiny rounding values from
             // switching the report to the extended area formula.
             if (m_dfAddPlateHeight*m_dfAddPlateThickness > 0 &&
-                !Double_Comparer.Utils.Equals(m_dfAddPlateHeight * m_dfAddPlateThickness, 0))
+                !Utils.Equals(m_dfAddPlateHeight * m_dfAddPlateThickness, 0))
             {
                 AddReportLine(Prompts.Instance["JCheck_GrossAreaExFormula"]);
                 AddReportLine(GenericString.Format(Prompts.Instance["JCheck_GrossAreaExFormulaVals"],
@@ -154,9 +154,9 @@ namespace CyvaBex
                 Anv = Math.Max(0.85 * m_dfThickness * m_dfHeight, m_dfHeight - (m_BoltPattern.nv) * (m_BoltPattern.Hole.VertLength[0] + 1.5875));
             }
             if (m_dfAddPlateThickness > 0 &&
-                !Double_Comparer.Utils.Equals(m_dfAddPlateThickness, 0) &&
+                !Utils.Equals(m_dfAddPlateThickness, 0) &&
                 m_dfAddPlateHeight > 0 &&
-                !Double_Comparer.Utils.Equals(m_dfAddPlateHeight, 0))
+                !Utils.Equals(m_dfAddPlateHeight, 0))
             {
                 if (m_DesignSystem == DesignSystem.ISO)
                 {
@@ -303,11 +303,11 @@ namespace CyvaBex
             // For KL/r ≤ 25 the full yield stress is used. Up to 4.71·√(E/Fy) the inelastic curve
             // 0.658^(Fy/Fe)·Fy applies, and beyond that the elastic 0.877·Fe. For example, E =
             // 200000 and Fy = 250 give a limit of about 133.
-            if (KFactor * L / r < 25 || Double_Comparer.Utils.Equals(KFactor * L / r, 25))
+            if (KFactor * L / r < 25 || Utils.Equals(KFactor * L / r, 25))
             {
                 Fcr = m_PlateMaterial.Fy;
             }
-            else if (KFactor * L / r < 4.71 * Math.Pow(m_PlateMaterial.E / m_PlateMaterial.Fy, 0.5) || Double_Comparer.Utils.Equals(KFactor * L / r, 4.71 * Math.Pow(m_PlateMaterial.E / m_PlateMaterial.Fy, 0.5)))
+            else if (KFactor * L / r < 4.71 * Math.Pow(m_PlateMaterial.E / m_PlateMaterial.Fy, 0.5) || Utils.Equals(KFactor * L / r, 4.71 * Math.Pow(m_PlateMaterial.E / m_PlateMaterial.Fy, 0.5)))
             {
                 Fcr = Math.Pow(0.658, m_PlateMaterial.Fy / Fe) * m_PlateMaterial.Fy;
             }

@@ -28,5 +28,13 @@ namespace CyvaBex
 		{
 			get {return LoadString(index);}
 		}
+		/// <summary>
+		/// Host prompt numbers of the property page titles (loads page, settings page).
+		/// </summary>
+		public enum PromptIndices
+		{
+			Torsors = 88136,
+			Standard = 88140
+		}
 	}
 }

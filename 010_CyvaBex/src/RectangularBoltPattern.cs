@@ -42,6 +42,13 @@ namespace CyvaBex
 			m_dfMaxSpacing = -1.0;
 		}
 		
+		/// <summary>
+		/// An empty pattern (no rows, no columns), for connections that have no bolts.
+		/// </summary>
+		public RectangularBoltPattern(DesignSystem _DesignSystem) : this(_DesignSystem, 0, 0, 0.0, 1)
+		{
+		}
+
 		public RectangularBoltPattern(DesignSystem _DesignSystem, int Rows, int Columns, double dDiameter, int nNoConnObjs,bool bIgnoreColsMiddleSpacing,bool bIgnoreRowsMiddleSpacing)
 		{
 			m_bIgnoreRowsMiddleSpacing = bIgnoreRowsMiddleSpacing;

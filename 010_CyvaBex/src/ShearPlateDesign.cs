@@ -231,7 +231,7 @@ namespace CyvaBex
             RulePage page = m_joint.CreateRulePage();
 
             page.title = 88136;
-            page.hWnd = (long)m_pTorsorsPage.Handle;
+            page.hWnd = (int)m_pTorsorsPage.Handle;
             pagesRet.Add(page);
         }
 
@@ -250,7 +250,7 @@ namespace CyvaBex
             RulePage page = m_joint.CreateRulePage();
 
             page.title = 88140;
-            page.hWnd = (long)m_pSettingsPage.Handle;
+            page.hWnd = (int)m_pSettingsPage.Handle;
             pagesSettingsRet.Add(page);
         }
 
@@ -259,7 +259,7 @@ namespace CyvaBex
             // Create one page: the dialog box
             m_SimpleTorsorsPage = new SimpleTorsorsDlg(false);
             m_SimpleTorsorsPage.setJoint(this);
-            pageRet.hWnd = (long)m_SimpleTorsorsPage.Handle;
+            pageRet.hWnd = (int)m_SimpleTorsorsPage.Handle;
         }
 
         /// <summary>
@@ -1048,7 +1048,7 @@ namespace CyvaBex
             //New section to try finding the correct normal of a shorten function
             for (int xx = 0; xx < ((IAstFeaturesArray)secBeam.getFeatures()).Count; xx++)
             {
-                if (((IAstFeaturesArray)secBeam.getFeatures())[(object)(int)xx].Type == eAstFeatures.eAstFeatureBeamShortening)
+                if (((IAstFeaturesArray)secBeam.getFeatures())[(object)(int)xx].Type == eFeatureType.FeatureType_BeamShortening)
                 {
                     eBeamEnd xEnd;
                     xEnd = ((IBeamShortening)((IAstFeaturesArray)secBeam.getFeatures())[(object)(int)xx]).BeamEnd;

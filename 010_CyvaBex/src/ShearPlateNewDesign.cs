@@ -515,7 +515,7 @@ namespace CyvaBex
 
 			// The connection is disposed in finally. Any ODBC failure is swallowed, so the method
 			// returns false and the caller keeps its current values.
-			OdbcConnection m_cn = new OdbcConnection(DataSources.getDBConnectionString( DSN.AISC_SETTINGS_FOR_ASTUTIL ));
+			OdbcConnection m_cn = new OdbcConnection(DataSources.getDBConnectionString( DSCROOTSCOMLib.eDSN.eConnectionDesignDSN ));
 
 			try	
 			{

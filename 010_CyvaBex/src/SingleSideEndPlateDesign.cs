@@ -13,6 +13,7 @@ using Line3dClass = DSCGEOMCOMLib.Line3dClass;
 using plane = DSCGEOMCOMLib.plane;
 using planeClass = DSCGEOMCOMLib.planeClass;
 using CS3dClass = DSCGEOMCOMLib.CS3dClass;
+using Constants = CyvaBex.CheckState;
 
 namespace CyvaBex
 {
@@ -951,7 +952,7 @@ public SingleSideEndPlateDesign()
             else //special profile
             {
                 IProfType pProfile = secBeam.getProfType();
-                IAugPolygon3d pPolygon = pProfile.getOuterAugPolygon(false, Utils.EPSILON, false, false);
+                IAugPolygon3d pPolygon = pProfile.getOuterAugPolygon(false, Utils.Epsilon, false, false);
                 IMatrix3d pMaterial2TipCS = secBeam.getMatSysAsXY2Sys();
                 ICS3d StartPhysicalCS = secBeam.get_PhysicalCSAt(eBeamEnd.AST_STRAIGHT_BEAM_POINT_END);
                 
@@ -1002,7 +1003,7 @@ public SingleSideEndPlateDesign()
             // one, the start frame and X axis are kept.
             for (i = 0; i < secBeam.getFeatures().Count; i++)
             {
-                if (secBeam.getFeatures()[i].Type == eAstObjectType.AST_FEA_BEAM_SHORTENING)
+                if (secBeam.getFeatures()[i].Type == eFeatureType.FeatureType_BeamShortening)
                 {
                     eBeamEnd eEndB = ((IBeamShortening)secBeam.getFeatures()[i]).BeamEnd;
                     if (eEndB == eEnd)

@@ -5,6 +5,7 @@ namespace CyvaBex
     using System.Windows.Forms;
     using AstSTEELAUTOMATIONLib;
     using DSCGEOMCOMLib;
+    using eConstraintType = CyvaBex.CheckState;
 
     /// <summary>
     /// COM-visible splice-joint design module for the host. It reads the joint parameters, runs the
@@ -1262,7 +1263,7 @@ namespace CyvaBex
             // The inner plate runs past the main plate by its edge distance, so its length is the
             // main length plus that distance.
             double dfAddPlateHight1stBeam = dfMainPlateHight1stBeam + (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge1stBeamTop", 0.0);
-            double dfGapTo1stBeam = (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", new Double(5));
+            double dfGapTo1stBeam = (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", (Double)5);
 
             // Weld related data
             double dfMainPlateThickToCheck, dfPlateHeigh2Check, dfAddWeldLength;
@@ -1455,7 +1456,7 @@ namespace CyvaBex
 				dfAddPlateHight1stBeam = dfMainPlateHight1stBeam + (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge1stBeamBottom", 0.0);
 			}
 
-            double dfGapTo1stBeam = (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", new Double(5));
+            double dfGapTo1stBeam = (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", (Double)5);
 
             dfMainPlateThickToCheck = dfMainPlateThick;
             dfPlateHeigh2Check = 2 * (dfMainPlateHight1stBeam - dfGapTo1stBeam) + dfMainPlateWidth;
@@ -1573,7 +1574,7 @@ namespace CyvaBex
             double dfMainPlateWidth = (Double)Utils.getJointParameter(m_joint, "FlangePlateWidthTop", Utils.roundValueUp(m_joint, 0.7 * m_MainBeamProfileData.W, 5, 0));
             double dfMainPlateHight2ndBeam = (Double)Utils.getJointParameter(m_joint, "FlangePlateLength2ndBeamTop", Utils.roundValueUp(m_joint, 1.5 * m_MainBeamProfileData.W, 5, 0));
             double dfAddPlateHight2ndBeam = dfMainPlateHight2ndBeam + (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge2ndBeamTop", 0.0);
-            double dfGapTo2ndBeam = (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", new Double(5));
+            double dfGapTo2ndBeam = (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", (Double)5);
 
             // Weld related data
             double dfMainPlateThickToCheck, dfPlateHeigh2Check, dfAddWeldLength;
@@ -1754,7 +1755,7 @@ namespace CyvaBex
                 dfAddPlateHight2ndBeam = dfMainPlateHight2ndBeam + (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge2ndBeamBottom", 0.0);
 			}
 
-            double dfGapTo2ndBeam = (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", new Double(5));
+            double dfGapTo2ndBeam = (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", (Double)5);
 
             dfMainPlateThickToCheck = dfMainPlateThick;
             dfPlateHeigh2Check = 2 * (dfMainPlateHight2ndBeam - dfGapTo2ndBeam) + dfMainPlateWidth;
@@ -1862,7 +1863,7 @@ namespace CyvaBex
             double dfMainPlateHight1stBeam = (Double)Utils.getJointParameter(m_joint, "LengthWebPlate1stBeam", Utils.roundValueUp(m_joint, 1.5 * (m_MainBeamProfileData.H - 2 * m_MainBeamProfileData.tf), 5, 0));
             // The length is reduced by the gap, so weld geometry uses only the plate length on
             // this beam.
-            dfMainPlateHight1stBeam -= (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", new Double(5));
+            dfMainPlateHight1stBeam -= (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", (Double)5);
 
             bool bApply2Beam = true;
             if (nConnectionType == 0 || nConnectionType == 1)
@@ -1929,7 +1930,7 @@ namespace CyvaBex
             double dfMainWeldThick = (Double)Utils.getJointParameter(m_joint, "WeldsWebPlate2ndBeam", m_dfDefaultWeldThickness);
             double dfMainPlateWidth = (Double)Utils.getJointParameter(m_joint, "WidthWebPlate", Utils.roundValueUp(m_joint,0.7 * (m_MainBeamProfileData.H - 2 * m_MainBeamProfileData.tf), 5, 0));
             double dfMainPlateHight2ndBeam = (Double)Utils.getJointParameter(m_joint, "LengthWebPlate2ndBeam", Utils.roundValueUp(m_joint, 1.5 * (m_MainBeamProfileData.H - 2 * m_MainBeamProfileData.tf), 5, 0));
-            dfMainPlateHight2ndBeam -= (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", new Double(5));
+            dfMainPlateHight2ndBeam -= (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", (Double)5);
 
             bool bApply2Beam = true;
             if (nConnectionType == 0 || nConnectionType == 2)
@@ -1997,7 +1998,7 @@ namespace CyvaBex
             int nNoOfColumns = (int)Utils.getJointParameter(m_joint, "WebBoltsNoCols1stBeam", (int)2);
             // The transverse edge distance is measured past the gap, so the gap is subtracted. For
             // example, 40 − 5 gives 35.
-            dfTransversalDist -= (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", new Double(5));
+            dfTransversalDist -= (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", (Double)5);
 
             double dfLongitudinalEdgeDist = (Double)Utils.getJointParameter(m_joint, "WebBoltsEdgeDistFromEdges", Utils.roundValueUp(m_joint, 2 * dfAllBoltsParam, 5, 0));
             double dfVerticalDistInt = (Double)Utils.getJointParameter(m_joint, "WebBoltsIntermDist", Utils.roundValueUp(m_joint, 3 * dfAllBoltsParam, 5, 0));
@@ -2041,7 +2042,7 @@ namespace CyvaBex
             double dfLongitudinalDistInt = (Double)Utils.getJointParameter(m_joint, "WebBoltsIntermDist2ndBeam", Utils.roundValueUp(m_joint, 3 * dfAllBoltsParam, 5, 0));
             double dfLongitudinalDistExt = (Double)Utils.getJointParameter(m_joint, "WebBoltsEdgeDist2ndBeam", Utils.roundValueUp(m_joint, 2 * dfAllBoltsParam, 5, 0));
             int nNoOfColumns = (int)Utils.getJointParameter(m_joint, "WebBoltsNoCols2ndBeam", (int)2);
-            dfTransversalDist -= (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", new Double(5));
+            dfTransversalDist -= (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", (Double)5);
 
             double dfLongitudinalEdgeDist = (Double)Utils.getJointParameter(m_joint, "WebBoltsEdgeDistFromEdges", Utils.roundValueUp(m_joint, 2 * dfAllBoltsParam, 5, 0));
             double dfVerticalDistInt = (Double)Utils.getJointParameter(m_joint, "WebBoltsIntermDist", Utils.roundValueUp(m_joint, 3 * dfAllBoltsParam, 5, 0));
@@ -2090,7 +2091,7 @@ namespace CyvaBex
             double dfVerticalDistExt = (Double)Utils.getJointParameter(m_joint, "FlangeBoltsEndgeDistFromEdgesTop", Utils.roundValueUp(m_joint, 2 * dfAllBoltsDiameter, 5, 0));
             // For example, 1 row per side gives 2 rows, separated only by the gauge.
             int nNoOfRows = 2 * (int)Utils.getJointParameter(m_joint, "FlangeBoltsNoRowsTop", (int)1);
-            dfTransversalDist -= (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", new Double(5));
+            dfTransversalDist -= (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", (Double)5);
 
             bool bCreateInnerPlates = ((int)Utils.getJointParameter(m_joint, "CreateInnerPlates", 0) == 0) ? false : true;
             // Hole sets are plate, flange and, with inner plates, a third for the inner plate. The
@@ -2135,8 +2136,8 @@ namespace CyvaBex
             if (bCreateInnerPlates)
             {
                 // Only the inner-plate set is shifted by its edge distances.
-                HorizOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge1stBeamTop", new Double(0));
-                VertOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdgeTop", new Double(0));
+                HorizOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge1stBeamTop", (Double)0);
+                VertOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdgeTop", (Double)0);
             }
             // Centres the bolt group on the flange. For example, W 300 and recDim 240 give
             // (300−240)/2 = 30 from the flange edge.
@@ -2158,7 +2159,7 @@ namespace CyvaBex
             double dfVerticalDistExt = (Double)Utils.getJointParameter(m_joint, "FlangeBoltsEndgeDistFromEdgesTop", Utils.roundValueUp(m_joint, 2 * dfAllBoltsDiameter, 5, 0));
             int nNoOfRows = 2 * (int)Utils.getJointParameter(m_joint, "FlangeBoltsNoRowsTop", (int)1);
 
-            dfTransversalDist -= (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", new Double(5));
+            dfTransversalDist -= (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", (Double)5);
 
             bool bCreateInnerPlates = ((int)Utils.getJointParameter(m_joint, "CreateInnerPlates", 0) == 0) ? false : true;
             int nNoOfCheckings = bCreateInnerPlates ? 3 : 2;
@@ -2197,8 +2198,8 @@ namespace CyvaBex
             }
             if (bCreateInnerPlates)
             {
-                HorizOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge2ndBeamTop", new Double(0));
-                VertOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdgeTop", new Double(0));
+                HorizOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge2ndBeamTop", (Double)0);
+                VertOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdgeTop", (Double)0);
             }
             VertOffset[1] = (m_SecBeamProfileData.W - recDim) / 2;
         }
@@ -2253,7 +2254,7 @@ namespace CyvaBex
                 dfVerticalDistInt = (Double)Utils.getJointParameter(m_joint, "FlangeBoltsIntermDistBottom", Utils.roundValueUp(m_joint, 3 * dfAllBoltsDiameterTop, 5, 0));
                 dfVerticalDistExt = (Double)Utils.getJointParameter(m_joint, "FlangeBoltsEndgeDistFromEdgesBottom", Utils.roundValueUp(m_joint, 2 * dfAllBoltsDiameterTop, 5, 0));
             }
-			dfTransversalDist -= (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", new Double(5));
+			dfTransversalDist -= (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", (Double)5);
 
             bool bCreateInnerPlates = ((int)Utils.getJointParameter(m_joint, "CreateInnerPlates", 0) == 0) ? false : true;
             int nNoOfCheckings = bCreateInnerPlates ? 3 : 2;
@@ -2294,13 +2295,13 @@ namespace CyvaBex
             {
                 if (nFlangeSetting4InnerPlates == 1)
                 {
-                    HorizOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge1stBeamTop", new Double(0));
-                    VertOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdgeTop", new Double(0));
+                    HorizOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge1stBeamTop", (Double)0);
+                    VertOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdgeTop", (Double)0);
                 }
                 else
                 {
-                    HorizOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge1stBeamBottom", new Double(0));
-                    VertOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdgeBottom", new Double(0));
+                    HorizOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge1stBeamBottom", (Double)0);
+                    VertOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdgeBottom", (Double)0);
                 }
             }
             VertOffset[1] = (m_MainBeamProfileData.W - recDim) / 2;
@@ -2352,7 +2353,7 @@ namespace CyvaBex
                 dfVerticalDistInt = (Double)Utils.getJointParameter(m_joint, "FlangeBoltsIntermDistBottom", Utils.roundValueUp(m_joint, 3 * dfAllBoltsDiameterTop, 5, 0));
                 dfVerticalDistExt = (Double)Utils.getJointParameter(m_joint, "FlangeBoltsEndgeDistFromEdgesBottom", Utils.roundValueUp(m_joint, 2 * dfAllBoltsDiameterTop, 5, 0));
             }
-            dfTransversalDist -= (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", new Double(5));
+            dfTransversalDist -= (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", (Double)5);
 
             bool bCreateInnerPlates = ((int)Utils.getJointParameter(m_joint, "CreateInnerPlates", 0) == 0) ? false : true;
             int nNoOfCheckings = bCreateInnerPlates ? 3 : 2;
@@ -2393,13 +2394,13 @@ namespace CyvaBex
             {
                 if (nFlangeSetting4InnerPlates == 1)
                 {
-                    HorizOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge2ndBeamTop", new Double(0));
-                    VertOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdgeTop", new Double(0));
+                    HorizOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge2ndBeamTop", (Double)0);
+                    VertOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdgeTop", (Double)0);
                 }
                 else
                 {
-                    HorizOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge2ndBeamBottom", new Double(0));
-                    VertOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdgeBottom", new Double(0));
+                    HorizOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge2ndBeamBottom", (Double)0);
+                    VertOffset[2] = (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdgeBottom", (Double)0);
                 }
             }
             VertOffset[1] = (m_SecBeamProfileData.W - recDim) / 2;
@@ -2784,7 +2785,7 @@ namespace CyvaBex
             double dfMainPlateWidth = (Double)Utils.getJointParameter(m_joint, "FlangePlateWidthTop", Utils.roundValueUp(m_joint, 0.7 * m_MainBeamProfileData.W, 5, 0));
             double dfMainPlateHight1stBeam = (Double)Utils.getJointParameter(m_joint, "FlangePlateLength1stBeamTop", Utils.roundValueUp(m_joint, 1.5 * m_MainBeamProfileData.W, 5, 0));
             double dfAddPlateHight1stBeam = dfMainPlateHight1stBeam + (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge1stBeamTop", 0.0);
-            double dfGapTo1stBeam = (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", new Double(5));
+            double dfGapTo1stBeam = (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", (Double)5);
 
             // Weld related data
             double dfMainPlateThickToCheck, dfPlateHeigh2Check, dfAddWeldLength;
@@ -3140,7 +3141,7 @@ namespace CyvaBex
 				dfAddPlateHight1stBeam = dfMainPlateHight1stBeam + (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge1stBeamBottom", 0.0);
 			}
 
-            double dfGapTo1stBeam = (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", new Double(5));
+            double dfGapTo1stBeam = (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", (Double)5);
 
             dfMainPlateThickToCheck = dfMainPlateThick;
             dfPlateHeigh2Check = 2 * (dfMainPlateHight1stBeam - dfGapTo1stBeam) + dfMainPlateWidth;
@@ -3422,7 +3423,7 @@ namespace CyvaBex
             double dfMainPlateWidth = (Double)Utils.getJointParameter(m_joint, "FlangePlateWidthTop", Utils.roundValueUp(m_joint, 0.7 * m_MainBeamProfileData.W, 5, 0));
             double dfMainPlateHight2ndBeam = (Double)Utils.getJointParameter(m_joint, "FlangePlateLength2ndBeamTop", Utils.roundValueUp(m_joint, 1.5 * m_MainBeamProfileData.W, 5, 0));
             double dfAddPlateHight2ndBeam = dfMainPlateHight2ndBeam + (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge2ndBeamTop", 0.0);
-            double dfGapTo2ndBeam = (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", new Double(5));
+            double dfGapTo2ndBeam = (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", (Double)5);
 
             // Weld related data
             double dfMainPlateThickToCheck, dfPlateHeigh2Check, dfAddWeldLength;
@@ -3753,7 +3754,7 @@ namespace CyvaBex
                 dfAddPlateHight2ndBeam = dfMainPlateHight2ndBeam + (Double)Utils.getJointParameter(m_joint, "InnerPlatesDistFromEdge2ndBeamBottom", 0.0);
 			}
 
-            double dfGapTo2ndBeam = (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", new Double(5));
+            double dfGapTo2ndBeam = (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", (Double)5);
 
             dfMainPlateThickToCheck = dfMainPlateThick;
             dfPlateHeigh2Check = 2 * (dfMainPlateHight2ndBeam - dfGapTo2ndBeam) + dfMainPlateWidth;
@@ -4026,7 +4027,7 @@ namespace CyvaBex
             double dfMainWeldThick = (Double)Utils.getJointParameter(m_joint, "WeldsWebPlate1stBeam", m_dfDefaultWeldThickness);
             double dfMainPlateWidth = (Double)Utils.getJointParameter(m_joint, "WidthWebPlate", Utils.roundValueUp(m_joint,0.7 * (m_MainBeamProfileData.H - 2 * m_MainBeamProfileData.tf) , 5, 0));
             double dfMainPlateHight1stBeam = (Double)Utils.getJointParameter(m_joint, "LengthWebPlate1stBeam", Utils.roundValueUp(m_joint,1.5 * (m_MainBeamProfileData.H - 2 * m_MainBeamProfileData.tf) , 5, 0));
-            dfMainPlateHight1stBeam -= (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", new Double(5));
+            dfMainPlateHight1stBeam -= (Double)Utils.getJointParameter(m_joint, "GapTo1stBeam", (Double)5);
 
             bool bApplyToBeam = true;
             bool bApplyPresize;
@@ -4226,7 +4227,7 @@ namespace CyvaBex
             double dfMainWeldThick = (Double)Utils.getJointParameter(m_joint, "WeldsWebPlate2ndBeam", m_dfDefaultWeldThickness);
             double dfMainPlateWidth = (Double)Utils.getJointParameter(m_joint, "WidthWebPlate", Utils.roundValueUp(m_joint,0.7 * (m_MainBeamProfileData.H - 2 * m_MainBeamProfileData.tf) , 5, 0));
             double dfMainPlateHight2ndBeam = (Double)Utils.getJointParameter(m_joint, "LengthWebPlate2ndBeam", Utils.roundValueUp(m_joint,1.5 * (m_MainBeamProfileData.H - 2 * m_MainBeamProfileData.tf) , 5, 0));
-            dfMainPlateHight2ndBeam -= (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", new Double(5));
+            dfMainPlateHight2ndBeam -= (Double)Utils.getJointParameter(m_joint, "GapTo2ndBeam", (Double)5);
 
             bool bApplyToBeam = true;
             bool bApplyPresize;

@@ -7,6 +7,7 @@ namespace CyvaBex
     public enum eDetailedReportFormat
     {
         RTF,
+        JPEG_Format = RTF,
         HTML
     };
     

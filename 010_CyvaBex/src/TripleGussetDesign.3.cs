@@ -5,6 +5,7 @@ using Point3dClass = DSCGEOMCOMLib.Point3dClass;
 using Line3dClass = DSCGEOMCOMLib.Line3dClass;
 using Vector3dClass = DSCGEOMCOMLib.Vector3dClass;
 using Point3dArrayClass = DSCGEOMCOMLib.Point3dArrayClass;
+using eErrorCode = CyvaBex.CheckState;
 
 namespace CyvaBex
 {
@@ -32,7 +33,7 @@ namespace CyvaBex
             eBeamEnd beamCutCS_End = default(eBeamEnd), braceCutCS_End = default(eBeamEnd);
             // With throwOnFailed set, a missing cut between brace and main member throws here
             // rather than leaving beamCutCS null for the lines below.
-            brace.getCutOuterCS(true, (IBeam)beam, ref beamCutCS, ref braceCutCS, ref beamCutCS_End, ref braceCutCS_End, throwOnFailed: true);
+            brace.getCutOuterCS(true, (IBeam)beam, ref beamCutCS, ref braceCutCS, ref beamCutCS_End, ref braceCutCS_End, true);
             IVector3d FaceNormal = beamCutCS.ZAxis;
             IPoint3d FaceOrigin = beamCutCS.Origin;
 
@@ -344,7 +345,7 @@ namespace CyvaBex
             }
             
             //Get the stiffener width
-            brace.getCutOuterCS(true, (IBeam)beam, ref beamCutCS, ref braceCutCS, ref beamCutCS_End, ref braceCutCS_End, throwOnFailed: true);
+            brace.getCutOuterCS(true, (IBeam)beam, ref beamCutCS, ref braceCutCS, ref beamCutCS_End, ref braceCutCS_End, true);
             IVector3d negBmFacNrm = beamCutCS.ZAxis;
             negBmFacNrm.Multiply(-1);
             negBmFacNrm.Normalize();

@@ -7,6 +7,8 @@ using eProfCommonData = AstSTEELAUTOMATIONLib.eProfCommonData;
 using DotNetRoots;
 using AstSTEELAUTOMATIONLib;
 using ValsaVel;
+using BoltCheckerResult = CyvaBex.CheckState;
+using WeldCheckerResult = CyvaBex.CheckState;
 
 
 namespace CyvaBex

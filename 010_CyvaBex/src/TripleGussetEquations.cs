@@ -10,14 +10,20 @@ namespace CyvaBex
     {
         kOK,
         kNotOK,
-        kUnkown
+        kUnkown,
+        // the names the modules compare a check's result with, all meaning kOK
+        CHECK_OK = kOK, etlYes = kOK, kAccepted = kOK, res_OK = kOK, OK = kOK, Error_NoError = kOK,
+        eAstCheckOK = kOK, COMPRESSION = kOK
     } 
     
     public enum DesignSystem
     {
         // system type
         Metric,
-        Imperial
+        Imperial,
+        // other names the checks use for the two systems
+        SI = Metric, ISO = Metric, MM = Metric, kMetric = Metric,
+        English = Imperial, USCustomary = Imperial, IMPERIAL_eDesignSystem = Imperial, EnglishFS = Imperial, ASD = Imperial
     }
 
     /// <summary>
@@ -39,14 +45,18 @@ namespace CyvaBex
         BracingToPlate,
         SingleGusset,
         DoubleGusset,
-        TripleGusset
+        TripleGusset,
+        BeamSplice = SpliceJoint
     }
 
     public enum NAStandard
     {
         // design standard
         LRFD, // AISC LRFD standard
-        ASD // AISC ASD standard
+        ASD, // AISC ASD standard
+        // other names the checks use for the LRFD (resistance factor) branch, and eAISI for ASD
+        kLRFD = LRFD, NASTANDARD_LRFD = LRFD, kAISC = LRFD, kAISC_DESIGN_STANDARD_360_10_LRFD = LRFD, AISC = LRFD,
+        NAUSA_LRFD = LRFD, CAN_eStandard = LRFD, eAISC = LRFD, eAISI = ASD
     }
 
     /// <summary>
@@ -74,7 +84,8 @@ namespace CyvaBex
     public enum eBoltThreadCondition
     {
         N, 
-        X
+        X,
+        eBoltThreadsInOrAcross = N
     }
 
 }

@@ -3,10 +3,6 @@
 ''' </summary>
 Public Class GeometryTests
 
-    Shared Sub New()
-        DotNetRoots.AstRegistry.registerInstallation()
-    End Sub
-
     Private Shared Function MakeBeam() As StraightBeam
         Dim Joint As New JointClass
         Return Joint.CreateStraightBeam("IPE", "IPE300", Joint.CreateRole("Beam"), ConstructionHelpers.ConstructPoint3d(0, 0, 0), _

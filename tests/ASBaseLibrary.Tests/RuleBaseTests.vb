@@ -4,10 +4,6 @@
 ''' </summary>
 Public Class RuleBaseTests
 
-    Shared Sub New()
-        DotNetRoots.AstRegistry.registerInstallation()
-    End Sub
-
     <Fact>
     Public Sub PropertiesAreFoundWithoutCaseAndRejectedValuesKeepTheOldOne()
         Dim Rule As New TestRule(2)

@@ -1,9 +1,21 @@
+' The rules database connection of the library is made on first use by whichever test comes first,
+' so the tests run one after the other, as the host runs its rules.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' A rule of the test: a few properties of each kind, the mezzanine floor's defaults table and the
-''' single trimmer connection's template table.
+''' single trimmer connection's template table. The rules database is found as the host installs it.
 ''' </summary>
 Friend Class TestRule
     Inherits ASRuleBase
+
+    Shared Sub New()
+        Try
+            DotNetRoots.AstRegistry.registerInstallation()
+        Catch ex As IO.IOException
+            ' Another test process wrote the same settings at the same moment.
+        End Try
+    End Sub
 
     Public Sub New(ByVal RuleVersion As Integer)
         MyBase.New()

@@ -23,7 +23,7 @@ namespace AstSTEELAUTOMATIONLib
     }
 
     /// <summary>A section as the profile database gives it (read once per class and name).</summary>
-    internal sealed class SectionData
+    internal sealed partial class SectionData
     {
         // Columns of the section tables in the order of eProfCommonData 1..8.
         static readonly string[] s_columns =

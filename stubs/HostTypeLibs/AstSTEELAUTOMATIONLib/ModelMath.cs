@@ -6,7 +6,7 @@ using DSCGEOMCOMLib;
 
 namespace AstSTEELAUTOMATIONLib
 {
-    internal static class ModelMath
+    internal static partial class ModelMath
     {
         internal static double[] Of(IPoint3d p) { return new[] { p.x, p.y, p.z }; }
         internal static double[] Of(IVector3d v) { return new[] { v.x, v.y, v.z }; }

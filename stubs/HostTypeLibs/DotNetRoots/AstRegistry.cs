@@ -63,9 +63,17 @@ namespace DotNetRoots
             string file = Path.Combine(configuration, "DatabaseConfiguration.xml");
             string temporary = file + "." + Guid.NewGuid().ToString("N");
             document.Save(temporary);
-            if (File.Exists(file))
-                File.Delete(file);
-            File.Move(temporary, file);
+            try
+            {
+                if (File.Exists(file))
+                    File.Delete(file);
+                File.Move(temporary, file);
+            }
+            catch (IOException)
+            {
+                // Another process wrote the same file in the meantime.
+                File.Delete(temporary);
+            }
             return dataPath;
         }
     }

@@ -1,9 +1,11 @@
 // Stand-in for the host's native joints utility library (JointsUtilities9x64.dll), managed side.
 // The design modules call the native library (the C shim in stubs/native) with COM interface
 // pointers; the shim forwards each call here, where the pointers give back the managed objects.
-// The host registers this side once, as it would load its library with the design modules.
+// This side registers itself when the stand-in assembly loads, as the host loads its library with
+// the design modules (a design module cannot call the library without loading this assembly first).
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Runtime.InteropServices;
 
 namespace AstSTEELAUTOMATIONLib
@@ -26,7 +28,14 @@ namespace AstSTEELAUTOMATIONLib
         private static extern void JointsUtilities_Register(SortPointsFn sortPoints, GaugeLinesDistFn gaugeLinesDist,
             DistPlFromUpperFlFn distPlFromUpperFl, AutocopeFn autocope);
 
-        /// <summary>Hands the four entry points to the native library; without it the library is absent.</summary>
+        [System.Runtime.CompilerServices.ModuleInitializer]
+        internal static void RegisterAtLoad()
+        {
+            Register();
+        }
+
+        /// <summary>Hands the four entry points to the native library, once. Where the library is not
+        /// deployed next to the assemblies nothing is registered (and nothing can call it).</summary>
         public static void Register()
         {
             if (s_registered)
@@ -72,31 +81,24 @@ namespace AstSTEELAUTOMATIONLib
             Marshal.WriteInt32(isBottom, bottom ? 1 : 0);
         }
 
-        /// <summary>Orders the points along the vector, the farthest along it first.</summary>
+        /// <summary>Orders the points along the vector, the farthest along it first (points level
+        /// along it keep their order).</summary>
         public static void SortPoints(IPoint3dArray points, IVector3d vector)
         {
-            var sorted = new List<KeyValuePair<double, IPoint3d>>();
+            var list = new List<IPoint3d>();
             for (int i = 0; i < points.Count; i++)
-            {
-                IPoint3d p = points[i];
-                sorted.Add(new KeyValuePair<double, IPoint3d>(p.x * vector.x + p.y * vector.y + p.z * vector.z, p));
-            }
-            // Stable: points level along the vector keep their order.
-            var ordered = new List<KeyValuePair<double, IPoint3d>>(sorted);
-            ordered.Sort((a, b) => b.Key.CompareTo(a.Key) != 0 ? b.Key.CompareTo(a.Key) : sorted.IndexOf(a).CompareTo(sorted.IndexOf(b)));
+                list.Add(points[i]);
+            List<IPoint3d> ordered = list.OrderByDescending(p => p.x * vector.x + p.y * vector.y + p.z * vector.z).ToList();
             points.Clear();
-            foreach (var entry in ordered)
-                points.Add(entry.Value);
+            foreach (IPoint3d p in ordered)
+                points.Add(p);
         }
 
         /// <summary>Distance between the gauge lines of the beam's flange (DSTV values of its section):
         /// the single gauge W1, or the largest gauge the section has.</summary>
         public static double GetGaugeLinesDist(IBeam beam, bool bLargestDist)
         {
-            IProfType prof = beam.getProfType();
-            DSCPROFILESACCESSCOMLib.ProfType section = new DSCPROFILESACCESSCOMLib.ProfTypeClass();
-            section.createProfType(prof.getSectionClass(), prof.getSectionName());
-            DSCPROFILESACCESSCOMLib.IProfTypeDSTVValues gauges = section.getDSTVValues();
+            IProfTypeDSTVValues gauges = beam.getProfType().getDSTVValues();
             if (!bLargestDist)
                 return gauges.W1;
             return Math.Max(gauges.W1, Math.Max(gauges.W2, gauges.W3));
@@ -177,5 +179,14 @@ namespace AstSTEELAUTOMATIONLib
         private static double Dot(double[] a, double[] b) { return a[0] * b[0] + a[1] * b[1] + a[2] * b[2]; }
         private static double[] Sub(double[] a, double[] b) { return new[] { a[0] - b[0], a[1] - b[1], a[2] - b[2] }; }
         private static double Length(double[] a) { return Math.Sqrt(Dot(a, a)); }
+    }
+}
+
+namespace System.Runtime.CompilerServices
+{
+    /// <summary>Marks a method the runtime calls when the assembly loads (C# module initializer).</summary>
+    [AttributeUsage(AttributeTargets.Method)]
+    internal sealed class ModuleInitializerAttribute : Attribute
+    {
     }
 }

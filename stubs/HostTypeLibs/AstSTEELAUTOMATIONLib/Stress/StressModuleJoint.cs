@@ -53,12 +53,6 @@ namespace AstSTEELAUTOMATIONLib
         private readonly Dictionary<IAstObject, KeyValuePair<string, string>> m_nodes = new Dictionary<IAstObject, KeyValuePair<string, string>>();
         private readonly Dictionary<string, List<EffortSet>> m_effortSets = new Dictionary<string, List<EffortSet>>();
 
-        static StressModuleJointClass()
-        {
-            // The host loads its joints utility library with the design modules.
-            JointsUtilities.Register();
-        }
-
         public StressModuleJointClass()
         {
             JointName = "";

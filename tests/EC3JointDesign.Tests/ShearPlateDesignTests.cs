@@ -1,37 +1,88 @@
+using System;
 using System.IO;
+using System.Linq;
 using AstSTEELAUTOMATIONLib;
 using Xunit;
 
 namespace EC3JointDesign.Tests
 {
+    /// <summary>
+    /// The checks the modules rest on, through the shear plate module: an IPE300 on the web of an HEB300
+    /// with 2 x 2 bolts M20 8.8 (threads in the shear plane unless the settings say otherwise).
+    /// </summary>
     public class ShearPlateDesignTests
     {
-        /// <summary>An IPE300 framing into the web of an HEB300 with a 10 mm plate of S235.</summary>
         static JointModel Model(ShearPlateDesign module, double V)
         {
             JointModel model = new JointModel("ShearPlate");
             model.Beam("HEB", "HEB300", "S355", new[] { -1500.0, 0, 0 }, new[] { 1500.0, 0, 0 });
             model.Beam("IPE", "IPE300", "S235", new[] { 0.0, 4000, 0 }, new[] { 0.0, 0, 0 });
             model.CreatedPlate("LugPlate#1", "S235", 10);
-            // A top cope 40 deep and 60 long, set by the user (no depth rule).
-            model.Param("TopCope", 1);
-            model.Param("TopCopeSetting4Depth", 2);
-            model.Param("TopCopeDepth", 40.0);
-            model.Param("TopCopeSetting4Length", 0);
-            model.Param("TopCopeLength", 60.0);
+            model.Param("TopCope", 2);
             model.Param("BottomCope", 2);
             model.Load(module, "SimpleMaxTorsor", 0, 0, V);
             return model;
         }
 
-        [Fact]
-        public void CheckJointWritesTheReports()
+        /// <summary>The result line ([OK] or [FAILED]) of the first verification under the section.</summary>
+        static string Result(string report, string section)
+        {
+            string[] lines = report.Split('\n').Select(l => l.Trim()).ToArray();
+            int start = Array.IndexOf(lines, section);
+            Assert.True(start >= 0, section + " not in the report");
+            return lines.Skip(start).First(l => l.StartsWith("[OK]") || l.StartsWith("[FAILED]"));
+        }
+
+        [Theory]
+        [InlineData(300.0, "[OK]")]      // 75 kN a bolt against Fv,Rd = 0.6 * 800 * 245 / 1.25 = 94.1 kN
+        [InlineData(400.0, "[FAILED]")]  // 100 kN a bolt
+        public void BoltShearIsCheckedAgainstTheTensileStressArea(double V, string expected)
         {
             ShearPlateDesign module = new ShearPlateDesign();
             string report;
-            eJointStatus status = Model(module, 40).Check(module, out report);
-            System.Console.WriteLine(report);
-            Assert.True(File.Exists(module.GetLastReportFilename(false)));
+            Model(module, V).Check(module, out report);
+            Assert.StartsWith(expected, Result(report, "Bolt shear checking"));
+            Assert.Contains("Av = 245mm²", report);
+        }
+
+        [Fact]
+        public void UnthreadedShearPlaneUsesTheShankArea()
+        {
+            // 100 kN a bolt against 0.6 * 800 * 314 / 1.25 = 120.6 kN through the shank.
+            ShearPlateDesign module = new ShearPlateDesign();
+            JointModel model = Model(module, 400);
+            model.Joint.SetJointNSAModuleSpecificData(module, 1, "BoltThreadCondition");
+            string report;
+            model.Check(module, out report);
+            Assert.StartsWith("[OK]", Result(report, "Bolt shear checking"));
+            Assert.Contains("Av = 314.2mm²", report);
+        }
+
+        [Fact]
+        public void FailedChecksAreCountedForTheHostAndListed()
+        {
+            ShearPlateDesign module = new ShearPlateDesign();
+            JointModel model = Model(module, 400);
+            string report;
+            eJointStatus status = model.Check(module, out report);
+            Assert.NotEqual(eJointStatus.NoFailure, status);
+            Assert.True((int)model.Joint.GetJointNSAModuleSpecificData(module, "ConnectionCapacityErrorsNumber") > 0);
+            Assert.True((double)model.Joint.GetJointNSAModuleSpecificData(module, "ConnectionCapacityMaxRatio") > 100.0);
+            Assert.Contains("Bolt verification - Bolt shear checking", report);
+        }
+
+        [Fact]
+        public void HtmlReportWhenTheSettingsAskForIt()
+        {
+            ShearPlateDesign module = new ShearPlateDesign();
+            JointModel model = Model(module, 40);
+            model.Joint.SetJointNSAModuleSpecificData(module, 1, "ReportFormat");
+            module.Joint = model.Joint;
+            string detailed = module.GetLastReportFilename(false);
+            string report;
+            model.Check(module, out report);
+            Assert.EndsWith(".html", detailed);
+            Assert.Contains("Bolt shear checking", File.ReadAllText(detailed));
         }
     }
 }

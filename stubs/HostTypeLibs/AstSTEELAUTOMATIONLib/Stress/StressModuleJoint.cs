@@ -58,7 +58,6 @@ namespace AstSTEELAUTOMATIONLib
             JointName = "";
             OutputFolder = Path.GetTempPath();
             Units = (IUnitsManager)new DSCROOTSCOMLib.UnitsManagerClass();
-            Creator = new AstCreatorClass();
         }
 
         public AstObjectsArr InputObjects { get; set; }
@@ -69,9 +68,6 @@ namespace AstSTEELAUTOMATIONLib
 
         /// <summary>Folder of the module's report files (host setting).</summary>
         public string OutputFolder { get; set; }
-
-        /// <summary>Creator that answers the model ids of the joint's objects.</summary>
-        public IAstCreator Creator { get; set; }
 
         /// <summary>Output path without extension: one per joint and module class.</summary>
         public string GetModuleOutputFileName(INodeStressAppModule module)
@@ -194,9 +190,10 @@ namespace AstSTEELAUTOMATIONLib
             return m_effortSets[nodeId][index];
         }
 
+        /// <summary>The creator that answers the model ids of the joint's objects.</summary>
         public IAstCreator GetCreator()
         {
-            return Creator;
+            return new AstCreatorClass();
         }
     }
 }

@@ -1,0 +1,96 @@
+// Stand-in for the host program: its windows. The main window owns the dialogs the host starts; the
+// property sheet shows the pages a rule or design module hands over by window handle, one tab a page.
+// With a picture file the window is saved as a PNG once shown and then closed (for runs under xvfb-run).
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Drawing.Imaging;
+using System.Reflection;
+using System.Windows.Forms;
+using AstSTEELAUTOMATIONLib;
+
+namespace AstHost
+{
+    internal static class HostWindow
+    {
+        /// <summary>The prompt text of a prompt id (the number itself when the database has none).</summary>
+        public static string Prompt(int id)
+        {
+            try
+            {
+                string text = new DSCODBCCOMLib.OdbcUtilsClass().GetUPSString(id);
+                if (!string.IsNullOrEmpty(text))
+                    return text;
+            }
+            catch (Exception)
+            {
+            }
+            return id.ToString();
+        }
+
+        /// <summary>Shows the pages as tabs of a property sheet; each page's CurrentRule is the rule when
+        /// the page has one and it is not set yet.</summary>
+        public static void ShowPages(string title, IEnumerable<RulePage> pages, object rule, string picture)
+        {
+            Form sheet = new Form { Text = title, StartPosition = FormStartPosition.Manual, Location = new Point(0, 0) };
+            TabControl tabs = new TabControl { Dock = DockStyle.Fill };
+            Size largest = new Size(300, 200);
+            foreach (RulePage page in pages)
+            {
+                Control control = Control.FromHandle(new IntPtr(page.hWnd));
+                TabPage tab = new TabPage(Prompt(page.title));
+                if (control == null)
+                {
+                    tab.Controls.Add(new Label { Text = "no window " + page.hWnd, AutoSize = true });
+                    tabs.TabPages.Add(tab);
+                    continue;
+                }
+                PropertyInfo current = control.GetType().GetProperty("CurrentRule");
+                if (rule != null && current != null && current.CanWrite && current.GetValue(control, null) == null)
+                    current.SetValue(control, rule, null);
+                largest = new Size(Math.Max(largest.Width, control.Width), Math.Max(largest.Height, control.Height));
+                control.Location = new Point(0, 0);
+                tab.Controls.Add(control);
+                tabs.TabPages.Add(tab);
+            }
+            sheet.Controls.Add(tabs);
+            sheet.ClientSize = new Size(largest.Width + 16, largest.Height + 40);
+            Show(sheet, picture);
+        }
+
+        /// <summary>Runs a window until it is closed, or only until it is saved as a picture.</summary>
+        public static void Show(Form window, string picture)
+        {
+            if (picture != null)
+            {
+                Timer timer = new Timer { Interval = 1500 };
+                timer.Tick += delegate
+                {
+                    timer.Stop();
+                    Save(window, picture);
+                    for (int i = Application.OpenForms.Count - 1; i >= 0; i--)
+                        Application.OpenForms[i].Close();
+                };
+                window.Shown += delegate { timer.Start(); };
+            }
+            Application.Run(window);
+        }
+
+        /// <summary>Saves what the screen shows of the program's windows.</summary>
+        public static void Save(Form window, string picture)
+        {
+            Rectangle bounds = window.Bounds;
+            foreach (Form open in Application.OpenForms)
+                if (open.Visible)
+                    bounds = Rectangle.Union(bounds, open.Bounds);
+            bounds.Intersect(Screen.PrimaryScreen.Bounds);
+            using (Bitmap bitmap = new Bitmap(bounds.Width, bounds.Height))
+            {
+                using (Graphics g = Graphics.FromImage(bitmap))
+                    g.CopyFromScreen(bounds.Location, Point.Empty, bounds.Size);
+                bitmap.Save(picture, ImageFormat.Png);
+            }
+            Console.WriteLine("picture " + System.IO.Path.GetFullPath(picture));
+        }
+    }
+}

@@ -31,7 +31,7 @@ Public Class AstCADSRuleBase
     '*         PURLIN ROWS
     '*
     '*****************************************************************************
-    Default Friend Property EavesTieCleats(ByVal CurrentRow As Integer) As AstSTEELAUTOMATIONLib.StraightBeam
+    Friend Property EavesTieCleats(ByVal CurrentRow As Integer) As AstSTEELAUTOMATIONLib.StraightBeam
         Get
             EavesTieCleats = m_EavesTieCleats(CurrentRow)
         End Get

@@ -100,13 +100,14 @@ namespace EC3JointDesign
 
             // The shear acts at the bolt line (the cut back from the support) and the longer cope ends
             // the reduced section.
+            // Moments in kN m, as the other checks take them (forces in kN, lengths in mm).
             double dLeverArm = m_dCutBack + Math.Max(m_dTopCopeLength, m_dBottomCopeLength);
-            double dM_Ed = dV * dLeverArm;
+            double dM_Ed = dV * dLeverArm / 1000.0;
             // With a high shear the yield strength of the web is reduced by (1 - rho).
             double dRho = 0.0;
             if (dV > 0.5 * dV_pl_Rd && dV_pl_Rd > 0.0)
                 dRho = Math.Pow(2.0 * dV / dV_pl_Rd - 1.0, 2.0);
-            double dM_c_Rd = (1.0 - Math.Min(dRho, 1.0)) * m_dPlasticSectionModulus * m_BeamMaterial.Fy / dGamma_M0;
+            double dM_c_Rd = (1.0 - Math.Min(dRho, 1.0)) * m_dPlasticSectionModulus * m_BeamMaterial.Fy / dGamma_M0 / 1000.0;
 
             AddReportLine(Prompts.Instance["JCheck_CopedBeamBending_Formula"]);
             AddReportLine(GenericString.Format(Prompts.Instance["JCheck_CopedBeamBending_Formula_Vals"], dM_Ed, dV, dLeverArm, dRho, m_dPlasticSectionModulus, m_BeamMaterial.Fy, dGamma_M0));

@@ -54,11 +54,11 @@ namespace CyvaBex
             else axBolts.BoltMaterial = Utils.getDefaultSTR("C401_Material");
             if (Utils.getOvrdJointParameter(m_pCurSMRule, "BoltsDiameter", ref var)) axBolts.BoltDiameter = (double)var;
             else axBolts.BoltDiameter = Utils.getDefaultDBL("C401_Diameter");
-            if (Utils.getOvrdJointParameter(m_pCurSMRule, "LongLegSide1", ref var))
+            if (Utils.getOvrdJointParameter(m_pCurSMRule, "LongLegSideSide1", ref var))
                 axLongLegSide.comboIndex = (int)var;
             else
                 axLongLegSide.comboIndex = 0;
-            if (Utils.getOvrdJointParameter(m_pCurSMRule, "LongLegSide2", ref var))
+            if (Utils.getOvrdJointParameter(m_pCurSMRule, "LongLegSideSide2", ref var))
                 axLongLegSide.comboIndex = (int)var;
             else
                 axLongLegSide.comboIndex = 0;
@@ -97,8 +97,8 @@ namespace CyvaBex
             // writes the control values and the 1/0 attribute back to the joint, so these lines
             // run after the values are loaded. The bolts box follows only the BoltsDiameter
             // attribute, but its handler sets all four bolt attributes.
-            axCheckLongLegSide.Checked = Utils.getOvrdJointAttribute(m_pCurSMRule, "LongLegSide1");
-            axCheckLongLegSide.Checked = Utils.getOvrdJointAttribute(m_pCurSMRule, "LongLegSide2");
+            axCheckLongLegSide.Checked = Utils.getOvrdJointAttribute(m_pCurSMRule, "LongLegSideSide1");
+            axCheckLongLegSide.Checked = Utils.getOvrdJointAttribute(m_pCurSMRule, "LongLegSideSide2");
             axCheckConnectionType.Checked = Utils.getOvrdJointAttribute(m_pCurSMRule, "WeldAtMain");
             axCheckConnectionType.Checked = Utils.getOvrdJointAttribute(m_pCurSMRule, "WeldAtSec1");
             axCheckConnectionType.Checked = Utils.getOvrdJointAttribute(m_pCurSMRule, "WeldAtSec2");
@@ -159,8 +159,8 @@ namespace CyvaBex
         /// </summary>
         private void axLongLegSide_SelChange(object sender, EventArgs e)
         {
-            ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axLongLegSide.comboIndex, "LongLegSide1");
-            ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axLongLegSide.comboIndex, "LongLegSide2");
+            ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axLongLegSide.comboIndex, "LongLegSideSide1");
+            ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axLongLegSide.comboIndex, "LongLegSideSide2");
         }
 
         private void axConnectionType_SelChange(object sender, EventArgs e)
@@ -217,10 +217,10 @@ namespace CyvaBex
         {
             try
             {
-                ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axLongLegSide.comboIndex, "LongLegSide1");
-                ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axLongLegSide.comboIndex, "LongLegSide2");
-                ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParamAttr("LongLegSide1", axCheckLongLegSide.Checked ? 1 : 0);
-                ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParamAttr("LongLegSide2", axCheckLongLegSide.Checked ? 1 : 0);
+                ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axLongLegSide.comboIndex, "LongLegSideSide1");
+                ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axLongLegSide.comboIndex, "LongLegSideSide2");
+                ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParamAttr("LongLegSideSide1", axCheckLongLegSide.Checked ? 1 : 0);
+                ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParamAttr("LongLegSideSide2", axCheckLongLegSide.Checked ? 1 : 0);
             }
             catch (Exception err) { }
         }

@@ -528,7 +528,7 @@ public SingleSideEndPlateDesign()
             double dfSpacingGr2 = (double)Utils.getJointParameter(m_joint, "SpacingGr2", dfDefIntermedDistance);
             double dfSpacingGr3 = (double)Utils.getJointParameter(m_joint, "SpacingGr3", dfDefIntermedDistance);
             double dfEndDistance = (double)Utils.getJointParameter(m_joint, "EndDistance", dfDefEdgeDistance);
-            double dfOffsetFromCenter = (double)Utils.getJointParameter(m_joint, "OffsetFromCenter", 0);
+            double dfOffsetFromCenter = (double)Utils.getJointParameter(m_joint, "OffsetFromCenter", 0.0);
 
             BoltPattern = new RectangularBoltPattern(m_DesignSystem, nNoBoltsGr1 + nNoBoltsGr2 + nNoBoltsGr3, 
                             nNumberOfCols, dfBoltDiameter, //it's ok nNumberOfCols , the actual no of cols is computed in the constructor

@@ -658,8 +658,8 @@ namespace CyvaBex
 
 			c.BoltHorizontalLeftOffset[0] = 0.0;
 			// The cut-back is negative because it moves the bolts away from the main beam face.
-			c.BoltHorizontalLeftOffset[1] = (nSide == 1) ? -(double)Utils.getJointParameter(m_joint, "CutBack1", 10) :
-														   -(double)Utils.getJointParameter(m_joint, "CutBack2", 10);
+			c.BoltHorizontalLeftOffset[1] = (nSide == 1) ? -(double)Utils.getJointParameter(m_joint, "CutBack1", 10.0) :
+														   -(double)Utils.getJointParameter(m_joint, "CutBack2", 10.0);
 			c.UseElasticMethod = m_nBoltCheckMethod;
             c.ThreadCondition = m_BoltThreadCondition;
             c.BoltStandard = (string)Utils.getJointParameter(m_joint, "BoltsStandard", Utils.getDefaultSTR("C401_Norm"));
@@ -757,8 +757,8 @@ namespace CyvaBex
 			{
 				sBeamMaterial	= m_SecBeam1Material.MaterialName;
 				dCutBack		= (double)Utils.getJointParameter(m_joint, "CutBack1", 10.0);
-				nTopCopeTS		= (int)Utils.getJointParameter(m_joint, "TopCopeTS1", 0.0);
-				nBottomCopeBS	= (int)Utils.getJointParameter(m_joint, "TopCopeBS1", 0.0);
+				nTopCopeTS		= (int)Utils.getJointParameter(m_joint, "TopCopeTS1", 0);
+				nBottomCopeBS	= (int)Utils.getJointParameter(m_joint, "TopCopeBS1", 0);
 			}
 			else
 			{

@@ -256,7 +256,7 @@ Public MustInherit Class MezzFloor
 
             'Tie type tab
             MyBase.JointProperties.Add(J4_TIE_TYPE, "Standard", ePersistency.Persistent, RULE_FIRST_VERSION)
-            MyBase.JointProperties.Add(J4_TIE_LENGTH_TYPE, "Standard", ePersistency.Persistent, RULE_FIRST_VERSION)
+            MyBase.JointProperties.Add(J4_TIE_LENGTH_TYPE, "Standard Length", ePersistency.Persistent, RULE_FIRST_VERSION)
             MyBase.JointProperties.Add(J4_ODD_TIE_POSITION, MODEL_ROLE_HOLES, ePersistency.Persistent, RULE_FIRST_VERSION)
             MyBase.JointProperties.Add(J4_ODD_BEAM_TIE_OFFSET, 100.0, ePersistency.Persistent, RULE_FIRST_VERSION, _
                                                 New NonNegativeValidation)

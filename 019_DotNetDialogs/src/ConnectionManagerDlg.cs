@@ -393,9 +393,9 @@ namespace DotNetDialogs
 // we need this to detect the <destroy AST command dialog> message
 protected override void WndProc(ref Message m)
 {
-	// WM_NCDESTROY is the last message a window gets, so it tells the host that the dialog is gone
-	// on every close path.
-	if(m.Msg == 0x0082) // WM_NCDESTROY
+	// WM_DESTROY comes once as the window goes, so it tells the host that the dialog is gone on
+	// every close path (Mono sends no WM_NCDESTROY).
+	if(m.Msg == 0x0002) // WM_DESTROY
 	{
 		m_KernelEvents.DestroyAstorCommandDialog();
 	}

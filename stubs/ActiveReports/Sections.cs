@@ -160,6 +160,7 @@ namespace DataDynamics.ActiveReports
         public void Clear() { m_fields.Clear(); }
     }
 
+    [System.ComponentModel.TypeConverter(typeof(System.ComponentModel.ExpandableObjectConverter))]
     public class Margins
     {
         public float Left { get; set; } = 0.5f;

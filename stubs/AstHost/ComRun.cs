@@ -79,7 +79,7 @@ namespace AstHost
         {
             object start = Create(dll, clsid);
             AstDotNetExchangeUtilitiesClass kernel = new AstDotNetExchangeUtilitiesClass();
-            Form main = new Form { Text = "Host", StartPosition = FormStartPosition.Manual, Location = new System.Drawing.Point(0, 0) };
+            Form main = new Form { Text = "Host", StartPosition = FormStartPosition.Manual, Location = new System.Drawing.Point(0, 0), Size = new System.Drawing.Size(900, 700) };
             main.Shown += delegate
             {
                 PropertyInfo property = Property(start, "KernelEvent");

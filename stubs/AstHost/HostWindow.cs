@@ -71,7 +71,7 @@ namespace AstHost
                     for (int i = Application.OpenForms.Count - 1; i >= 0; i--)
                         Application.OpenForms[i].Close();
                 };
-                window.Shown += delegate { timer.Start(); };
+                window.Load += delegate { timer.Start(); };
             }
             Application.Run(window);
         }

@@ -48,12 +48,23 @@ namespace CyvaBex.Tests
             return beam;
         }
 
-        /// <summary>A plate the joint's rule created, under its role name.</summary>
-        public void CreatedPlate(string role, string material, double thickness)
+        static Vector3d V(double[] c)
+        {
+            Vector3d v = new Vector3dClass();
+            v.Create(c[0], c[1], c[2]);
+            return v;
+        }
+
+        /// <summary>A plate the joint's rule created, under its role name: centred on origin, its length along
+        /// xAxis, its thickness along zAxis.</summary>
+        public void CreatedPlate(string role, string material, double length, double width, double thickness,
+                                 double[] origin, double[] xAxis, double[] zAxis)
         {
             CS3d cs = new CS3dClass();
-            cs.Origin = P(new[] { 0.0, 0, 0 });
-            PlateClass plate = new PlateClass(300, 100, thickness, cs);
+            cs.Origin = P(origin);
+            cs.XAxis = V(xAxis);
+            cs.ZAxis = V(zAxis);
+            PlateClass plate = new PlateClass(length, width, thickness, cs);
             plate.Material = material;
             plate.RoleObject = new RoleClass(role);
             m_created.Add(plate);

@@ -16,7 +16,8 @@ namespace CyvaBex.Tests
             JointModel model = new JointModel("ShearPlate");
             model.Beam("W", "W16X31", "A992", new[] { -1500.0, 0, 0 }, new[] { 1500.0, 0, 0 });
             model.Beam("W", "W12X26", "A992", new[] { 0.0, 4000, 0 }, new[] { 0.0, 0, 0 });
-            model.CreatedPlate("LugPlate#1", "A36", 9.525);
+            // The plate beside the secondary web (x > 0), from the girder's web face (y = 3.5) along the beam.
+            model.CreatedPlate("LugPlate#1", "A36", 115, 230, 9.525, new[] { 2.92, 3.5 + 57.5, 0 }, new[] { 0.0, 1, 0 }, new[] { 1.0, 0, 0 });
             model.Load(module, 1, 0, 0, V);
             return model;
         }

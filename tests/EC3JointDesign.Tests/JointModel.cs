@@ -63,7 +63,7 @@ namespace EC3JointDesign.Tests
             Joint.SetJointParam(value, key);
         }
 
-        /// <summary>The simple torsor of the module: M (kN mm), N and V (kN), as the torsor page stores it.</summary>
+        /// <summary>The simple torsor of the module: M (kN m), N and V (kN), as the torsor page stores it.</summary>
         public void Load(INodeStressAppModule module, string caseName, double M, double N, double V)
         {
             JointLoadingCases cases = Joint.GetJointNSAModuleLoadingCases(module);

@@ -53,7 +53,7 @@ namespace EC3JointDesign.Tests
             for (int i = 0; i < diagonals; i++)
             {
                 double[] end = diagonals == 2 ? ends[2 * i] : ends[i];
-                model.Beam("IPE", "IPE200", "S235", end, new[] { 150.0 * end[0] / 2000.0 * 0 + 150.0, 0, end[2] * 150.0 / 2000.0 });
+                model.Beam("IPE", "IPE200", "S235", end, new[] { 150.0, 0, end[2] * 0.075 });
             }
             return model;
         }
@@ -70,7 +70,10 @@ namespace EC3JointDesign.Tests
             return report;
         }
 
-        const string GussetGeometry = "the stand-in's gauge lines of the diagonal leave the module's split of them empty (computeDistToGaugeLines4Angles)";
+        // The gusset modules stop in computeDistToGaugeLines4Angles: the stand-in's gauge points of the diagonal
+        // (IProfType.getDraftLines) lie on the planes of the profile faces, and a zero vector counts as
+        // codirectional, so the module's split of them comes out empty.
+        const string GussetGeometry = "stand-in geometry: the split of the diagonal's gauge points comes out empty";
 
         [Fact]
         public void ShearPlate()
@@ -117,7 +120,7 @@ namespace EC3JointDesign.Tests
         {
             MomentEndPlateDesign module = new MomentEndPlateDesign();
             JointModel model = BeamToColumn("MomentEndPlate");
-            model.Load(module, "SimpleMaxTorsor", 30000, 0, 60);
+            model.Load(module, "SimpleMaxTorsor", 30, 0, 60);
             Run(model, module, "Moment end plate joint - EN 1993-1-8 verification", "Bolt shear checking");
         }
 
@@ -126,7 +129,7 @@ namespace EC3JointDesign.Tests
         {
             FlangeHaunchDesign module = new FlangeHaunchDesign();
             JointModel model = BeamToColumn("FlangeHaunch");
-            model.Load(module, "SimpleMaxTorsor", 60000, 20, 80);
+            model.Load(module, "SimpleMaxTorsor", 60, 20, 80);
             Run(model, module, "Haunched end plate joint - EN 1993-1-8 verification", "Bolt shear checking");
         }
 

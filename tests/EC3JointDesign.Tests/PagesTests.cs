@@ -59,6 +59,22 @@ namespace EC3JointDesign.Tests
         }
 
         [Fact]
+        public void DetailedTorsorsPageListsTheLoadCases()
+        {
+            ShearPlateDesign module = new ShearPlateDesign();
+            JointModel model = Model(module);
+            model.Load(module, "Beam 1 #@#@#Wind", 0, 10, 55);
+            RulePageArrayClass pages = new RulePageArrayClass();
+            module.GetUserPages(pages, new PropertySheetDataClass());
+            Assert.Equal(88136, pages[0].title);
+            // The first grid holds the cases of the first secondary beam.
+            Control page = Control.FromHandle(new IntPtr(pages[0].hWnd));
+            DataGridView grid = Find<DataGridView>(page.Controls["axTorsors"]);
+            Assert.Contains(grid.Rows.Cast<DataGridViewRow>(), r => "Wind".Equals(r.Cells[1].Value) && "55".Equals(r.Cells[4].Value));
+            module.FreeUserPages();
+        }
+
+        [Fact]
         public void SettingsPageStoresTheChoices()
         {
             ShearPlateDesign module = new ShearPlateDesign();

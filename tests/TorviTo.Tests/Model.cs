@@ -42,11 +42,21 @@ namespace TorviTo.Tests
         /// <summary>Runs a template of the program's database on extract 1 into an .rdf, as the batch start does.</summary>
         public static BomTemplate Run(int templateKey)
         {
+            ForgetProject();
             BomDbAccess.Init(Dir + "\\" + Name);
             BomTemplate template = new BomTemplate(templateKey, eReportLocation.kAdvance, 1, Dir, Name);
             template.SavedFilePath = Path.Combine(Dir, "run" + templateKey + ".rdf");
             template.ShowBom(eModelExtractOptions.kUseFromDb, eOperation.kRdf, "");
             return template;
+        }
+
+        /// <summary>
+        /// Each command of the program runs in a process of its own; here they share one, so the
+        /// project a preview (Init("")) dropped is registered again by the next command.
+        /// </summary>
+        static void ForgetProject()
+        {
+            typeof(BomDbAccess).GetField("m_strProjectDatabaseName", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).SetValue(null, "");
         }
 
         /// <summary>The process XML the last run wrote (the report's data).</summary>
@@ -60,6 +70,7 @@ namespace TorviTo.Tests
         /// <summary>Runs BomViewer as the host starts it.</summary>
         public static void Viewer(params string[] args)
         {
+            ForgetProject();
             System.Reflection.Assembly.Load("BomViewer").EntryPoint.Invoke(null, new object[] { args });
         }
 

@@ -47,7 +47,7 @@ namespace TorviTo.Tests
             Assert.Equal("2", xml.SelectSingleNode("//item[INum='C1']/IQuantity").InnerText);
             Assert.Equal("338.4", xml.SelectSingleNode("//item[INum='C1']/IGlobalWeight").InnerText);
             Assert.Equal("16", xml.SelectSingleNode("/report/Bolts/item/IQuantity").InnerText);
-            Assert.Equal("675.3", xml.SelectSingleNode("/report/header/Weight").InnerText);
+            Assert.Equal("646.5", xml.SelectSingleNode("/report/header/Weight").InnerText);
         }
 
         [Fact]

@@ -54,9 +54,10 @@ namespace AstSTEELAUTOMATIONLib
     {
     }
 
-    /// <summary>A box on the x-y plane of its coordinate system: length along x, width along y,
-    /// depth (height) down along -z. Vertices 0..3 are the top corners counter-clockwise from the
-    /// origin, 4..7 the bottom ones below them.</summary>
+    /// <summary>A box on the x-y plane of its coordinate system: the length given at creation along
+    /// x, which the box calls its Width, the width given along y, its Height, and the depth down
+    /// along -z, its Length. Width and Height can be changed. Vertices 0..3 are the top corners
+    /// counter-clockwise from the origin, 4..7 the bottom ones below them.</summary>
     public partial class StructuralBoxClass : AstObjectClass, StructuralBox
     {
         readonly double[] m_origin;
@@ -64,27 +65,27 @@ namespace AstSTEELAUTOMATIONLib
 
         public StructuralBoxClass(ICS3d cs, double depth, double length, double width)
         {
-            Height = depth;
-            Length = length;
-            Width = width;
+            Length = depth;
+            Width = length;
+            Height = width;
             m_origin = M.Of(cs.Origin);
             m_axes = M.Frame(M.Of(cs.XAxis), M.Of(cs.ZAxis));
         }
 
         public override string KindName { get { return "StructuralBox"; } }
         protected override int[] Kinds { get { return new[] { (int)eClassType.kStructuralBox }; } }
-        public double Width { get; private set; }
-        public double Height { get; private set; }
+        public double Width { get; set; }
+        public double Height { get; set; }
         public double Length { get; private set; }
 
         public Point3d GetNumberedVertex(int number)
         {
             int corner = ((number % 8) + 8) % 8;
-            double[][] plan = { new[] { 0.0, 0.0 }, new[] { Length, 0.0 }, new[] { Length, Width }, new[] { 0.0, Width } };
+            double[][] plan = { new[] { 0.0, 0.0 }, new[] { Width, 0.0 }, new[] { Width, Height }, new[] { 0.0, Height } };
             double[] uv = plan[corner % 4];
-            return M.Point(M.ToWorld(m_origin, m_axes, uv[0], uv[1], corner < 4 ? 0.0 : -Height));
+            return M.Point(M.ToWorld(m_origin, m_axes, uv[0], uv[1], corner < 4 ? 0.0 : -Length));
         }
 
-        public override string ToString() { return base.ToString() + " " + Length + " x " + Width + " x " + Height; }
+        public override string ToString() { return base.ToString() + " " + Width + " x " + Height + " x " + Length; }
     }
 }

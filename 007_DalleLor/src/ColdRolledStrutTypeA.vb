@@ -684,7 +684,7 @@ Friend Class ColdRolledStrutTypeA
             ' At other levels it stays Nothing and the block below is skipped.
             Dim TempTopCleat As StraightBeam
             If LevelCount = 0 Then
-                TempTopCleat = m_Rule(RowCount)
+                TempTopCleat = m_Rule.EavesTieCleats(RowCount)
             ElseIf LevelCount = m_NumberOfMembers - 1 Then
                 TempTopCleat = m_Rule.RidgeTieCleats(RowCount)
             End If

@@ -369,7 +369,13 @@ ExitLine:
 
         Dim acmAuto_App As Object
 
-        acmAuto_App = Runtime.InteropServices.Marshal.GetActiveObject("AutoCAD.Application")
+        Try
+            acmAuto_App = Runtime.InteropServices.Marshal.GetActiveObject("AutoCAD.Application")
+        Catch ex As NotImplementedException
+            ' Mono keeps no running object table: the base library writes to the host's command line.
+            AsBaseAcadCommandPrompt(DatabaseUtilities.GetGUIString(CInt(GUIPromptNumber)))
+            Exit Sub
+        End Try
 
         If acmAuto_App Is Nothing Then
             Exit Sub
@@ -385,7 +391,13 @@ ExitLine:
 
         Dim acmAuto_App As Object
 
-        acmAuto_App = Runtime.InteropServices.Marshal.GetActiveObject("AutoCAD.Application")
+        Try
+            acmAuto_App = Runtime.InteropServices.Marshal.GetActiveObject("AutoCAD.Application")
+        Catch ex As NotImplementedException
+            ' Mono keeps no running object table: the base library writes to the host's command line.
+            AsBaseAcadCommandPrompt(Prompt)
+            Exit Sub
+        End Try
 
         If acmAuto_App Is Nothing Then
             Exit Sub

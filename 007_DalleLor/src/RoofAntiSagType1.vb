@@ -8,7 +8,7 @@ Imports ASBaseLibrary.GeometryHelpers
 Imports ASBaseLibrary.GeneralHelpers
 Imports ASBaseLibrary.PropertyWindowHelpers
 
-Public Class RoofAntiSagType1
+Partial Public Class RoofAntiSagType1
 
     Inherits AstCADSRuleBase
 

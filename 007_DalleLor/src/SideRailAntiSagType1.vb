@@ -4,7 +4,7 @@ Imports ASBaseLibrary
 Imports DSCGEOMCOMLib
 Imports DSCODBCCOMLib
 
-Public Class SideRailAntiSagType1
+Partial Public Class SideRailAntiSagType1
     Inherits AstCADSRuleBase
 
 #Region "Properties"

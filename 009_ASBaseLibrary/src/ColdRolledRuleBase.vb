@@ -50,11 +50,13 @@ Public MustInherit Class ColdRolledRuleBase
     End Sub
 
     ''' <summary>
-    ''' Starts ResultObjects empty; the derived rules create the objects after this call.
+    ''' Starts ResultObjects and the row gaps empty; the derived rules create the objects after this call.
     ''' </summary>
     Public Overrides Sub CreateObjects()
         MyBase.CreateObjects()
         m_ResultObjects = ThisJoint.CreateObjectsArray()
+        ' One row gap per setting-out (the rules use up to five), all 0 until the rule fills them.
+        ReDim m_SettingOut(4)
     End Sub
 
     Public Property ManufacturerName() As String

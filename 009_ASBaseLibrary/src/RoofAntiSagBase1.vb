@@ -7,8 +7,9 @@ Imports a = AstSTEELAUTOMATIONLib
 ''' for a cantilever), the purlins, and the optional eaves beam, ridge eaves beam and eaves brace
 ''' cleats. CreateObjects sorts the purlins from the eaves to the ridge, builds the roof system and
 ''' reads the accessories data of the purlin standard; the derived rules then create the restraints.
-''' The roof system: x along the purlins from the first rafter to the second, y up the slope, z the
-''' roof normal pointing up; its origin lies on the first rafter under the lowest purlin.
+''' The roof system: y up the slope, z the roof normal pointing up, x = y × z along the purlins; the
+''' rafters are ordered so that the second lies on the positive x side of the first, on whose centre
+''' line the origin lies, under the lowest purlin.
 ''' </summary>
 Public MustInherit Class RoofAntiSagBase1
     Inherits ColdRolledRuleBase
@@ -198,7 +199,7 @@ Public MustInherit Class RoofAntiSagBase1
     Protected Overrides Sub SupplyProperties()
         MyBase.SupplyProperties()
         With JointProperties
-            .Add("RoofSystemType", "MidSpan", ePersistency.Persistent, 1, Nothing, True, True)
+            .Add("RoofSystemType", "Standard", ePersistency.Persistent, 1, Nothing, True, True)
             .Add("RoofCondition", "Standard", ePersistency.Persistent, 1, Nothing, True, True)
             .Add("CantileverPosition", "Right", ePersistency.Persistent, 1, Nothing, True, True)
             .Add("CantileverOffset", 0.0, ePersistency.Persistent, 1, New NonNegativeValidation, True, True)
@@ -218,7 +219,7 @@ Public MustInherit Class RoofAntiSagBase1
     End Sub
 
     ''' <summary>
-    ''' "MidSpan", "ThirdSpan" or "UserDefined".
+    ''' "Standard", "MidSpan", "ThirdSpan" or "UserDefined".
     ''' </summary>
     Public Property RoofSystemType() As String
         Get
@@ -410,7 +411,8 @@ Public MustInherit Class RoofAntiSagBase1
     End Property
 
     ''' <summary>
-    ''' The distance between the two rafters; on a cantilever the reach of the purlins beyond the rafter.
+    ''' The distance between the two rafters; on a cantilever the farthest reach of the purlins beyond
+    ''' the rafter.
     ''' </summary>
     Public Property RoofBaySpan() As Double
         Get
@@ -612,8 +614,7 @@ Public MustInherit Class RoofAntiSagBase1
         ' Up the slope: the rafter's direction without its part along the purlins.
         Dim YAxis As d.Vector3d = ConstructionHelpers.ConstructVector3d(m_Rafter1.getSysCSStart().XAxis)
         Dim Along As d.Vector3d = ConstructionHelpers.ConstructVector3d(XAxis)
-        Along.Multiply(YAxis.DotProduct(XAxis))
-        Along.Multiply(-1.0)
+        Along.Multiply(-YAxis.DotProduct(XAxis))
         YAxis = YAxis.Add(Along)
         YAxis.Normalize()
         If YAxis.z < 0 Then YAxis.Multiply(-1.0)
@@ -624,25 +625,14 @@ Public MustInherit Class RoofAntiSagBase1
         End If
 
         Dim FirstCentre As d.Point3d = GeometryHelpers.CrossSectionCentre(m_Rafter1, a.eBeamEnd.kStart)
+        m_RoofBaySpan = 0.0
         If IsCantilever Then
-            ' x points to where the purlins reach farthest from the rafter.
-            Dim Reach As Double = 0
+            ' The reach of the purlins beyond the rafter, on either side.
             For Each Purlin As a.StraightBeam In Selected
                 For Each PurlinEnd As d.Point3d In New d.Point3d() {Purlin.StartPoint, Purlin.EndPoint}
-                    Dim Distance As Double = PurlinEnd.Subtract(FirstCentre).DotProduct(XAxis)
-                    If Math.Abs(Distance) > Math.Abs(Reach) Then Reach = Distance
+                    m_RoofBaySpan = Math.Max(m_RoofBaySpan, Math.Abs(PurlinEnd.Subtract(FirstCentre).DotProduct(XAxis)))
                 Next
             Next
-            If Reach < 0 Then
-                XAxis.Multiply(-1.0)
-                ZAxis.Multiply(-1.0)
-                YAxis = ZAxis.CrossProduct(XAxis)
-                If YAxis.z < 0 Then
-                    YAxis.Multiply(-1.0)
-                    ZAxis.Multiply(-1.0)
-                End If
-            End If
-            m_RoofBaySpan = Math.Abs(Reach)
         Else
             Dim Span As Double = GeometryHelpers.CrossSectionCentre(m_Rafter2, a.eBeamEnd.kStart).Subtract(FirstCentre).DotProduct(XAxis)
             If Span < 0 Then
@@ -676,20 +666,22 @@ Public MustInherit Class RoofAntiSagBase1
     End Sub
 
     ''' <summary>
-    ''' The setting-outs of the mid-span (half the span) and third-span (thirds) systems.
+    ''' The setting-outs (the gaps between the rows, from the first rafter) of the mid-span and
+    ''' third-span systems.
     ''' </summary>
     Private Sub SetStandardSettingOuts()
+        Dim Rows As Integer
         Select Case RoofSystemType
             Case "MidSpan"
-                SettingOut1 = RoofBaySpan / 2.0
-                SettingOut2 = 0.0
+                Rows = 2
             Case "ThirdSpan"
-                SettingOut1 = RoofBaySpan / 3.0
-                SettingOut2 = RoofBaySpan / 3.0
+                Rows = 3
             Case Else
                 Exit Sub
         End Select
-        SettingOut3 = 0.0
+        SettingOut1 = RoofBaySpan / Rows
+        SettingOut2 = RoofBaySpan / Rows
+        SettingOut3 = IIf(Rows = 3, RoofBaySpan / Rows, 0.0)
         SettingOut4 = 0.0
     End Sub
 #End Region
@@ -816,7 +808,7 @@ Public MustInherit Class RoofAntiSagBase1
     End Function
 
     Private Shared Function Number(ByVal Value As Object) As Double
-        If Value Is Nothing Then Return 0.0
+        If Value Is Nothing OrElse Not IsNumeric(Value) Then Return 0.0
         Return CDbl(Value)
     End Function
 #End Region

@@ -6,7 +6,7 @@ Imports a = AstSTEELAUTOMATIONLib
 ''' ridge). Query selects the two apex purlins, then the existing ties to follow or, on Escape, the
 ''' two rafters of the bay. CreateObjects builds a roof system on each side of the apex (x along the
 ''' purlins, y up the slope towards the apex, z the roof normal pointing up; the origin lies under
-''' the purlin, in the plane of the first rafter or of the purlins' start), the slope, the width of
+''' the purlin, in the plane of the rafter or purlin end at the low x end), the slope, the width of
 ''' the bay and the points where the existing ties cross the first purlin.
 ''' </summary>
 Public MustInherit Class RoofApexTieBase1
@@ -51,6 +51,8 @@ Public MustInherit Class RoofApexTieBase1
             .Add("RestraintType", "AN", ePersistency.Persistent, 1, Nothing, True, False)
             .Add("LotOrPhase", "", ePersistency.Persistent, 1, Nothing, True, False)
             .Add(P_NUMBER_OF_EXISTING_ITEMS, 0, ePersistency.Persistent, 1, Nothing, False, False)
+            ' The purlin's profile key selects the row of the template table.
+            .Add("Purlin", "", ePersistency.Persistent, 1, Nothing, False, True, eTemplateMatching.Table)
         End With
     End Sub
 
@@ -191,7 +193,8 @@ Public MustInherit Class RoofApexTieBase1
 
 #Region "Host calls"
     ''' <summary>
-    ''' Selects the two apex purlins, then the existing ties, or (Escape) the two rafters.
+    ''' Selects the two apex purlins, then the existing ties, or (Escape) the two rafters; the template
+    ''' row of the purlin section gives the inputs.
     ''' </summary>
     Public Overrides Sub Query(ByVal pAstUI As a.AstUI)
         MyBase.Query(pAstUI)
@@ -217,6 +220,8 @@ Public MustInherit Class RoofApexTieBase1
         End Try
         ThisJoint.InputObjects = Inputs
         Me(P_NUMBER_OF_EXISTING_ITEMS).Value = NumberOfTies
+        Me("Purlin").Value = CType(Inputs(0), a.IBeam).getProfType().getKey()
+        CheckTemplateTable()
     End Sub
 
     ''' <summary>
@@ -231,19 +236,16 @@ Public MustInherit Class RoofApexTieBase1
         m_PurlinData = ColdRolledSectionData.Read(m_Purlin1, ManufacturerName, 11)
         ColdRolledSectionData.Read(m_Purlin2, ManufacturerName, 11)
 
-        Dim XAxis As d.Vector3d = ConstructionHelpers.ConstructVector3d(m_Purlin1.getSysCSStart().XAxis)
-        XAxis.Normalize()
+        ' x follows from the first purlin's slope: y climbs to the apex and z points up.
         Dim Start As d.Point3d = GeometryHelpers.CrossSectionCentre(m_Purlin1, a.eBeamEnd.kStart)
+        Dim XAxis As d.Vector3d = ApexSystem(m_Purlin1, m_Purlin2, m_Purlin1.getSysCSStart().XAxis, Start).XAxis
         m_ExistingItems = ThisJoint.CreateObjectsArray()
         If NumberOfExistingItems = 0 Then
             Dim FirstRafter As d.Point3d = GeometryHelpers.CrossSectionCentre(Inputs(2), a.eBeamEnd.kStart)
-            Dim Width As Double = GeometryHelpers.CrossSectionCentre(Inputs(3), a.eBeamEnd.kStart).Subtract(FirstRafter).DotProduct(XAxis)
-            If Width < 0 Then
-                XAxis.Multiply(-1.0)
-                FirstRafter = GeometryHelpers.CrossSectionCentre(Inputs(3), a.eBeamEnd.kStart)
-            End If
+            Dim SecondRafter As d.Point3d = GeometryHelpers.CrossSectionCentre(Inputs(3), a.eBeamEnd.kStart)
+            Dim Width As Double = SecondRafter.Subtract(FirstRafter).DotProduct(XAxis)
             m_RoofWidth = Math.Abs(Width)
-            Start = FirstRafter
+            Start = IIf(Width < 0, SecondRafter, FirstRafter)
         Else
             For Index As Integer = 2 To NumberOfExistingItems + 1
                 m_ExistingItems.Add(Inputs(Index))

@@ -6,8 +6,8 @@ Imports a = AstSTEELAUTOMATIONLib
 ''' eaves hanger between the side rails of one wall bay). Query selects the two columns, the rails
 ''' and the optional eaves beam on top; CreateObjects sorts the rails from the bottom up, builds the
 ''' wall system and reads the accessories data of the rail standard and of the eaves beam. The wall
-''' system: x along the rails from the first column to the second, y up, z out of the wall; its
-''' origin lies on the first column at the lowest rail's centre line.
+''' system: x along the rails from the first column to the second, y up, z = x × y normal to the
+''' wall; its origin lies on the first column at the lowest rail's centre line.
 ''' </summary>
 Public MustInherit Class SideAntiSagBase2
     Inherits ASRuleBase
@@ -276,6 +276,8 @@ Public MustInherit Class SideAntiSagBase2
     Public Overrides Sub CreateObjects()
         MyBase.CreateObjects()
         m_ResultObjects = ThisJoint.CreateObjectsArray()
+        ' One row gap per setting-out (the rules use up to five), all 0 until the rule fills them.
+        ReDim m_SettingOut(4)
         Dim Inputs As a.AstObjectsArr = ThisJoint.InputObjects
         m_Support1 = Inputs(0)
         m_Support2 = Inputs(1)
@@ -297,7 +299,7 @@ Public MustInherit Class SideAntiSagBase2
             m_EavesBraceData.SetBeamData(ColdRolledSectionData.Read(m_EavesBeam, ManufacturerName, 12))
         End If
 
-        ' x from the first column to the second along the rails, y up, z out of the wall.
+        ' x from the first column to the second along the rails, y up, z normal to the wall.
         Dim FirstCentre As d.Point3d = GeometryHelpers.CrossSectionCentre(m_Support1, a.eBeamEnd.kStart)
         Dim XAxis As d.Vector3d = ConstructionHelpers.ConstructVector3d(Selected(0).getSysCSStart().XAxis)
         XAxis.Normalize()
@@ -310,7 +312,7 @@ Public MustInherit Class SideAntiSagBase2
 #End Region
 
     ''' <summary>
-    ''' The coordinate system with x along the rails, y up and z out of the wall, at the lowest
+    ''' The coordinate system with x along the rails, y up and z = x × y, at the lowest
     ''' rail's centre line where it crosses the plane of the given point normal to x.
     ''' </summary>
     Friend Shared Function WallSystem(ByVal XAxis As d.Vector3d, ByVal Rails As IList(Of a.StraightBeam), ByVal AtPoint As d.Point3d) As d.CS3d

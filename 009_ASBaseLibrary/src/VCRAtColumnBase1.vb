@@ -6,7 +6,7 @@ Imports a = AstSTEELAUTOMATIONLib
 ''' side of one column, fixed to it). Query selects the column, the rails on its left, the rails on
 ''' its right and the eaves beam on each side (Escape: none). CreateObjects sorts the rails from the
 ''' bottom up, reads the accessories data of the rail standard and of the eaves beam, and builds the
-''' wall system: x along the left rails away from the column, y up, z out of the wall, the origin
+''' wall system: x along the left rails away from the column, y up, z = x × y, the origin
 ''' on the column at the lowest left rail's centre line.
 ''' </summary>
 Public MustInherit Class VCRAtColumnBase1

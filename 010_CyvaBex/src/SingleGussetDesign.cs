@@ -292,7 +292,7 @@ namespace CyvaBex
 
         private eJointStatus presizeWeldOnGusset(ref JointFillerData fillerData, JointDesignReport Report, ref RectangularBoltPattern BoltPattern, int nTorsorsIndex)
         {
-            eJointStatus nStatus = default(eJointStatus);
+            eJointStatus nStatus = eJointStatus.eJSHadErrors;
 
             // Used for connection plate, and for gusset plate welded on column.
             double dGussetThickness = 0.0;
@@ -911,7 +911,7 @@ namespace CyvaBex
 
         private eJointStatus presizeWeldOnColumn(ref JointFillerData fillerData, JointDesignReport Report, bool bMemberConnection, int nTorsorsIndex)
         {
-            eJointStatus nStatus = default(eJointStatus);
+            eJointStatus nStatus = eJointStatus.eJSHadErrors;
 
             double dConnecPlateThickness = fillerData.dPlateThickness;
             double dConnecPlateLength = m_dGussetLengthAtColumn;
@@ -1396,7 +1396,7 @@ namespace CyvaBex
         private eJointStatus presizeWeldAtBrace(ref JointFillerData fillerData, JointDesignReport Report,
             RectangularBoltPattern BoltPattern, int nTorsorsIndex)
         {
-            eJointStatus nStatus = default(eJointStatus);
+            eJointStatus nStatus = eJointStatus.eJSHadErrors;
 
             bool bMainBeamDirectionIsVertical = false;
             Utils.isMainBeamRotated((IBeam)Joint.InputObjects[1], (IBeam)Joint.InputObjects[0], out bMainBeamDirectionIsVertical, true);

@@ -11,7 +11,9 @@ INSERT INTO UK_SPT_ColdRolled_Profiles VALUES
     (3, 'CR_C', 'C20216', 'Standard', 1.6, 202, 64, 'C202', 1),
     (4, 'CR_C', 'C23220', 'Standard', 2.0, 232, 74, 'C232', 1),
     (5, 'L', 'L80x80x8', 'Standard', 8, 80, 80, 'L80', 0),
-    (6, 'L', 'L100x100x10', 'Standard', 10, 100, 100, 'L100', 0);
+    (6, 'L', 'L100x100x10', 'Standard', 10, 100, 100, 'L100', 0),
+    (7, 'HIS', 'HIS WCP', 'HIS', 1.6, 202, 64, 'WCP', 1),
+    (8, 'HIS', 'HIS FE', 'HIS', 1.6, 160, 50, 'FE', 0);
 
 -- Section data: 1 height (cleats: their leg), 4 and 5 lower and upper web gauge lines from the
 -- bottom, 10 flange gauge line, 13 hole diameter.
@@ -26,7 +28,9 @@ INSERT INTO UK_SPT_ColdRolled_Profiles_Data VALUES
     ('C202', 202, 64, 18, 46, 156, 0, 110, 0, 0, 32, 3, 0, 14),
     ('C232', 232, 74, 20, 46, 186, 0, 140, 0, 0, 37, 4, 0, 14),
     ('L80', 80, 80, 0, 40, 45, 0, 0, 0, 0, 45, 10, 0, 14),
-    ('L100', 100, 100, 0, 50, 55, 0, 0, 0, 0, 55, 12, 0, 18);
+    ('L100', 100, 100, 0, 50, 55, 0, 0, 0, 0, 55, 12, 0, 18),
+    ('WCP', 202, 64, 18, 46, 156, 0, 110, 0, 0, 32, 3, 0, 14),
+    ('FE', 160, 50, 0, 30, 130, 0, 0, 0, 0, 25, 3, 0, 14);
 
 -- Cleats per secondary section and length of the secondary ("Long": clear of the main member's
 -- face): 3 cleat section, 4 and 5 end distances top and bottom, 6 and 7 bolt diameters in the web
@@ -41,7 +45,9 @@ INSERT INTO UK_SPT_TrimmerConn_Cleats VALUES
     (3, 'C232', 'Long', 'L100x100x10', 35, 35, 16, 16, 1, 1),
     (4, 'C232', 'Short', 'L100x100x10', 35, 35, 16, 16, 1, 1),
     (5, 'Z202', 'Long', 'L80x80x8', 30, 30, 12, 12, 1, 1),
-    (6, 'Z202', 'Short', 'L80x80x8', 30, 30, 12, 12, 1, 1);
+    (6, 'Z202', 'Short', 'L80x80x8', 30, 30, 12, 12, 1, 1),
+    (7, 'WCP', 'Long', 'HIS FE', 30, 30, 12, 12, 1, 1),
+    (8, 'WCP', 'Short', 'HIS FE', 30, 30, 12, 12, 1, 1);
 
 -- Connection standard per secondary section: 1 and 2 countersunk bolts in the main and the secondary
 -- member, 3 packing plate section ("none": a flat plate), 4 its thickness, 7 end distance of the
@@ -53,7 +59,8 @@ CREATE TABLE UK_SPT_TrimmerConn_Standard (
 INSERT INTO UK_SPT_TrimmerConn_Standard VALUES
     ('C202', 1, 1, 'none', 3, 60, 0, 30, 30, 30),
     ('C232', 1, 1, 'none', 3, 70, 0, 35, 35, 35),
-    ('Z202', 1, 1, 'none', 3, 60, 0, 30, 30, 30);
+    ('Z202', 1, 1, 'none', 3, 60, 0, 30, 30, 30),
+    ('WCP', 0, 0, 'none', 3, 60, 0, 30, 30, 30);
 
 -- Template rows of the cold-rolled members used here (the tables are in asbase.sql).
 INSERT INTO UK2_TPT_TrimmerConnection_Single (Name, MainMember, SecondaryMember, SecEndSetout, Clearance, EndDist,

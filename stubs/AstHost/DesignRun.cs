@@ -14,6 +14,10 @@ namespace AstHost
     {
         public static int Run(string dll, Guid guid, Model model, Options options)
         {
+            // The joints utility library the module calls: the copy beside it (see JointsUtilities.Host.cs).
+            string utilities = Path.Combine(Path.GetDirectoryName(dll), "JointsUtilities9x64.dll");
+            if (File.Exists(utilities))
+                JointsUtilities.Register(utilities);
             INodeStressAppModule module = (INodeStressAppModule)new DotNetHelper.AstNetRuleLoader10().GetNSAModule(dll, guid);
             Console.WriteLine("module " + module.GetType().FullName);
 
@@ -97,7 +101,10 @@ namespace AstHost
             RulePage torsors = joint.CreateRulePage();
             module.GetUserTorsorsPage(torsors);
             if (torsors.hWnd != 0)
+            {
+                Console.WriteLine("torsors page");
                 shown.Add(torsors);
+            }
             RulePageArrayClass pages = new RulePageArrayClass();
             module.GetUserPages(pages, new PropertySheetDataClass());
             RulePageArrayClass settings = new RulePageArrayClass();
@@ -106,7 +113,8 @@ namespace AstHost
             foreach (RulePage page in pages) shown.Add(page);
             foreach (RulePage page in settings) shown.Add(page);
             foreach (RulePage page in shown)
-                Console.WriteLine("page " + HostWindow.Prompt(page.title));
+                if (page != torsors)
+                    Console.WriteLine("page " + HostWindow.Prompt(page.title));
             if (options.Pages)
                 HostWindow.ShowPages(module.ModuleName, shown, null, options.Picture);
             module.FreeUserTorsorsPage();

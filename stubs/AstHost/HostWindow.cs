@@ -16,6 +16,8 @@ namespace AstHost
         /// <summary>The prompt text of a prompt id (the number itself when the database has none).</summary>
         public static string Prompt(int id)
         {
+            if (id == 0)
+                return "";
             try
             {
                 string text = new DSCODBCCOMLib.OdbcUtilsClass().GetUPSString(id);
@@ -51,6 +53,7 @@ namespace AstHost
                 largest = new Size(Math.Max(largest.Width, control.Width), Math.Max(largest.Height, control.Height));
                 control.Location = new Point(0, 0);
                 tab.Controls.Add(control);
+                control.Show();
                 tabs.TabPages.Add(tab);
             }
             sheet.Controls.Add(tabs);
@@ -68,8 +71,13 @@ namespace AstHost
                 {
                     timer.Stop();
                     Save(window, picture);
-                    for (int i = Application.OpenForms.Count - 1; i >= 0; i--)
-                        Application.OpenForms[i].Close();
+                    List<Form> open = new List<Form>();
+                    foreach (Form form in Application.OpenForms)
+                        if (form.TopLevel)
+                            open.Insert(0, form);
+                    foreach (Form form in open)
+                        if (!form.IsDisposed)
+                            form.Close();
                 };
                 window.Load += delegate { timer.Start(); };
             }
@@ -81,7 +89,7 @@ namespace AstHost
         {
             Rectangle bounds = window.Bounds;
             foreach (Form open in Application.OpenForms)
-                if (open.Visible)
+                if (open.Visible && open.TopLevel)
                     bounds = Rectangle.Union(bounds, open.Bounds);
             bounds.Intersect(Screen.PrimaryScreen.Bounds);
             using (Bitmap bitmap = new Bitmap(bounds.Width, bounds.Height))

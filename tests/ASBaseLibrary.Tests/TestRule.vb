@@ -10,6 +10,13 @@ Friend Class TestRule
     Inherits ASRuleBase
 
     Shared Sub New()
+        RegisterInstallation()
+    End Sub
+
+    ''' <summary>
+    ''' Installs the host's settings, through which the library finds the rules database.
+    ''' </summary>
+    Friend Shared Sub RegisterInstallation()
         Try
             DotNetRoots.AstRegistry.registerInstallation()
         Catch ex As IO.IOException

@@ -43,6 +43,22 @@ Public Class TrimmerTests
     End Sub
 
     <Fact>
+    Public Sub ExploreDouble()
+        Dim Main As StraightBeamClass = Beam("CR_Z", "Z23220", 0, 0, 6000, 0, 2884)
+        Dim S1 As StraightBeamClass = Beam("CR_C", "C20216", 3000, 50, 3000, 4000, 2899)
+        Dim S2 As StraightBeamClass = Beam("CR_C", "C20216", 3000, -50, 3000, -4000, 2899)
+        Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnectionDouble, Main, S1, S2)
+        List(Joint)
+    End Sub
+
+    <Fact>
+    Public Sub ExploreBase()
+        Dim Main As StraightBeamClass = Beam("CR_C", "C20216", 3000, 0, 3000, 4000, 2899)
+        Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnectionBaseCleat, New AstUIPick(Main, Pt(3000, 100, 2899)))
+        List(Joint)
+    End Sub
+
+    <Fact>
     Public Sub Explore()
         Dim Main As StraightBeamClass = Beam("CR_Z", "Z23220", 0, 0, 6000, 0, 2884)
         Dim Secondary As StraightBeamClass = Beam("CR_C", "C20216", 3000, 50, 3000, 4000, 2899)

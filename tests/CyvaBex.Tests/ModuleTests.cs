@@ -1,0 +1,208 @@
+using System;
+using System.IO;
+using System.Windows.Forms;
+using AstSTEELAUTOMATIONLib;
+using Xunit;
+
+namespace CyvaBex.Tests
+{
+    /// <summary>The design modules as the host drives them: check, presize, situation dialogs and pages.</summary>
+    public class ModuleTests
+    {
+        /// <summary>A joint of the module's kind: a beam on a girder's web, a girder with a beam on each side,
+        /// two collinear beams, or a column with a beam and two diagonals.</summary>
+        internal static JointModel Model(INodeStressAppModule module, string kind, double V)
+        {
+            JointModel model = new JointModel(module.GetType().Name);
+            switch (kind)
+            {
+                case "beam":
+                    model.Beam("W", "W16X31", "A992", new[] { -1500.0, 0, 0 }, new[] { 1500.0, 0, 0 });
+                    model.Beam("W", "W12X26", "A992", new[] { 0.0, 4000, 0 }, new[] { 0.0, 0, 0 });
+                    break;
+                case "twoBeams":
+                    model.Beam("W", "W16X31", "A992", new[] { -1500.0, 0, 0 }, new[] { 1500.0, 0, 0 });
+                    model.Beam("W", "W12X26", "A992", new[] { 0.0, 4000, 0 }, new[] { 0.0, 0, 0 });
+                    model.Beam("W", "W12X26", "A992", new[] { 0.0, -4000, 0 }, new[] { 0.0, 0, 0 });
+                    break;
+                case "splice":
+                    model.Beam("W", "W16X31", "A992", new[] { -4000.0, 0, 0 }, new[] { 0.0, 0, 0 });
+                    model.Beam("W", "W16X31", "A992", new[] { 4000.0, 0, 0 }, new[] { 0.0, 0, 0 });
+                    break;
+                default:
+                    model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, 0 }, new[] { 0.0, 0, 4000 });
+                    model.Beam("W", "W16X31", "A992", new[] { 0.0, 0, 3000 }, new[] { 5000.0, 0, 3000 });
+                    model.Beam("L", "L100x100x10", "A36", new[] { 3000.0, 0, 0 }, new[] { 200.0, 0, 2800 });
+                    model.Beam("L", "L100x100x10", "A36", new[] { -3000.0, 0, 0 }, new[] { -200.0, 0, 2800 });
+                    break;
+            }
+            model.Load(module, 1, 0, 10, V);
+            model.Load(module, 2, 0, 10, V);
+            return model;
+        }
+
+        static INodeStressAppModule Create(string name)
+        {
+            return (INodeStressAppModule)Activator.CreateInstance(typeof(ClipAngleDesign).Assembly.GetType("CyvaBex." + name));
+        }
+
+        [Theory]
+        [InlineData("ClipAngleDesign", "beam", "Clip Angle")]
+        [InlineData("ClipAngleSkewedDesign", "beam", "Skewed Clip Angle")]
+        [InlineData("ShearPlateDesign", "beam", "Shear Plate")]
+        [InlineData("ShearPlateNewDesign", "beam", "Shear Plate")]
+        [InlineData("SingleSideEndPlateDesign", "beam", "Single-Side End Plate")]
+        [InlineData("GableWallEPDesign", "beam", "Gable Wall")]
+        [InlineData("MomentEndPlateDesign", "beam", "Moment End Plate")]
+        [InlineData("FrontPlateSpliceDesign", "splice", "Front-Plate Splice")]
+        [InlineData("SpliceJointDesign", "splice", "Splice")]
+        [InlineData("DoubleSideClipAngleDesign", "twoBeams", "Double-Side Clip Angle")]
+        [InlineData("DoubleSideEndPlateDesign", "twoBeams", "Double-Side End Plate")]
+        [InlineData("ThroughPlateDesign", "twoBeams", "Through Plate")]
+        [InlineData("SingleGussetDesign", "bracing", "Single Gusset")]
+        [InlineData("BracingToPlateDesign", "bracing", "Bracing to Plate")]
+        [InlineData("DoubleGussetDesign", "bracing", "Double Gusset")]
+        public void CheckJointWritesTheReports(string module, string kind, string title)
+        {
+            INodeStressAppModule m = Create(module);
+            string report;
+            eJointStatus status = Model(m, kind, 60).Check(m, out report);
+            Assert.True(File.Exists(m.GetLastReportFilename(false)));
+            Assert.Contains(title, report, StringComparison.OrdinalIgnoreCase);
+            Assert.Contains("LRFD", report);
+        }
+    
+
+        /// <summary>A W12X26 on the web of a W16X31 girder with a 3/8 in shear plate of A36 beside its web.</summary>
+        static eJointStatus ShearPlate(double V, out string report)
+        {
+            ShearPlateDesign m = new ShearPlateDesign();
+            JointModel model = Model(m, "beam", V);
+            model.CreatedPlate("LugPlate#1", "A36", 115, 230, 9.525, new[] { 2.92, 3.5 + 57.5, 0 }, new[] { 0.0, 1, 0 }, new[] { 1.0, 0, 0 });
+            model.Param("HorizEdgeDistEnd", 45.0);
+            return model.Check(m, out report);
+        }
+
+        [Fact]
+        public void CheckJointFailsUnderTooLargeAShear()
+        {
+            string report;
+            Assert.Equal(0, (int)ShearPlate(60, out report));
+            Assert.Contains("[Check]Max-V : 211.93kN (Weld checking on main beam)", report);
+            Assert.Equal(1, (int)ShearPlate(400, out report));
+            string failed = report.Substring(report.IndexOf("Failed verifications"));
+            Assert.Contains("Bolt Strength Verification", failed);
+            Assert.Contains("Weld checking on main beam", failed);
+        }
+
+        [Fact]
+        public void SettingsChooseAsdAndTheHtmlReport()
+        {
+            ClipAngleDesign m = new ClipAngleDesign();
+            JointModel model = Model(m, "beam", 60);
+            model.Joint.SetJointNSAModuleSpecificData(m, 1, "DefaultNAStandard");
+            model.Joint.SetJointNSAModuleSpecificData(m, 1, "ReportFormat");
+            string report;
+            model.Check(m, out report);
+            Assert.EndsWith(".html", m.GetLastReportFilename(false));
+            Assert.True(File.Exists(m.GetLastReportFilename(false)));
+            Assert.Contains("ASD", report);
+            Assert.DoesNotContain("LRFD", report);
+        }
+
+        [Theory]
+        [InlineData("ShearPlateDesign", "beam", "BoltsDiameter")]
+        [InlineData("ShearPlateNewDesign", "beam", "BoltsDiameter")]
+        [InlineData("GableWallEPDesign", "beam", "PlateThickness")]
+        [InlineData("MomentEndPlateDesign", "beam", "PlateThickness")]
+        [InlineData("FrontPlateSpliceDesign", "splice", "PlateThickness")]
+        [InlineData("SpliceJointDesign", "splice", null)]
+        [InlineData("DoubleSideEndPlateDesign", "twoBeams", null)]
+        [InlineData("ThroughPlateDesign", "twoBeams", null)]
+        [InlineData("BracingToPlateDesign", "bracing", null)]
+        [InlineData("DoubleGussetDesign", "bracing", null)]
+        [InlineData("SingleGussetDesign", "bracing", "BeamGussetWeldTh")]
+        public void PresizeJointWritesTheReports(string module, string kind, string sizedParameter)
+        {
+            INodeStressAppModule m = Create(module);
+            JointModel model = Model(m, kind, 60);
+            m.Joint = model.Joint;
+            m.PresizeJoint();
+            Assert.True(File.Exists(m.GetLastReportFilename(false)));
+            bool exists = false;
+            if (sizedParameter != null)
+            {
+                model.Joint.GetJointParam(sizedParameter, ref exists);
+                Assert.True(exists);
+            }
+        }
+
+        [Fact]
+        public void FitterJointPresizeTakesTheSituationGap()
+        {
+            FitterJointDesign m = new FitterJointDesign();
+            JointModel model = Model(m, "beam", 60);
+            m.Joint = model.Joint;
+            model.Joint.SetOvrdJointParam(12.0, "GapBetMems");
+            model.Joint.SetOvrdJointParamAttr("GapBetMems", 1);
+            Assert.Equal(eJointStatus.eJointImplicitCheck, m.PresizeJoint());
+            bool exists = false;
+            Assert.Equal(12.0, model.Joint.GetJointParam("GapBetMems", ref exists));
+            Assert.Equal("", m.GetLastReportFilename(false));
+        }
+
+        [Theory]
+        [InlineData("ShearPlateParametersDlg", "axCheckBolts", "BoltsDiameter")]
+        [InlineData("ShearPlateNewParametersDlg", "axCheckBolts", "BoltsDiameter")]
+        [InlineData("ClipAngleParametersDlg", "axCheckBolts", "BoltsDiameter")]
+        [InlineData("ClipAngleSkewedParametersDlg", "axCheckBolts", "BoltsDiameter")]
+        [InlineData("DoubleSideClipAngleParametersDlg", "axCheckLongLegSide", "LongLegSideSide1")]
+        [InlineData("DoubleSideEndPlateParametersDlg", "axCheckClearance", "PlateClearance1")]
+        [InlineData("SingleSideEndPlateParametersDlg", "axCheckClearance", "PlateClearance")]
+        [InlineData("MomentEndPlateParametersDlg", "axCheckClearance", "PlateClearance")]
+        [InlineData("GableWallEPParametersDlg", "axCheckBolts", "BoltDiameter")]
+        [InlineData("FrontPlateSpliceParametersDlg", "axCheckBolts", "BoltsDiameter")]
+        [InlineData("ThroughPlateParametersDlg", "axCheckCutBack1", "CutBack1")]
+        [InlineData("SpliceJointParametersDlg", "axCheckClearance", "GapTo1stBeam")]
+        [InlineData("FitterJointParametersDlg", "axCheckGap", "GapBetMems")]
+        [InlineData("SingleGussetParametersDlg", "axCheckCutBack", "DistBtwBeams")]
+        [InlineData("BracingToPlateParametersDlg", "axCheckCutBack", "CutBack")]
+        [InlineData("DoubleGussetParametersDlg", "axCheckCutBack1", "Dist2Diag1")]
+        [InlineData("TripleGussetParametersDlg", "axCheckCutBack3", "Dist2Diag3")]
+        public void SituationDialogWritesTheOverride(string dialog, string checkBox, string key)
+        {
+            ShearPlateDesign m = new ShearPlateDesign();
+            JointModel model = Model(m, "beam", 60);
+            m.Joint = model.Joint;
+            using (Form form = (Form)Activator.CreateInstance(typeof(ClipAngleDesign).Assembly.GetType("CyvaBex." + dialog)))
+            {
+                form.GetType().GetMethod("setJoint").Invoke(form, new object[] { m, false });
+                form.Show();
+                ((CheckBox)form.Controls[checkBox]).Checked = true;
+                Assert.Equal(1, model.Joint.GetOvrdJointParamAttr(key));
+                Assert.NotNull(model.Joint.GetOvrdJointParam(key));
+                form.Close();
+            }
+        }
+
+        [Fact]
+        public void SettingsPageStoresTheDesignStandard()
+        {
+            ShearPlateDesign m = new ShearPlateDesign();
+            JointModel model = Model(m, "beam", 60);
+            m.Joint = model.Joint;
+            RulePageArrayClass pages = new RulePageArrayClass();
+            PropertySheetData sheet = new PropertySheetDataClass();
+            m.GetUserPages(pages, sheet);
+            m.GetUserSettingsPages(pages, sheet);
+            RulePage torsors = new RulePageClass();
+            m.GetUserTorsorsPage(torsors);
+            Assert.Equal(88140, sheet.SheetPrompt);
+            NAStandardDlg settings = (NAStandardDlg)Control.FromHandle((IntPtr)pages[1].hWnd);
+            ((ComboBox)settings.Controls["gbReport"].Controls["cbDesignStandard"]).SelectedIndex = 1;
+            Assert.Equal(1, model.Joint.GetJointNSAModuleSpecificData(m, "DefaultNAStandard"));
+            m.FreeUserPages();
+            m.FreeUserTorsorsPage();
+        }
+    }
+}

@@ -50,10 +50,13 @@ namespace AstHost
                 PropertyInfo current = control.GetType().GetProperty("CurrentRule");
                 if (rule != null && current != null && current.CanWrite && current.GetValue(control, null) == null)
                     current.SetValue(control, rule, null);
-                largest = new Size(Math.Max(largest.Width, control.Width), Math.Max(largest.Height, control.Height));
                 control.Location = new Point(0, 0);
                 tab.Controls.Add(control);
                 control.Show();
+                largest = new Size(Math.Max(largest.Width, control.Width), Math.Max(largest.Height, control.Height));
+                foreach (Control child in control.Controls)
+                    largest = new Size(Math.Max(largest.Width, child.Right + 8), Math.Max(largest.Height, child.Bottom + 8));
+                control.Size = largest;
                 tabs.TabPages.Add(tab);
             }
             sheet.Controls.Add(tabs);

@@ -88,7 +88,7 @@ namespace CyvaBex.Tests
         {
             string report;
             Assert.Equal(0, (int)ShearPlate(60, out report));
-            Assert.Contains("[Check]Max-V : 211.93kN (Weld checking on main beam)", report);
+            Assert.True(report.Contains("[Check]Max-V : 211.93kN (Weld checking on main beam)"), report);
             Assert.Equal(1, (int)ShearPlate(400, out report));
             string failed = report.Substring(report.IndexOf("Failed verifications"));
             Assert.Contains("Bolt Strength Verification", failed);
@@ -203,6 +203,23 @@ namespace CyvaBex.Tests
             Assert.Equal(1, model.Joint.GetJointNSAModuleSpecificData(m, "DefaultNAStandard"));
             m.FreeUserPages();
             m.FreeUserTorsorsPage();
+        }
+    
+
+        [Fact]
+        public void LoadsPageAddsALoadingCase()
+        {
+            ShearPlateDesign m = new ShearPlateDesign();
+            JointModel model = Model(m, "beam", 60);
+            m.Joint = model.Joint;
+            RulePageArrayClass pages = new RulePageArrayClass();
+            m.GetUserPages(pages, new PropertySheetDataClass());
+            Assert.Equal(88136, pages[0].title);
+            int before = model.Joint.GetJointNSAModuleLoadingCases(m).Count;
+            TorsorsDlg torsors = (TorsorsDlg)Control.FromHandle((IntPtr)pages[0].hWnd);
+            ((Button)torsors.Controls["btnAddLoading"]).PerformClick();
+            Assert.Equal(before + 1, model.Joint.GetJointNSAModuleLoadingCases(m).Count);
+            m.FreeUserPages();
         }
     }
 }

@@ -321,9 +321,11 @@ namespace AstSTEELAUTOMATIONLib
             return M.CS(o, x, M.Cross(n, x), n);
         }
 
-        /// <summary>Where this beam meets the other one: the coordinate system of this beam's cut
-        /// (origin where its axis meets the other beam's face, x pointing into this beam) and the
-        /// other beam's face there (z the face's outward normal), and the ends concerned.</summary>
+        /// <summary>Where this beam meets the other one: the coordinate system of this beam's cut at
+        /// the other beam's face (origin where this beam's axis, system or physical, meets the face;
+        /// z the normal of the cut plane, pointing out of this beam into the other one; y this
+        /// beam's section height in the cut plane; x = y × z), the other beam's face there (z its
+        /// outward normal, x the other beam's axis), and the ends concerned.</summary>
         public void getCutOuterCS(bool atPhysicalEnd, IBeam otherBeam, ref ICS3d cutCS, ref ICS3d otherFaceCS,
                                   ref eBeamEnd thisEnd, ref eBeamEnd otherEnd, bool outerFace = true)
         {
@@ -340,12 +342,16 @@ namespace AstSTEELAUTOMATIONLib
             double d;
             other.FaceTowards(M.Sub(M.Add(endPoint, M.Mul(into, SysLength)), there), out n, out d);
             double[] facePoint = M.Add(M.Add(there, other.Sys2Phys()), M.Mul(n, outerFace ? d : 0.0));
+            if (atPhysicalEnd)
+                endPoint = M.Add(endPoint, Sys2Phys());
             double t = M.LinePlane(endPoint, into, facePoint, n);
             double[] cut = double.IsNaN(t) ? endPoint : M.Add(endPoint, M.Mul(into, t));
-            if (atPhysicalEnd)
-                cut = M.Add(cut, Sys2Phys());
-            double[][] f = M.Frame(into, a[2]);
-            cutCS = M.CS(cut, f[0], f[1], f[2]);
+            double[] z = M.Mul(n, -1.0);
+            double[] y = M.Sub(a[2], M.Mul(z, M.Dot(a[2], z)));
+            if (M.Length(y) < 1e-9)
+                y = M.Sub(a[1], M.Mul(z, M.Dot(a[1], z)));
+            y = M.Unit(y);
+            cutCS = M.CS(cut, M.Cross(y, z), y, z);
             double[][] g = M.Frame(other.Axes[0], n);
             otherFaceCS = M.CS(cut, g[0], g[1], g[2]);
         }

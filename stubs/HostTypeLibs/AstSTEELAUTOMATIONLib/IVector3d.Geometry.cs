@@ -21,7 +21,7 @@ namespace AstSTEELAUTOMATIONLib
         double GetAngle(IVector3d vector);
         double GetAngleWithReference(IVector3d vector, IVector3d reference);
         bool IsParallelWith(IVector3d vector);
-        bool IsParallelTo(IVector3d vector, double tolerance);
+        bool IsParallelTo(IVector3d vector, double tolerance = 1e-6);
         bool IsCodirectionalWith(IVector3d vector);
         bool IsCodirectionalWithTol(IVector3d vector, double tolerance);
         bool IsPerpendicularTo(IVector3d vector);

@@ -89,7 +89,7 @@ namespace DSCGEOMCOMLib
         }
 
         // Parallel in either sense, within tolerance (radians).
-        public bool IsParallelTo(IVector3d vector, double tolerance)
+        public bool IsParallelTo(IVector3d vector, double tolerance = Geom.AngleTolerance)
         {
             double angle = GetAngle(vector);
             return angle <= tolerance || angle >= Math.PI - tolerance;

@@ -19,7 +19,7 @@ Public Class ZenreNiaRoofDiagonalPage
                 Dim numberOfPurlins As Long = m_ThisRule.NumberOfPurlins
                 ' Offers levels 1 to NumberOfPurlins - 1, so five purlins give four entries.
                 For i As Integer = 1 To numberOfPurlins - 1
-                    DbPurlinLevelsList.AddItems(ASBaseLibrary.DatabaseUtilities.GetUPSString(83905) & " " & i)
+                    DbPurlinLevelsList.AddItems(ASBaseLibrary.GeneralHelpers.DatabaseUtilities.GetUPSString(83905) & " " & i)
                 Next
 
                 UpdateDisplay()

@@ -7,8 +7,6 @@ Imports DSCODBCCOMLib
 Imports DSCGEOMCOMLib
 Imports AstSTEELAUTOMATIONLib
 
-<ClassInterface(ClassInterfaceType.None)> _
-<Guid("e9ccf241-8cce-4b90-a7ba-30c7dc5a476e")> _
 <ComClass(ZenreNiaVCRatColumn.ClassId, ZenreNiaVCRatColumn.InterfaceId, ZenreNiaVCRatColumn.EventsId)> _
 Partial Public Class ZenreNiaVCRatColumn
     Inherits VCRAtColumnBase1
@@ -17,8 +15,8 @@ Partial Public Class ZenreNiaVCRatColumn
 
 #Region "COM GUIDs"
     ''' <summary>
-    ''' Must stay identical to the string in the Guid attribute above the class. COM clients
-    ''' registered against this value stop finding the class if only one of the two changes.
+    ''' The class's CLSID, given to COM by the ComClass attribute above the class. COM clients
+    ''' registered against this value stop finding the class if it changes.
     ''' </summary>
     Public Const ClassId As String = "e9ccf241-8cce-4b90-a7ba-30c7dc5a476e"
     ''' <summary>

@@ -148,7 +148,7 @@ Partial Public Class TalvedexRoofAntiSag
                 PBoltX.ItemNumber = PackingPlateCommodity
             End If
             ResultObjects.Add(PBoltX)
-            minHight = PBoltX.getProfType().getGeometricalData(eProfCommonData.PROF_Height)
+            minHight = PBoltX.getProfType().getGeometricalData(AstSTEELAUTOMATIONLib.eProfCommonData.PROF_Height)
         Else
             ' The existing cleat's start point is taken into beam coordinates, and its |y| minus
             ' the web thickness is the stand-off already used. Example: y = -14 with thickness 2
@@ -176,7 +176,7 @@ Partial Public Class TalvedexRoofAntiSag
             refrenceCS.RotateCSAroundX(Math.PI)
             ' For hot-rolled beams, a ray starts far out along beam Y at half the profile height
             ' and points back along -Y to find the beam face. No hit cancels the rule.
-            pointPointerCS3.Create(0, 99999, m_EavesBeam.getProfType.getGeometricalData(eProfCommonData.PROF_Height) / 2)
+            pointPointerCS3.Create(0, 99999, m_EavesBeam.getProfType.getGeometricalData(AstSTEELAUTOMATIONLib.eProfCommonData.PROF_Height) / 2)
             pointPointerCS3.TransformBy(beamCS.Matrix3d)
             EavesBeamFace.Direction.setFrom(beamCS.YAxis)
             EavesBeamFace.Direction.Multiply(-1)
@@ -245,7 +245,7 @@ Partial Public Class TalvedexRoofAntiSag
             If bStrutFoundAtWeb = True AndAlso equalCleats = False Then
                 ' A new cleat beside a non-equal existing one also stands off by that cleat's base
                 ' width.
-                currentStrutSetOut = outStraightBeamCleat.getProfType().getGeometricalData(eProfCommonData.PROF_Base)
+                currentStrutSetOut = outStraightBeamCleat.getProfType().getGeometricalData(AstSTEELAUTOMATIONLib.eProfCommonData.PROF_Base)
             Else
                 currentStrutSetOut = 0
             End If

@@ -986,6 +986,7 @@ Public MustInherit Class ApexTieLanriLor
     ''' existing ties.
     ''' </summary>
     Private Sub CalcTiePositions()
+        m_TiePositions.Clear()
         If Me(JS_DESIGN_SYSTEM_EXIST).Value = eDesignSystemExist.kDSNotExist Then
             Dim RafterOrigin As New DSCGEOMCOMLib.Point3d
             Dim m_Purlin2CSOrigin As New DSCGEOMCOMLib.Point3d

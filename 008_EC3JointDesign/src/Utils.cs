@@ -207,7 +207,7 @@ namespace EC3JointDesign
                 int entity = 0;
                 int key = 0;
                 int section = 0;
-                uDist.getKeys(ref entity, ref key, ref section);
+                uDist.getKeys(ref key, ref entity, ref section);
 
                 // Only these distance-unit keys count as imperial; any other key, including an
                 // unrecognised one, is treated as metric.

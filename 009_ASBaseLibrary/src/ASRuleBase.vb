@@ -161,10 +161,11 @@ Public MustInherit Class ASRuleBase
 #Region "Host calls"
 
     ''' <summary>
-    ''' Starts a new placement. The derived rules select their inputs themselves after this call.
+    ''' Starts a new placement from the defaults table. The derived rules select their inputs themselves after this call.
     ''' </summary>
     Public Overridable Sub Query(ByVal pAstUI As a.AstUI) Implements a.IRule.Query
         m_HasRun = False
+        ReadNonPersistentDefaults(True)
     End Sub
 
     ''' <summary>
@@ -279,9 +280,9 @@ Public MustInherit Class ASRuleBase
 
     ''' <summary>
     ''' Fills every not-saved property that has a column in the defaults table from its row
-    ''' "Default" (first column).
+    ''' "Default" (first column); on a new placement (AllProperties) the saved ones too.
     ''' </summary>
-    Private Sub ReadNonPersistentDefaults()
+    Private Sub ReadNonPersistentDefaults(Optional ByVal AllProperties As Boolean = False)
         If m_DefaultsTableName = "" Then Exit Sub
         Dim Columns As DataColumnCollection = RulesDbAccess.GetColumns(m_DefaultsTableName)
         DefaultsTable.SetCurrent(m_DefaultsTableName)
@@ -291,7 +292,7 @@ Public MustInherit Class ASRuleBase
         DefaultsTable.SetCurrentKey(RowKey)
         For Each Column As DataColumn In Columns
             Dim Prop As JointProperty = m_JointProperties.Find(Column.ColumnName)
-            If Not Prop Is Nothing AndAlso Prop.Persistent <> ePersistency.Persistent Then
+            If Not Prop Is Nothing AndAlso (AllProperties OrElse Prop.Persistent <> ePersistency.Persistent) Then
                 Prop.SetFromTable(DefaultsTable.GetAt(CShort(Column.Ordinal)))
             End If
         Next

@@ -55,8 +55,10 @@ Public MustInherit Class ColdRolledRuleBase
     Public Overrides Sub CreateObjects()
         MyBase.CreateObjects()
         m_ResultObjects = ThisJoint.CreateObjectsArray()
+        m_WeldRole = ConstructionHelpers.ConstructRole("Weld", a.eClassType.kWeld, False)
         ' One row gap per setting-out (the rules use up to five), all 0 until the rule fills them.
         ReDim m_SettingOut(4)
+        m_NumberOfRows = 0
     End Sub
 
     Public Property ManufacturerName() As String

@@ -96,10 +96,11 @@ Public Class Axis
 
     ''' <summary>
     ''' Where the axis meets the body of the beam. The body is the section box along the physical
-    ''' length, or along the whole infinite axis of the beam for eInfiniteBody. Only points ahead of
-    ''' the origin count unless BothDirections is set; of the entry and exit points the one nearest
-    ''' the origin is taken when FirstHit is set, otherwise the farthest. False, and Hit unchanged,
-    ''' when the axis misses.
+    ''' length, or along the whole infinite axis of the beam for eInfiniteBody. Points ahead of the
+    ''' origin count first unless BothDirections is set; a body wholly behind the origin is met there
+    ''' (the rules probe a member from a point far out on either side of it). Of the entry and exit
+    ''' points the one nearest the origin is taken when FirstHit is set, otherwise the farthest.
+    ''' False, and Hit unchanged, when the line misses.
     ''' </summary>
     Public Function IntersectWithBeam(ByVal Beam As a.IBeam, ByRef Hit As d.Point3d, Optional ByVal Context As a.eBodyContext = a.eBodyContext.kNormal, _
                                       Optional ByVal FirstHit As Boolean = True, Optional ByVal BothDirections As Boolean = False) As Boolean
@@ -132,10 +133,8 @@ Public Class Axis
         If Near > Far OrElse Double.IsInfinity(Near) Then Return False
 
         Dim Found As Double
-        If BothDirections Then
+        If BothDirections OrElse Far < 0 Then
             Found = IIf(FirstHit = (Math.Abs(Near) <= Math.Abs(Far)), Near, Far)
-        ElseIf Far < 0 Then
-            Return False
         ElseIf Near < 0 Then
             Found = Far
         Else

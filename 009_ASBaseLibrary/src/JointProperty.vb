@@ -230,9 +230,12 @@ Public Class JointPropertyList
         m_ByName(Name) = NewProperty
     End Sub
 
+    ''' <summary>
+    ''' The property at a position counted from 1, as the rules' per-node lists address it.
+    ''' </summary>
     Default Public ReadOnly Property Item(ByVal Index As Integer) As JointProperty
         Get
-            Return m_Properties(Index)
+            Return m_Properties(Index - 1)
         End Get
     End Property
 

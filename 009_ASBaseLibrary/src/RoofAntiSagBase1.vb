@@ -486,6 +486,15 @@ Public MustInherit Class RoofAntiSagBase1
     ''' </summary>
     Public Overrides Sub CreateObjects()
         MyBase.CreateObjects()
+        ' The bolt roles the derived rules create their bolts with.
+        m_StrutBoltsRole = ConstructionHelpers.ConstructRole(BoltRoleName & "#1", a.eClassType.kBolt, False)
+        m_EavesBoltsRole = ConstructionHelpers.ConstructRole(BoltRoleName & "#2", a.eClassType.kBolt, False)
+        m_EavesStiffBoltsRole = ConstructionHelpers.ConstructRole(BoltRoleName & "#3", a.eClassType.kBolt, False)
+        m_EavesBraceBolts1Role = ConstructionHelpers.ConstructRole(BoltRoleName & "#4", a.eClassType.kBolt, False)
+        m_EavesBraceBolts2Role = ConstructionHelpers.ConstructRole(BoltRoleName & "#5", a.eClassType.kBolt, False)
+        m_DiagonalBraceBoltsRole = ConstructionHelpers.ConstructRole(BoltRoleName & "#6", a.eClassType.kBolt, False)
+        ' The bolt that fixes a strut at each row and purlin (a purlin's bolt is shared by its struts).
+        ReDim m_StrutFixingBolts(4, NumberOfPurlins)
         Dim Inputs As a.AstObjectsArr = ThisJoint.InputObjects
         Dim Index As Integer = 0
         m_Rafter1 = Inputs(Index) : Index += 1

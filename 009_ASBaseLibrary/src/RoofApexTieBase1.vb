@@ -246,6 +246,7 @@ Public MustInherit Class RoofApexTieBase1
             Dim Width As Double = SecondRafter.Subtract(FirstRafter).DotProduct(XAxis)
             m_RoofWidth = Math.Abs(Width)
             Start = IIf(Width < 0, SecondRafter, FirstRafter)
+            SetStandardSettingOuts()
         Else
             For Index As Integer = 2 To NumberOfExistingItems + 1
                 m_ExistingItems.Add(Inputs(Index))

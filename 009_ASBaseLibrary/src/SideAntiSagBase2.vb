@@ -278,6 +278,8 @@ Public MustInherit Class SideAntiSagBase2
         m_ResultObjects = ThisJoint.CreateObjectsArray()
         ' One row gap per setting-out (the rules use up to five), all 0 until the rule fills them.
         ReDim m_SettingOut(4)
+        ' The bolt that fixes a strut at each row and rail (a rail's bolt is shared by its struts).
+        ReDim m_StrutFixingBolts(4, NumberOfRails)
         Dim Inputs As a.AstObjectsArr = ThisJoint.InputObjects
         m_Support1 = Inputs(0)
         m_Support2 = Inputs(1)
@@ -307,6 +309,12 @@ Public MustInherit Class SideAntiSagBase2
         If Span < 0 Then XAxis.Multiply(-1.0)
         m_BaySpan = Math.Abs(Span)
         m_SystemCS = WallSystem(XAxis, Selected, FirstCentre)
+        ' Depths across the wall count from the rails' face on the -z side: the rail lies between
+        ' z = 0 and its depth.
+        Dim RailCS As d.CS3d = Selected(0).PhysicalCSStart
+        Dim Depth As Double = Math.Abs(RailCS.ZAxis.DotProduct(m_SystemCS.ZAxis)) * m_RailData.Height + _
+            Math.Abs(RailCS.YAxis.DotProduct(m_SystemCS.ZAxis)) * Selected(0).getProfType().getGeometricalData(a.eProfCommonData.kWidth)
+        m_SystemCS.TranslateCS(ConstructionHelpers.ConstructVector3d(0.0, 0.0, -Depth / 2.0))
         m_SideRails = SortedBy(Selected, m_SystemCS, 1)
     End Sub
 #End Region

@@ -719,6 +719,7 @@ Public MustInherit Class MezzFloor
         v_LCSZ_from_Origin.z = m_MoveCSaboutZ
 
         ' With two or more hole rows, the pattern origin is offset by half the row spacing on Z.
+        m_HoleOrgZOffset = New DSCGEOMCOMLib.Vector3dClass
         If (m_NoOfHoles > 1) Then
             m_HoleOrgZOffset.setFrom(m_StructCs.ZAxis)
             m_HoleOrgZOffset.Multiply(m_CenterToCenter * 0.5)
@@ -744,6 +745,9 @@ Public MustInherit Class MezzFloor
         Dim iRoleCnt As Integer
         Dim indentLen As Double
 
+        ' The host rebuilds with the same rule, so the counts of the previous build start again.
+        m_NoOfPair = 0
+        m_CenterDistLastTwoFB = 0
 
         'Start Position
         vDir = New DSCGEOMCOMLib.Vector3dClass
@@ -940,6 +944,9 @@ Public MustInherit Class MezzFloor
         Dim dHoleOutOfBeam As Double
         Dim dRevertTieCenterToCsAxis As Double
 
+        m_TieRoleIncr = 1
+        m_NoOfHolesXdir = 1
+        m_vStaggered = New DSCGEOMCOMLib.Vector3dClass
 
         'Calculating Tie Length and Hole Direction
         vFromTieStartToEnd = New DSCGEOMCOMLib.Vector3dClass

@@ -573,67 +573,67 @@ Public Class TalvedexLatticeBeam
         MyBase.SupplyProperties()
         With JointProperties
             'Lacing
-            .Add("LacingProfileClassName", "", ePersistency.[Global], 1, , True, False)
-            .Add("LacingProfileSectionName", "", ePersistency.[Global], 1, , True, False)
-            .Add("LacingProfile", "", ePersistency.[Global], 1, , False, True)
-            .Add("SwapLacingSlopeDirection", 0, ePersistency.[Global], 1, , True, True)
-            .Add("RotateLacings", 0, ePersistency.[Global], 1, , True, True)
-            .Add("GapBetweenLacings", 0.0, ePersistency.[Global], 1, , True, True)
-            .Add("FabricationTolerance", 1.0, ePersistency.[Global], 1, , True, True)
-            .Add("TrimSystemLinesToChordFace", False, ePersistency.[Global], 1, , True, True)
+            .Add("LacingProfileClassName", "", ePersistency.SavedInModel, 1, , True, False)
+            .Add("LacingProfileSectionName", "", ePersistency.SavedInModel, 1, , True, False)
+            .Add("LacingProfile", "", ePersistency.SavedInModel, 1, , False, True)
+            .Add("SwapLacingSlopeDirection", 0, ePersistency.SavedInModel, 1, , True, True)
+            .Add("RotateLacings", 0, ePersistency.SavedInModel, 1, , True, True)
+            .Add("GapBetweenLacings", 0.0, ePersistency.SavedInModel, 1, , True, True)
+            .Add("FabricationTolerance", 1.0, ePersistency.SavedInModel, 1, , True, True)
+            .Add("TrimSystemLinesToChordFace", False, ePersistency.SavedInModel, 1, , True, True)
 
             '-------Additional Lacings-------
-            .Add("AdditionalLacingProfileClassName", "", ePersistency.[Global], 1, , True, False)
-            .Add("AdditionalLacingProfileSectionName", "", ePersistency.[Global], 1, , True, False)
-            .Add("AdditionalLacingProfile", "", ePersistency.[Global], 1, , False, True)
+            .Add("AdditionalLacingProfileClassName", "", ePersistency.SavedInModel, 1, , True, False)
+            .Add("AdditionalLacingProfileSectionName", "", ePersistency.SavedInModel, 1, , True, False)
+            .Add("AdditionalLacingProfile", "", ePersistency.SavedInModel, 1, , False, True)
 
             'Lacing Attributes
-            .Add("LotOrPhase", "", ePersistency.[Global], 1, , True, False)
-            .Add("LacingMaterial", "", ePersistency.Local, 1, , True, False)
-            .Add("LacingCoating", "", ePersistency.Local, 1, , True, False)
-            .Add("LacingName", "", ePersistency.Local, 1, , True, False)
-            .Add("LacingCommodity", "", ePersistency.Local, 1, , True, False)
-            .Add("LacingLeftModelRoleName", "", ePersistency.Local, 1, , True, False)
-            .Add("LacingMiddleModelRoleName", "", ePersistency.Local, 1, , True, False)
-            .Add("LacingRightModelRoleName", "", ePersistency.Local, 1, , True, False)
-            .Add("LacingOthers", "", ePersistency.Local, 1, , True, False)
+            .Add("LotOrPhase", "", ePersistency.SavedInModel, 1, , True, False)
+            .Add("LacingMaterial", "", ePersistency.Calculable, 1, , True, False)
+            .Add("LacingCoating", "", ePersistency.Calculable, 1, , True, False)
+            .Add("LacingName", "", ePersistency.Calculable, 1, , True, False)
+            .Add("LacingCommodity", "", ePersistency.Calculable, 1, , True, False)
+            .Add("LacingLeftModelRoleName", "", ePersistency.Calculable, 1, , True, False)
+            .Add("LacingMiddleModelRoleName", "", ePersistency.Calculable, 1, , True, False)
+            .Add("LacingRightModelRoleName", "", ePersistency.Calculable, 1, , True, False)
+            .Add("LacingOthers", "", ePersistency.Calculable, 1, , True, False)
 
             'set-out member
-            .Add("SetOutMemberMaterial", "", ePersistency.Local, 1, , True, False)
-            .Add("SetOutMemberCoating", "", ePersistency.Local, 1, , True, False)
-            .Add("SetOutMemberName", "", ePersistency.Local, 1, , True, False)
-            .Add("SetOutMemberCommodity", "", ePersistency.Local, 1, , True, False)
-            .Add("SetOutMemberTopModelRoleName", "", ePersistency.Local, 1, , True, False)
-            .Add("SetOutMemberBottomModelRoleName", "", ePersistency.Local, 1, , True, False)
-            .Add("SetOutMemberOthers", "", ePersistency.Local, 1, , True, False)
+            .Add("SetOutMemberMaterial", "", ePersistency.Calculable, 1, , True, False)
+            .Add("SetOutMemberCoating", "", ePersistency.Calculable, 1, , True, False)
+            .Add("SetOutMemberName", "", ePersistency.Calculable, 1, , True, False)
+            .Add("SetOutMemberCommodity", "", ePersistency.Calculable, 1, , True, False)
+            .Add("SetOutMemberTopModelRoleName", "", ePersistency.Calculable, 1, , True, False)
+            .Add("SetOutMemberBottomModelRoleName", "", ePersistency.Calculable, 1, , True, False)
+            .Add("SetOutMemberOthers", "", ePersistency.Calculable, 1, , True, False)
 
             'Upper Chord Weld Band
-            .Add("UpperWeldType", 9, ePersistency.Local, 1, , True, False)
-            .Add("UpperWeldSurfaceShape", 0, ePersistency.Local, 1, , True, False)
-            .Add("UpperWeldPreparation", 0, ePersistency.Local, 1, , True, False)
-            .Add("UpperWeldSize", 6.0, ePersistency.Local, 1, , True, False)
+            .Add("UpperWeldType", 9, ePersistency.Calculable, 1, , True, False)
+            .Add("UpperWeldSurfaceShape", 0, ePersistency.Calculable, 1, , True, False)
+            .Add("UpperWeldPreparation", 0, ePersistency.Calculable, 1, , True, False)
+            .Add("UpperWeldSize", 6.0, ePersistency.Calculable, 1, , True, False)
 
             'Lower Chord Weld Band
-            .Add("LowerWeldType", 9, ePersistency.Local, 1, , True, False)
-            .Add("LowerWeldSurfaceShape", 0, ePersistency.Local, 1, , True, False)
-            .Add("LowerWeldPreparation", 0, ePersistency.Local, 1, , True, False)
-            .Add("LowerWeldSize", 6.0, ePersistency.Local, 1, , True, False)
-            .Add("LowerWeldDistanceFromUpper", 0.1, ePersistency.Local, 1, , True, False)
+            .Add("LowerWeldType", 9, ePersistency.Calculable, 1, , True, False)
+            .Add("LowerWeldSurfaceShape", 0, ePersistency.Calculable, 1, , True, False)
+            .Add("LowerWeldPreparation", 0, ePersistency.Calculable, 1, , True, False)
+            .Add("LowerWeldSize", 6.0, ePersistency.Calculable, 1, , True, False)
+            .Add("LowerWeldDistanceFromUpper", 0.1, ePersistency.Calculable, 1, , True, False)
 
             'Weld Infos
-            .Add("WeldLocation", "Shop", ePersistency.Local, 1, , True, False)
-            .Add("WeldSingleLength", 0.0, ePersistency.Local, 1, , True, False)
-            .Add("WeldContinuous", 0, ePersistency.Local, 1, , True, False)
-            .Add("WeldText", "", ePersistency.Local, 1, , True, False)
+            .Add("WeldLocation", "Shop", ePersistency.Calculable, 1, , True, False)
+            .Add("WeldSingleLength", 0.0, ePersistency.Calculable, 1, , True, False)
+            .Add("WeldContinuous", 0, ePersistency.Calculable, 1, , True, False)
+            .Add("WeldText", "", ePersistency.Calculable, 1, , True, False)
 
             'ExtChord Properties
-            .Add("BottomChord", "", ePersistency.[Global], 1, , False, True, eTemplateMatching.TPCLMatchingInstruction)
-            .Add("TopChord", "", ePersistency.[Global], 1, , False, True, eTemplateMatching.TPClInstruction)
-            .Add("Type", "", ePersistency.[Global], 1, , False, False)
-            .Add("NumberOfNodes", 0, ePersistency.[Global], 1, , False, False)
+            .Add("BottomChord", "", ePersistency.SavedInModel, 1, , False, True, eTemplateMatching.TPCLMatchingInstruction)
+            .Add("TopChord", "", ePersistency.SavedInModel, 1, , False, True, eTemplateMatching.TPClInstruction)
+            .Add("Type", "", ePersistency.SavedInModel, 1, , False, False)
+            .Add("NumberOfNodes", 0, ePersistency.SavedInModel, 1, , False, False)
             Dim vTopChordEnd As eBeamEnd
             ' The default is the enum's zero value.
-            .Add("TopChordEnd", vTopChordEnd, ePersistency.[Global], 1, , False, False)
+            .Add("TopChordEnd", vTopChordEnd, ePersistency.SavedInModel, 1, , False, False)
         End With
 
     End Sub
@@ -653,18 +653,18 @@ Public Class TalvedexLatticeBeam
         m_RotateAdditionalLacings = New JointPropertyList
         Dim i As Integer
         For i = 0 To CInt(NumberOfNodes - 1)
-            m_LacingInserted.Add("LacingInserted_" & i, False, ePersistency.[Global], 1, , False, False)
-            m_FreeEdnDistances.Add("FreeEndDistances_" & i, 0.0, ePersistency.[Global], 1, , False, False)
-            m_AdditionalLaceClassNames.Add("AdditionalLaceClassName_" & i, "", ePersistency.[Global], 1, , False, False)
-            m_AdditionalLaceSectionNames.Add("AdditionalLaceSectionName_" & i, "", ePersistency.[Global], 1, , False, False)
-            m_AdditionalLacingWidths.Add("AdditionalLaceWidth_" & i, "", ePersistency.[Global], 1, , False, False)
-            m_RotateAdditionalLacings.Add("RotateAdditionalLacings_" & i, False, ePersistency.[Global], 1, , False, False)
+            m_LacingInserted.Add("LacingInserted_" & i, False, ePersistency.SavedInModel, 1, , False, False)
+            m_FreeEdnDistances.Add("FreeEndDistances_" & i, 0.0, ePersistency.SavedInModel, 1, , False, False)
+            m_AdditionalLaceClassNames.Add("AdditionalLaceClassName_" & i, "", ePersistency.SavedInModel, 1, , False, False)
+            m_AdditionalLaceSectionNames.Add("AdditionalLaceSectionName_" & i, "", ePersistency.SavedInModel, 1, , False, False)
+            m_AdditionalLacingWidths.Add("AdditionalLaceWidth_" & i, "", ePersistency.SavedInModel, 1, , False, False)
+            m_RotateAdditionalLacings.Add("RotateAdditionalLacings_" & i, False, ePersistency.SavedInModel, 1, , False, False)
         Next
 
         Dim lVersion As Integer
         lVersion = pFiler.readVersion
         For Each lJointProperty As JointProperty In m_LacingInserted
-            If lJointProperty.Persistent = ePersistency.[Global] Then
+            If lJointProperty.Persistent = ePersistency.SavedInModel Then
                 ' Entries newer than the stored version are skipped and keep their defaults.
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
@@ -672,35 +672,35 @@ Public Class TalvedexLatticeBeam
             End If
         Next
         For Each lJointProperty As JointProperty In m_FreeEdnDistances
-            If lJointProperty.Persistent = ePersistency.[Global] Then
+            If lJointProperty.Persistent = ePersistency.SavedInModel Then
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
                 End If
             End If
         Next
         For Each lJointProperty As JointProperty In m_AdditionalLaceClassNames
-            If lJointProperty.Persistent = ePersistency.[Global] Then
+            If lJointProperty.Persistent = ePersistency.SavedInModel Then
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
                 End If
             End If
         Next
         For Each lJointProperty As JointProperty In m_AdditionalLaceSectionNames
-            If lJointProperty.Persistent = ePersistency.[Global] Then
+            If lJointProperty.Persistent = ePersistency.SavedInModel Then
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
                 End If
             End If
         Next
         For Each lJointProperty As JointProperty In m_AdditionalLacingWidths
-            If lJointProperty.Persistent = ePersistency.[Global] Then
+            If lJointProperty.Persistent = ePersistency.SavedInModel Then
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
                 End If
             End If
         Next
         For Each lJointProperty As JointProperty In m_RotateAdditionalLacings
-            If lJointProperty.Persistent = ePersistency.[Global] Then
+            If lJointProperty.Persistent = ePersistency.SavedInModel Then
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
                 End If
@@ -714,32 +714,32 @@ Public Class TalvedexLatticeBeam
     Public Overrides Sub OutField(ByVal pFiler As AstSTEELAUTOMATIONLib.IFiler)
         MyBase.OutField(pFiler)
         For Each lJointProperty As JointProperty In m_LacingInserted
-            If lJointProperty.Persistent = ePersistency.[Global] Then
+            If lJointProperty.Persistent = ePersistency.SavedInModel Then
                 lJointProperty.WriteToFiler(pFiler)
             End If
         Next
         For Each lJointProperty As JointProperty In m_FreeEdnDistances
-            If lJointProperty.Persistent = ePersistency.[Global] Then
+            If lJointProperty.Persistent = ePersistency.SavedInModel Then
                 lJointProperty.WriteToFiler(pFiler)
             End If
         Next
         For Each lJointProperty As JointProperty In m_AdditionalLaceClassNames
-            If lJointProperty.Persistent = ePersistency.[Global] Then
+            If lJointProperty.Persistent = ePersistency.SavedInModel Then
                 lJointProperty.WriteToFiler(pFiler)
             End If
         Next
         For Each lJointProperty As JointProperty In m_AdditionalLaceSectionNames
-            If lJointProperty.Persistent = ePersistency.[Global] Then
+            If lJointProperty.Persistent = ePersistency.SavedInModel Then
                 lJointProperty.WriteToFiler(pFiler)
             End If
         Next
         For Each lJointProperty As JointProperty In m_AdditionalLacingWidths
-            If lJointProperty.Persistent = ePersistency.[Global] Then
+            If lJointProperty.Persistent = ePersistency.SavedInModel Then
                 lJointProperty.WriteToFiler(pFiler)
             End If
         Next
         For Each lJointProperty As JointProperty In m_RotateAdditionalLacings
-            If lJointProperty.Persistent = ePersistency.[Global] Then
+            If lJointProperty.Persistent = ePersistency.SavedInModel Then
                 lJointProperty.WriteToFiler(pFiler)
             End If
         Next
@@ -797,12 +797,12 @@ Public Class TalvedexLatticeBeam
             Dim count As Integer
             For count = 0 To CInt(NumberOfNodes - 1)
                 resultPoints.Add(m_NodeLines(count))
-                m_LacingInserted.Add("LacingInserted_" & count, False, ePersistency.[Global], 1, , False, False) 'True : An additional lacing will be inserted to fill the gap between node lines.
-                m_FreeEdnDistances.Add("FreeEndDistances_" & count, 0.0, ePersistency.[Global], 1, , False, False) 'Additional lace length
-                m_AdditionalLaceClassNames.Add("AdditionalLaceClassName_" & count, AdditionalLacingProfileClassName, ePersistency.[Global], 1, , False, False)
-                m_AdditionalLaceSectionNames.Add("AdditionalLaceSectionName_" & count, AdditionalLacingProfileSectionName, ePersistency.[Global], 1, , False, False)
-                m_AdditionalLacingWidths.Add("AdditionalLaceWidth_" & count, "", ePersistency.[Global], 1, , False, False)
-                m_RotateAdditionalLacings.Add("RotateAdditionalLacings_" & count, False, ePersistency.[Global], 1, , False, False)
+                m_LacingInserted.Add("LacingInserted_" & count, False, ePersistency.SavedInModel, 1, , False, False) 'True : An additional lacing will be inserted to fill the gap between node lines.
+                m_FreeEdnDistances.Add("FreeEndDistances_" & count, 0.0, ePersistency.SavedInModel, 1, , False, False) 'Additional lace length
+                m_AdditionalLaceClassNames.Add("AdditionalLaceClassName_" & count, AdditionalLacingProfileClassName, ePersistency.SavedInModel, 1, , False, False)
+                m_AdditionalLaceSectionNames.Add("AdditionalLaceSectionName_" & count, AdditionalLacingProfileSectionName, ePersistency.SavedInModel, 1, , False, False)
+                m_AdditionalLacingWidths.Add("AdditionalLaceWidth_" & count, "", ePersistency.SavedInModel, 1, , False, False)
+                m_RotateAdditionalLacings.Add("RotateAdditionalLacings_" & count, False, ePersistency.SavedInModel, 1, , False, False)
             Next
             ThisJoint.InputObjects = resultPoints
         Catch ex As Exception

@@ -12,6 +12,7 @@ Imports AstSTEELAUTOMATIONLib
     Public Const ClassId As String = "429249aa-909e-431d-819b-a7b2f8e57125"
     Public Const InterfaceId As String = "99a54d68-25a5-425e-a5de-899440a699e0"
     Public Const EventsId As String = "4e66b0fd-dfe9-44de-a693-b5c298cf913b"
+    Private Const ASTRHTPROMPT83966 As Integer = 83966
 
 #Region "Private Member variables"
     Private m_BoltsRole As Role

@@ -225,7 +225,7 @@ Partial Public Class TalvedexSideRailAntiSag
         m_NumberOfRows = LLocalNumberOfRows
         'end of code of reading and assign to settingout array
 
-        If Left(RailData.StandardKEY, 8) = "Talvedex_C" Then
+        If Left(RailData.StandardKEY, 10) = "Talvedex_C" Then
             IsCSection = True
         Else
             IsCSection = False

@@ -97,8 +97,8 @@ AstSTEELAUTOMATIONLib.eProfCommonData.eProfGD_Width)
         End If
         ' The inverse of the system matrix brings both points into the roof system's coordinates,
         ' so y is measured across the purlins and x along the bay.
-        oPointA.TransformBy(CType(CType(SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d, DSCGEOMCOMLib.IMatrix3d).Inverse)
-        oPointC.TransformBy(CType(CType(SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d, DSCGEOMCOMLib.IMatrix3d).Inverse)
+        oPointA.TransformBy(CType(CType(SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d, DSCGEOMCOMLib.Matrix3d).Inverse)
+        oPointC.TransformBy(CType(CType(SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d, DSCGEOMCOMLib.Matrix3d).Inverse)
         ' Measures edge to edge across the bay: the distance between the outer sections' centres
         ' plus half of each section's width. For example, centres 12000 apart with widths 200 and
         ' 150 give 12000 + 100 + 75 = 12175.
@@ -110,8 +110,8 @@ AstSTEELAUTOMATIONLib.eProfCommonData.eProfGD_Width)
             oPointA = oPurlin.StartPoint
             oPurlin = Purlins(nPurlinCount + 1)
             oPointC = oPurlin.StartPoint
-            oPointA.TransformBy(CType(CType(SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d, DSCGEOMCOMLib.IMatrix3d).Inverse)
-            oPointC.TransformBy(CType(CType(SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d, DSCGEOMCOMLib.IMatrix3d).Inverse)
+            oPointA.TransformBy(CType(CType(SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d, DSCGEOMCOMLib.Matrix3d).Inverse)
+            oPointC.TransformBy(CType(CType(SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d, DSCGEOMCOMLib.Matrix3d).Inverse)
             ' Holds the gap between each purlin and the next, taken at their start points. The
             ' entries after the last gap stay 0.
             dSetOutsOfCurrentRow(nPurlinCount) = System.Math.Abs(oPointC.y - oPointA.y)
@@ -399,7 +399,7 @@ AstSTEELAUTOMATIONLib.eProfCommonData.eProfGD_Width)
                 oBraceEbs = LowerEavesBraceCleats(nPos)
                 oCS = oBraceEbs.getSysCSMid
                 oPointC.setFrom(oCS.Origin)
-                oPointC.TransformBy(CType(CType(SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d, DSCGEOMCOMLib.IMatrix3d).Inverse)
+                oPointC.TransformBy(CType(CType(SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d, DSCGEOMCOMLib.Matrix3d).Inverse)
                 dTempDist2 = System.Math.Round(oPointC.x, 0)
                 If dTempDist2 < dTempDist Then
                     MsgBox(GeneralHelpers.DatabaseUtilities.GetGUIString(83588), MsgBoxStyle.Exclamation, ApplicationTitle)
@@ -415,7 +415,7 @@ AstSTEELAUTOMATIONLib.eProfCommonData.eProfGD_Width)
                 oBraceEbs = UpperEavesBraceCleats(nPos)
                 oCS = oBraceEbs.getSysCSMid
                 oPointC.setFrom(oCS.Origin)
-                oPointC.TransformBy(CType(CType(SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d, DSCGEOMCOMLib.IMatrix3d).Inverse)
+                oPointC.TransformBy(CType(CType(SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d, DSCGEOMCOMLib.Matrix3d).Inverse)
                 dTempDist3 = System.Math.Round(oPointC.x, 0)
                 If dTempDist3 < dTempDist Then
                     MsgBox(GeneralHelpers.DatabaseUtilities.GetGUIString(83589), MsgBoxStyle.Exclamation, ApplicationTitle)

@@ -78,9 +78,9 @@ Partial Public Class UltraSideRailAntiSag
         ' The inverse SystemCS matrix brings world points into the wall system, so y
         ' differences are heights up the wall.
         pRailPoint1.TransformBy((DirectCast(
-            SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d.Inverse()))
+            SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d.Inverse()))
         pFlangePoint2.TransformBy(DirectCast(
-            SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d.Inverse())
+            SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d.Inverse())
 
         ' Overall braced depth: the vertical gap between the two reference points plus half of
         ' each end member's depth. For example, rail centres 8000 apart with 200 deep rails
@@ -97,9 +97,9 @@ Partial Public Class UltraSideRailAntiSag
             pRail = SideRails(i + 1)
             pFlangePoint2 = pRail.StartPoint
 
-            pRailPoint1.TransformBy((DirectCast(SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d.Inverse()))
+            pRailPoint1.TransformBy((DirectCast(SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d.Inverse()))
             pFlangePoint2.TransformBy(DirectCast(
-                                      SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d.Inverse())
+                                      SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d.Inverse())
             arrRailDistance(i) = Math.Abs(pFlangePoint2.y - pRailPoint1.y)
             If arrRailDistance(i) > 2500 Then
                 ' Rails are numbered from 1 in the message, so gap i lies between rails i + 1
@@ -122,8 +122,8 @@ Partial Public Class UltraSideRailAntiSag
             pRail.getRefAxisWCS(AstSTEELAUTOMATIONLib.eProfRefAxis.reProfAxisLONGITUDINAL, pFlangePoint2,
                                 vecRefVector0)
 
-            pRailPoint1.TransformBy((DirectCast(SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d.Inverse()))
-            pFlangePoint2.TransformBy(DirectCast(SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d.Inverse())
+            pRailPoint1.TransformBy((DirectCast(SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d.Inverse()))
+            pFlangePoint2.TransformBy(DirectCast(SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d.Inverse())
             ' After the loop, i is NumberOfRails - 1, or 0 with a single rail. The eaves gap
             ' lands in the slot just past the last rail gap, which is why the array is sized
             ' NumberOfRails + 1.
@@ -271,8 +271,8 @@ Partial Public Class UltraSideRailAntiSag
         pRailPointSB = pSideRailMemb.StartPoint
         pRailPoint2SB = pCurveBeam1.StartPoint
 
-        pRailPointSB.TransformBy((DirectCast(SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d.Inverse()))
-        pRailPoint2SB.TransformBy(DirectCast(SystemCS, DSCGEOMCOMLib.ICS3d).Matrix3d.Inverse())
+        pRailPointSB.TransformBy((DirectCast(SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d.Inverse()))
+        pRailPoint2SB.TransformBy(DirectCast(SystemCS, DSCGEOMCOMLib.CS3d).Matrix3d.Inverse())
 
         dblStartAngleRailDistance = Math.Abs(pRailPoint2SB.y - pRailPointSB.y)
 

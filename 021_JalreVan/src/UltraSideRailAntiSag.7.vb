@@ -126,7 +126,7 @@ Partial Public Class UltraSideRailAntiSag
             ' mirrors its profile orientation to match.
             If EavesBraceCleatChangeHand Then theVector.Multiply(-1)
             dPoint1.Add(theVector)
-            Dim theProfType As AstSTEELAUTOMATIONLib.ProfType = theStiffenerBeam.getProfType
+            Dim theProfType As AstSTEELAUTOMATIONLib.IProfType = theStiffenerBeam.getProfType
             ' Dropping by the stiffener profile width puts the brace cleat below the stiffener.
             Dim Height As Double = theProfType.getGeometricalData(AstSTEELAUTOMATIONLib.eProfCommonData.PROFILE_COM_WIDTH)
             theVector.setFrom(theMatrix.ZAxis)

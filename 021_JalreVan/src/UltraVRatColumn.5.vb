@@ -563,8 +563,8 @@ Partial Public Class UltraVRatColumn
         tmpPoint3D.TransformBy(m_SystemCS.Matrix3d.Inverse)
         ' Holes are made only when both the left and the right fixing bolt for this rail exist.
         ' The hole diameter is BoltDiameter + 2, e.g. 14 for 12.
-        If (Not Me.m_StrutFixingBoltsLeft.Item(m_RailCount) Is Nothing) Then
-            If (Not Me.m_StrutFixingBoltsRight.Item(m_RailCount) Is Nothing) Then
+        If (Not Me.m_StrutFixingBoltsLeft(m_RailCount) Is Nothing) Then
+            If (Not Me.m_StrutFixingBoltsRight(m_RailCount) Is Nothing) Then
                 roleNotVisible = ConstructionHelpers.ConstructRole("Not_Visible", 1001, False)
 
                 nail = Cleat.CreateHolePattern(roleNotVisible, eHoleType.eHLT_Circular, ePatternArranger.eHPA_Rectangular, StrutData.BoltDiameter + 2, eBeamEnd.eBEP_Start, BoltsCS)
@@ -586,8 +586,8 @@ Partial Public Class UltraVRatColumn
             BoltsCS.Origin = tmpPoint3D
             NumberOfBolts = CInt(StrutData.NumberOfBolts_Y)
             BoltsCS.RotateCSAroundX(System.Math.PI / 2)
-            If (Not Me.m_StrutFixingBoltsLeft.Item(m_RailCount + 1) Is Nothing) Then
-                If (Not Me.m_StrutFixingBoltsRight.Item(m_RailCount + 1) Is Nothing) Then
+            If (Not Me.m_StrutFixingBoltsLeft(m_RailCount + 1) Is Nothing) Then
+                If (Not Me.m_StrutFixingBoltsRight(m_RailCount + 1) Is Nothing) Then
                     roleNotVisible = ConstructionHelpers.ConstructRole("Not_Visible", 1001, False)
 
                     nail = cleat1.CreateHolePattern(roleNotVisible, eHoleType.eHLT_Circular, ePatternArranger.eHPA_Rectangular, StrutData.BoltDiameter + 2, eBeamEnd.eBEP_Start, BoltsCS)

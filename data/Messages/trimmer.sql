@@ -17,7 +17,6 @@ INSERT INTO ErrorMessages VALUES
     (91058, 'Cleat 2', 'UPS', 'PRP'),
     (83477, 'Cleat', 'UPS', 'PRP'),
     (71082, 'Fixing bolts', 'UPS', 'PRP'),
-    (83039, 'The section', 'GUI', 'PRP'),
     (83562, 'Do you want to select another member?', 'GUI', 'PRP'),
     (83563, 'Invalid member', 'GUI', 'PRP'),
     (83567, 'Select again', 'GUI', 'PRP'),
@@ -27,6 +26,6 @@ INSERT INTO ErrorMessages VALUES
     (91017, 'Invalid position', 'GUI', 'PRP'),
     (91018, 'The trimmer must be perpendicular to the main member.', 'GUI', 'PRP'),
     (91019, 'The tops of the main member and the trimmer must be flush.', 'GUI', 'PRP'),
-    (91031, 'The two trimmers must lie on opposite sides of the main member.', 'GUI', 'PRP'),
+    (91031, 'The trimmers and the main member must be of the same depth.', 'GUI', 'PRP'),
     (91037, 'is not a cold-rolled section.', 'GUI', 'PRP'),
     (91044, 'The two trimmers must be in line.', 'GUI', 'PRP');

@@ -67,11 +67,11 @@ INSERT INTO UK2_TPT_TrimmerConnection_Single (Name, MainMember, SecondaryMember,
     UseCSKBoltMain, UseCSKBoltSec, UseRCR, AutoFormDirection, BoltArrangement, StandardCleat, TrimmerCleatClass,
     TrimmerCleatSize, SwapCleatSide, SwapCleatOrient, FixingBoltCentres, BackMarkMain, BackMarkSecondary,
     EdgeDistanceTop, EdgeDistanceBottom, OffsetCleat)
-    VALUES ('Z23220_C20216', 'CR_Z#Z23220', 'CR_C#C20216', 'Enddiststd', 10, 30, 0, 0, 0, 'AutoformOut', 'TypeP',
+    VALUES ('Z20216_C20216', 'CR_Z#Z20216', 'CR_C#C20216', 'Enddiststd', 10, 30, 0, 0, 0, 'AutoformOut', 'TypeP',
     1, 'Angle equal', 'L80x80x8', 0, 0, 50, 45, 45, 30, 30, 0);
 INSERT INTO UK2_TPT_TrimmerConnection_Double (Name, MainMember, SecondaryMember1, SecondaryMember2, SecEndSetout,
     Clearance, EndDist, SecEndSetout2, Clearance2, EndDist2, StandardCleat, TrimmerCleatClass, TrimmerCleatSize)
-    VALUES ('Z23220_C20216_C20216', 'CR_Z#Z23220', 'CR_C#C20216', 'CR_C#C20216', 'Enddiststd', 10, 30,
+    VALUES ('Z20216_C20216_C20216', 'Z20216', 'C20216', 'C20216', 'Enddiststd', 10, 30,
     'Enddiststd', 10, 30, 1, 'Angle equal', 'L80x80x8');
 INSERT INTO UK2_TPT_TrimmerConnection_BaseCleat (Name, MainMember, SecEndSetout, Clearance, EndDist_Base, StandardCleat,
     TrimmerBaseCleatClass, TrimmerBaseCleatSize, FixingBoltType, FixingBoltGrade, FixingBoltDiameter, FixingBoltLength)

@@ -80,6 +80,7 @@ namespace AstHost
             object start = Create(dll, clsid);
             AstDotNetExchangeUtilitiesClass kernel = new AstDotNetExchangeUtilitiesClass();
             Form main = new Form { Text = "Host", StartPosition = FormStartPosition.Manual, Location = new System.Drawing.Point(0, 0), Size = new System.Drawing.Size(900, 700) };
+            bool started = false;
             main.Shown += delegate
             {
                 PropertyInfo property = Property(start, "KernelEvent");
@@ -98,15 +99,23 @@ namespace AstHost
                 }
                 else
                     Call(start, Method(start, "RunDialog"), new object[] { main.Handle.ToInt64() });
-                // The host stays until its dialogs are closed.
-                Timer watch = new Timer { Interval = 300 };
-                watch.Tick += delegate
-                {
-                    if (Application.OpenForms.Count <= 1)
-                        main.Close();
-                };
-                watch.Start();
+                started = true;
             };
+            // The host stays until the dialogs it started are closed.
+            Timer watch = new Timer { Interval = 300 };
+            watch.Tick += delegate
+            {
+                int open = 0;
+                foreach (Form form in Application.OpenForms)
+                    if (form.TopLevel && form != main)
+                        open++;
+                if (started && open == 0)
+                {
+                    watch.Stop();
+                    main.Close();
+                }
+            };
+            watch.Start();
             HostWindow.Show(main, options.Picture);
             foreach (string request in kernel.Requests)
                 Console.WriteLine("host asked: " + request);

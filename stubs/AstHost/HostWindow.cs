@@ -36,15 +36,16 @@ namespace AstHost
         {
             Form sheet = new Form { Text = title, StartPosition = FormStartPosition.Manual, Location = new Point(0, 0) };
             TabControl tabs = new TabControl { Dock = DockStyle.Fill };
+            sheet.Controls.Add(tabs);
             Size largest = new Size(300, 200);
             foreach (RulePage page in pages)
             {
                 Control control = Control.FromHandle(new IntPtr(page.hWnd));
-                TabPage tab = new TabPage(Prompt(page.title));
+                TabPage tab = new TabPage(page.title != 0 ? Prompt(page.title) : "page " + (tabs.TabPages.Count + 1));
+                tabs.TabPages.Add(tab);
                 if (control == null)
                 {
                     tab.Controls.Add(new Label { Text = "no window " + page.hWnd, AutoSize = true });
-                    tabs.TabPages.Add(tab);
                     continue;
                 }
                 PropertyInfo current = control.GetType().GetProperty("CurrentRule");
@@ -57,9 +58,7 @@ namespace AstHost
                 foreach (Control child in control.Controls)
                     largest = new Size(Math.Max(largest.Width, child.Right + 8), Math.Max(largest.Height, child.Bottom + 8));
                 control.Size = largest;
-                tabs.TabPages.Add(tab);
             }
-            sheet.Controls.Add(tabs);
             sheet.ClientSize = new Size(largest.Width + 16, largest.Height + 40);
             Show(sheet, picture);
         }
@@ -74,13 +73,15 @@ namespace AstHost
                 {
                     timer.Stop();
                     Save(window, picture);
-                    List<Form> open = new List<Form>();
+                    // The window's dialogs are closed, else the window itself.
+                    List<Form> others = new List<Form>();
                     foreach (Form form in Application.OpenForms)
-                        if (form.TopLevel)
-                            open.Insert(0, form);
-                    foreach (Form form in open)
-                        if (!form.IsDisposed)
-                            form.Close();
+                        if (form.TopLevel && form != window)
+                            others.Insert(0, form);
+                    foreach (Form form in others)
+                        form.Close();
+                    if (others.Count == 0)
+                        window.Close();
                 };
                 window.Load += delegate { timer.Start(); };
             }

@@ -1,7 +1,15 @@
 // Stand-in for the host program: the model file. One statement a line, words split at blanks ("..."
-// keeps blanks in a word, '#' starts a comment); see README.md for the statements. The beams and plates
-// become the host's model objects (AstSTEELAUTOMATIONLib stand-in); the other statements are kept in
-// order for the mode that reads them.
+// keeps blanks in a word, '#' starts a comment). The beams and plates become the host's model objects
+// (AstSTEELAUTOMATIONLib stand-in); the other statements are kept in order for the mode that reads them:
+//   beam <name> class=<c> section=<s> [material=<m>] start=x,y,z end=x,y,z [rotation=<degrees>] [role=<r>]
+//   plate <name> length=<l> width=<w> thickness=<t> [material=<m>] [origin=x,y,z] [normal=x,y,z] [xaxis=x,y,z] [role=<r>]
+//   rule:    pick <answer>   set <property> <value>
+//   design:  joint <name>   detailed 1   input <names>   created <names>   param <key> <value>
+//            override <key> <value> [<attribute>]   data <key> <value>   load <case> <M> <N> <V>
+//            effort <beam> <case> <Fx> <Fz> <My>   beamefforts <beam> <name> <value> [lrfd|asd]
+//   dialog:  drawing <path>
+//   handler: partial <file>   sysvar <name> <value>   button <id> <caption> [<tooltip>] [<macro>]
+//            ribbon   class <guid>   call <member> <arguments>
 using System;
 using System.Collections.Generic;
 using System.Globalization;

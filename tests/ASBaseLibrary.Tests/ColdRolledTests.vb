@@ -136,7 +136,8 @@ Public Class ColdRolledTests
         Assert.Equal(7000.0, Rule.BaySpan, 6)
         Assert.Equal(-1.0, Rule.SystemCS.XAxis.x, 9)
         Assert.Equal(1.0, Rule.SystemCS.YAxis.z, 9)
-        Assert.Equal(0.0, ConstructionHelpers.ConstructPoint3d(Rule.SystemCS.Origin).DistanceTo(ConstructionHelpers.ConstructPoint3d(7000, -200, 1000)), 6)
+        ' On the lowest rail's face on the -z side (z is +y here; the rails are 64 wide across the wall).
+        Assert.Equal(0.0, ConstructionHelpers.ConstructPoint3d(Rule.SystemCS.Origin).DistanceTo(ConstructionHelpers.ConstructPoint3d(7000, -232, 1000)), 6)
         Assert.Equal("ZenreNia_C200", Rule.RailData.StandardKEY)
         Assert.False(Rule.IsEavesBeam)
         Assert.Equal(1.6, SideAntiSagBase2.GetRailThickness(Rails(0), "ZenreNia"))

@@ -25,12 +25,15 @@ Public Class GeometryTests
     End Sub
 
     <Fact>
-    Public Sub BehindTheOriginCountsOnlyForBothDirections()
+    Public Sub ABodyBehindTheOriginIsMetThereAndOneAheadFirst()
         Dim Beam As StraightBeam = MakeBeam()
         Dim Hit As Point3d = Nothing
-        Assert.False(GeometryHelpers.IntersectionOfAxisAndBody(ConstructionHelpers.ConstructPoint3d(500, 0, 1000), ConstructionHelpers.ZAxis, Beam, Hit))
-        Assert.True(GeometryHelpers.IntersectionOfAxisAndBody(ConstructionHelpers.ConstructPoint3d(500, 0, 1000), ConstructionHelpers.ZAxis, Beam, Hit, eBodyContext.kNormal, True, True))
+        Assert.True(GeometryHelpers.IntersectionOfAxisAndBody(ConstructionHelpers.ConstructPoint3d(500, 0, 1000), ConstructionHelpers.ZAxis, Beam, Hit))
         Assert.Equal(150.0, Hit.z)
+        Assert.True(GeometryHelpers.IntersectionOfAxisAndBody(ConstructionHelpers.ConstructPoint3d(500, 0, 0), ConstructionHelpers.ZAxis, Beam, Hit))
+        Assert.Equal(150.0, Hit.z)
+        Assert.True(GeometryHelpers.IntersectionOfAxisAndBody(ConstructionHelpers.ConstructPoint3d(500, 0, 0), ConstructionHelpers.ZAxis, Beam, Hit, eBodyContext.kNormal, True, True))
+        Assert.Equal(-150.0, Hit.z)
         Assert.Equal(0.0, GeometryHelpers.CrossSectionCentre(Beam, eBeamEnd.kEnd).DistanceTo(ConstructionHelpers.ConstructPoint3d(1000, 0, 0)), 6)
     End Sub
 

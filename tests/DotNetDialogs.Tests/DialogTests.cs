@@ -55,12 +55,19 @@ namespace DotNetDialogs.Tests
             return node;
         }
 
-        /// <summary>The connection manager as the host starts it, with the host's kernel object.</summary>
+        static Form s_hostWindow;
+
+        /// <summary>The connection manager as the host starts it, owned by its window, with its kernel object.</summary>
         static Form StartConnectionManager(AstDotNetExchangeUtilitiesClass kernel)
         {
+            if (s_hostWindow == null)
+            {
+                s_hostWindow = new Form();
+                s_hostWindow.Show();
+            }
             IntPtr handle;
             DotNetDialogsStart start = new DotNetDialogsStart();
-            start.RunConnectionManagerDialog(0, out handle);
+            start.RunConnectionManagerDialog(s_hostWindow.Handle.ToInt64(), out handle);
             start.SetKernelEvents(kernel);
             Application.DoEvents();
             return (Form)Control.FromHandle(handle);

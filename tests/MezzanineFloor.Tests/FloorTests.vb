@@ -70,6 +70,20 @@ Public Class FloorTests
     End Sub
 
     <Fact>
+    Public Sub APageChangeRebuildsTheWholeFloorWithTheSameRule()
+        Dim Rule As New Mezzanine_Floor.MezzFloorOverSail
+        Dim Joint As JointClass = Place(Rule, 3000, "TiePositions", "MidSpan")
+        ' As the Parameters page does: the new start gap is saved, then the joint rebuilt.
+        Rule("StartGap").Value = 100.0
+        Joint.SaveData(Rule)
+        Joint.UpdateDrivenConstruction()
+        Assert.Equal(New Double() {100, 600, 1200, 1800, 2400, 3000}, Xs(Beams(Joint, "Cold_Rolled_Floorbeam")))
+        Dim Ties As List(Of StraightBeamClass) = Beams(Joint, "Cold_Rolled_Tie")
+        Assert.Equal(New String() {"Cold_Rolled_Tie#1", "Cold_Rolled_Tie#2", "Cold_Rolled_Tie#3"}, Ties.Select(Function(T) T.RoleObject.Name).ToArray())
+        Assert.Equal(350.0, (Ties(0).StartPoint.x + Ties(0).EndPoint.x) / 2, 6)
+    End Sub
+
+    <Fact>
     Public Sub DirectFixFloorPutsTheBeamTopsAtTheCornerLevel()
         Dim Joint As JointClass = Place(New Mezzanine_Floor.MezzFloorDirect, 3000, "VerticalOffset", 500.0)
         Dim Floor As List(Of StraightBeamClass) = Beams(Joint, "Cold_Rolled_Floorbeam")

@@ -1,6 +1,11 @@
 ' The rules database connection is made on first use, so the tests run one after the other.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
+''' <summary>
+''' The three trimmer connection rules placed as the host places them: a Z20216 main member along x
+''' at level 2899 and C20216 trimmers along y with their tops flush with it, picked in the rules'
+''' order, then a build.
+''' </summary>
 Public Class TrimmerTests
 
     Shared Sub New()
@@ -17,57 +22,161 @@ Public Class TrimmerTests
         Return P
     End Function
 
-    Friend Shared Function Beam(ByVal SectionClass As String, ByVal Section As String, ByVal X1 As Double, ByVal Y1 As Double, ByVal X2 As Double, ByVal Y2 As Double, ByVal Z As Double) As StraightBeamClass
-        Return New StraightBeamClass(SectionClass, Section, Pt(X1, Y1, Z), Pt(X2, Y2, Z), Nothing)
+    Private Shared Function Beam(ByVal SectionClass As String, ByVal Section As String, ByVal Y1 As Double, ByVal Y2 As Double) As StraightBeamClass
+        Return New StraightBeamClass(SectionClass, Section, Pt(3000, Y1, 2899), Pt(3000, Y2, 2899), Nothing)
     End Function
 
-    Friend Shared Function Place(ByVal Rule As ASBaseLibrary.ASRuleBase, ParamArray Picks() As Object) As JointClass
+    Private Shared Function Main() As StraightBeamClass
+        Return New StraightBeamClass("CR_Z", "Z20216", Pt(0, 0, 2899), Pt(6000, 0, 2899), Nothing)
+    End Function
+
+    ''' <summary>Query with the picks (Answer: the button the user presses in a message box), the
+    ''' property values, then the host's build.</summary>
+    Private Shared Function Place(ByVal Rule As ASBaseLibrary.ASRuleBase, ByVal Answer As Integer, ByVal Picks() As Object, ParamArray Settings() As Object) As JointClass
         Dim Joint As New JointClass
         Rule.Joint = Joint
         Joint.Rule = Rule
-        Rule.Query(New AstUIClass(Picks))
-        Console.WriteLine("after query " & Joint.Construction.Count)
+        Using User As New MessageBoxAnswer(Answer)
+            Rule.Query(New AstUIClass(Picks))
+        End Using
+        For Index As Integer = 0 To Settings.Length - 1 Step 2
+            Rule(CStr(Settings(Index))).Value = Settings(Index + 1)
+        Next
         Joint.Build()
         Return Joint
     End Function
 
-    Friend Shared Sub List(ByVal Joint As JointClass)
-        For Each O In Joint.Construction
-            Dim B As StraightBeamClass = TryCast(O, StraightBeamClass)
-            If B IsNot Nothing Then
-                Console.WriteLine(O.ToString() & " " & B.StartPoint.x & "," & B.StartPoint.y & "," & B.StartPoint.z & " -> " & B.EndPoint.x & "," & B.EndPoint.y & "," & B.EndPoint.z & " mat " & B.Material)
-            Else
-                Console.WriteLine(O.ToString())
-            End If
-        Next
+    Private Shared Function Parts(ByVal Joint As JointClass, ByVal Section As String) As List(Of StraightBeamClass)
+        Return Joint.Construction.OfType(Of StraightBeamClass)().Where(Function(B) B.SectionName = Section).ToList()
+    End Function
+
+    Private Shared Function Bolts(ByVal Joint As JointClass) As List(Of BoltClass)
+        Return Joint.Construction.OfType(Of BoltClass)().ToList()
+    End Function
+
+    <Fact>
+    Public Sub SingleTrimmerIsCleatedAndBoltedToTheMainMember()
+        Dim MainMember As StraightBeamClass = Main()
+        Dim Trimmer As StraightBeamClass = Beam("CR_C", "C20216", 50, 4000)
+        Dim Rule As New Global.TrimmerConnection.TrimmerConnection
+        Dim Joint As JointClass = Place(Rule, 2, New Object() {MainMember, Trimmer})
+        ' The template row of the two sections gave the inputs.
+        Assert.Equal(True, Rule("StandardCleat").Value)
+        Assert.Equal(10, Rule("Clearance").Value)
+        Dim Cleat As StraightBeamClass = Assert.Single(Parts(Joint, "L80x80x8"))
+        Assert.Equal("S390GD", Cleat.Material)
+        Assert.Equal(170.0, Cleat.SysLength, 6)
+        Assert.Single(Joint.Construction.OfType(Of BeamShorteningClass)(), Function(S) S.Owner Is Trimmer)
+        Dim Pair As List(Of BoltClass) = Bolts(Joint)
+        Assert.Equal(2, Pair.Count)
+        Assert.All(Pair, Sub(B) Assert.Equal(2, B.NumberOfBolts))
+        Assert.Contains(MainMember, Pair(0).ConnectedParts)
+        Assert.Contains(Cleat, Pair(0).ConnectedParts)
+        Assert.Contains(Trimmer, Pair(1).ConnectedParts)
+        Assert.Equal(Joint.Construction.Count, Joint.CreatedObjects.Count)
     End Sub
 
     <Fact>
-    Public Sub ExploreDouble()
-        Dim Main As StraightBeamClass = Beam("CR_Z", "Z23220", 0, 0, 6000, 0, 2884)
-        Dim S1 As StraightBeamClass = Beam("CR_C", "C20216", 3000, 50, 3000, 4000, 2899)
-        Dim S2 As StraightBeamClass = Beam("CR_C", "C20216", 3000, -50, 3000, -4000, 2899)
-        Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnectionDouble, Main, S1, S2)
-        List(Joint)
+    Public Sub BaseCleatIsMadeAtThePickedEndWithACountersunkFixing()
+        Dim Member As StraightBeamClass = Beam("CR_C", "C20216", 0, 4000)
+        Dim Rule As New Global.TrimmerConnection.TrimmerConnectionBaseCleat
+        Dim AtStart As JointClass = Place(Rule, 2, New Object() {New AstUIPick(Member, Pt(3000, 100, 2899))})
+        Assert.Equal(1, Rule("m_BeamEnd").Value)
+        Dim Cleat As StraightBeamClass = Assert.Single(Parts(AtStart, "L80x80x8"))
+        ' The cleat stands below the member's end, over the depth of the section.
+        Assert.InRange(Cleat.StartPoint.y, 0, 100)
+        Assert.Equal(170.0, Cleat.SysLength, 6)
+        Assert.True(Cleat.StartPoint.z < 2899 AndAlso Cleat.EndPoint.z < 2899)
+        Assert.Equal(1, CInt(Assert.Single(AtStart.Construction.OfType(Of BeamShorteningClass)()).BeamEnd))
+        Dim Fixing As BoltClass = Bolts(AtStart).Single(Function(B) B.Holes.ContainsKey(Cleat))
+        Assert.Equal(eHoleType.CounterSunk, Fixing.Holes(Cleat).HoleType)
+
+        ' Its property sheet, the formed end page showing the template's keys, disabled.
+        Dim Pages As New RulePageArrayClass
+        Rule.GetUserPages(Pages, New PropertySheetDataClass)
+        Assert.Equal(New Integer() {91013, 91032, 91024, 71082, 83477}, Pages.Cast(Of RulePage)().Select(Function(P) P.title).ToArray())
+        Dim FormedEnd As Control = Control.FromHandle(New IntPtr(Pages(2).hWnd)).Controls.Find("AutoformDirList", False)(0)
+        Assert.False(FormedEnd.Enabled)
+        Assert.Equal(Rule("AutoFormDirection").Value, CType(FormedEnd, AxASTCONTROLSLib.AxAstComboTableControl).stringKey)
+
+        Dim Other As New Global.TrimmerConnection.TrimmerConnectionBaseCleat
+        Dim AtEnd As JointClass = Place(Other, 2, New Object() {New AstUIPick(Member, Pt(3000, 3900, 2899))})
+        Assert.Equal(2, Other("m_BeamEnd").Value)
+        Assert.Equal(2, CInt(Assert.Single(AtEnd.Construction.OfType(Of BeamShorteningClass)()).BeamEnd))
     End Sub
 
     <Fact>
-    Public Sub ExploreBase()
-        Dim Main As StraightBeamClass = Beam("CR_C", "C20216", 3000, 0, 3000, 4000, 2899)
-        Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnectionBaseCleat, New AstUIPick(Main, Pt(3000, 100, 2899)))
-        List(Joint)
+    Public Sub DoubleTrimmerCleatsBothTrimmersAndBoltsThroughTheMainMember()
+        Dim MainMember As StraightBeamClass = Main()
+        Dim First As StraightBeamClass = Beam("CR_C", "C20216", 50, 4000)
+        Dim Second As StraightBeamClass = Beam("CR_C", "C20216", -4000, -50)
+        Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnectionDouble, 2, New Object() {MainMember, First, Second})
+        Dim Cleats As List(Of StraightBeamClass) = Parts(Joint, "L80x80x8")
+        Assert.Equal(2, Cleats.Count)
+        Assert.True(Cleats(0).StartPoint.y > 0 AndAlso Cleats(1).StartPoint.y < 0)
+        Dim Cut As List(Of IAstObject) = Joint.Construction.OfType(Of BeamShorteningClass)().Select(Function(S) S.Owner).ToList()
+        Assert.Equal(New IAstObject() {First, Second}, Cut)
+        Assert.Equal(3, Bolts(Joint).Count)
+        Assert.Single(Bolts(Joint), Function(B) B.ConnectedParts.Contains(MainMember))
     End Sub
 
     <Fact>
-    Public Sub Explore()
-        Dim Main As StraightBeamClass = Beam("CR_Z", "Z23220", 0, 0, 6000, 0, 2884)
-        Dim Secondary As StraightBeamClass = Beam("CR_C", "C20216", 3000, 50, 3000, 4000, 2899)
-        Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnection, Main, Secondary)
-        List(Joint)
-        Dim R As Global.TrimmerConnection.TrimmerConnection = Joint.Rule
-        Console.WriteLine("builds " & Joint.BuildCount & " created " & Joint.CreatedObjects.Count & " std " & R("StandardCleat").Value & " main " & R("MainMember").Value & " clr " & R("Clearance").Value & " csk " & R("UseCSKBoltMain").Value & R("UseCSKBoltSec").Value)
-        For Each O In Joint.CreatedObjects
-            Console.WriteLine("  c " & O.ToString())
-        Next
+    Public Sub AnInvalidTrimmerIsOfferedForAnotherPickOrCancelsThePlacement()
+        Dim MainMember As StraightBeamClass = Main()
+        Dim HotRolled As StraightBeamClass = Beam("IPE", "IPE200", 50, 4000)
+        Dim Trimmer As StraightBeamClass = Beam("CR_C", "C20216", 50, 4000)
+        Dim UI As New AstUIClass(New Object() {MainMember, HotRolled, Trimmer})
+        Dim Rule As New Global.TrimmerConnection.TrimmerConnection
+        Rule.Joint = New JointClass
+        Using User As New MessageBoxAnswer(1)
+            Rule.Query(UI)
+            Assert.Equal("The selected member IPE200 is not a cold-rolled section." & vbCrLf & "Do you want to select another member?", Assert.Single(User.Messages))
+        End Using
+        Assert.Equal(New Integer() {83501, 83502, 83502}, UI.Prompts.ToArray())
+        Assert.Equal(New Object() {MainMember, Trimmer}, Rule.Joint.InputObjects.Cast(Of Object)().ToArray())
+
+        Dim Declined As New Global.TrimmerConnection.TrimmerConnection
+        Declined.Joint = New JointClass
+        Using User As New MessageBoxAnswer(2)
+            Assert.Throws(Of ASBaseLibrary.CancelRuleException)(Sub() Declined.Query(New AstUIClass(New Object() {MainMember, HotRolled, Trimmer})))
+        End Using
+        Assert.Equal(0, Declined.Joint.InputObjects.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CleatMatchTakesTheCleatOfTheTrimmerSectionAndLength()
+        Global.TrimmerConnection.CleatMatch.getCleat(Main(), Beam("CR_C", "C23220", 50, 4000), "long")
+        Assert.Equal("L100x100x10", Global.TrimmerConnection.CleatMatch.SectionName)
+        Assert.Equal("L", Global.TrimmerConnection.CleatMatch.ClassName)
+        Assert.Equal(46.0, Global.TrimmerConnection.CleatMatch.GaugeLineWeb1)
+        Assert.Equal(186.0, Global.TrimmerConnection.CleatMatch.GaugeLineWeb2)
+        Assert.Equal(16.0, Global.TrimmerConnection.CleatMatch.BoltWebDia)
+        Assert.Equal(55.0, Global.TrimmerConnection.CleatMatch.CltGuageLineFlang)
+        Assert.Equal(2.0, Global.TrimmerConnection.CleatMatch.SecMemThick)
+        Assert.Equal("none", Global.TrimmerConnection.CleatMatch.PlateName)
+        Assert.Equal(3.0, Global.TrimmerConnection.CleatMatch.PPThickness)
+        Global.TrimmerConnection.CleatMatch.getCleat(Main(), Beam("CR_C", "C20216", 50, 4000), "short")
+        Assert.Equal("L80x80x8", Global.TrimmerConnection.CleatMatch.SectionName)
+        Assert.Equal(12.0, Global.TrimmerConnection.CleatMatch.BoltWebDia)
+    End Sub
+
+    <Fact>
+    Public Sub AWallChannelGetsAWeldedFormedEndInsteadOfACleat()
+        Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnection, 2, New Object() {Main(), Beam("HIS", "HIS WCP", 50, 4000)})
+        Assert.Empty(Parts(Joint, "L80x80x8"))
+        Assert.Single(Parts(Joint, "HIS FE"))
+        Assert.Single(Joint.Construction.OfType(Of WeldClass)())
+    End Sub
+
+    <Fact>
+    Public Sub CountersunkBoltsAddPackingPlates()
+        Dim Plain As JointClass = Place(New Global.TrimmerConnection.TrimmerConnection, 2, New Object() {Main(), Beam("CR_C", "C20216", 50, 4000)})
+        Assert.Empty(Plain.Construction.OfType(Of PlateClass)())
+        Assert.All(Bolts(Plain), Sub(B) Assert.Equal("SET", B.BoltType))
+        Dim Sunk As JointClass = Place(New Global.TrimmerConnection.TrimmerConnection, 2, New Object() {Main(), Beam("CR_C", "C20216", 50, 4000)}, _
+                                       "UseCSKBoltMain", True, "UseCSKBoltSec", True, "HPlateThickness", 3.0, "HPlateWidth", 60.0)
+        Assert.Equal(2, Sunk.Construction.OfType(Of PlateClass)().Count())
+        Assert.All(Bolts(Sunk), Sub(B) Assert.Equal("CSK", B.BoltType))
+        Assert.All(Bolts(Sunk), Sub(B) Assert.Single(B.ConnectedParts.OfType(Of PlateClass)()))
     End Sub
 End Class

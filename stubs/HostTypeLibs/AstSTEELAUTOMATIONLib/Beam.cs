@@ -337,10 +337,14 @@ namespace AstSTEELAUTOMATIONLib
             double[][] a = Axes;
             double[] endPoint = thisEnd == eBeamEnd.kStart ? m_start : m_end;
             double[] into = thisEnd == eBeamEnd.kStart ? a[0] : M.Mul(a[0], -1.0);
-            // The other beam's face turned towards this beam's far end.
+            // The other beam's face turned towards this end, where the end lies clear of the other
+            // beam (a beam that runs past it), else towards this beam's far end.
             double[] n;
             double d;
-            other.FaceTowards(M.Sub(M.Add(endPoint, M.Mul(into, SysLength)), there), out n, out d);
+            double[] side = M.Sub(endPoint, there);
+            if (M.Length(side) <= Math.Max(other.Height, other.Width) / 2.0)
+                side = M.Sub(M.Add(endPoint, M.Mul(into, SysLength)), there);
+            other.FaceTowards(side, out n, out d);
             double[] facePoint = M.Add(M.Add(there, other.Sys2Phys()), M.Mul(n, outerFace ? d : 0.0));
             if (atPhysicalEnd)
                 endPoint = M.Add(endPoint, Sys2Phys());

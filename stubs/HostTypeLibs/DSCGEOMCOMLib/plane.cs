@@ -39,7 +39,7 @@ namespace DSCGEOMCOMLib
         {
             double[] p1 = Geom.Of(point1);
             point = p1;
-            normal = Geom.Unit(Geom.Cross(Geom.Sub(Geom.Of(point2), p1), Geom.Sub(Geom.Of(point3), p1)));
+            normal = Geom.Unit(Geom.Cross(Geom.Sub(Geom.Of(point3), p1), Geom.Sub(Geom.Of(point2), p1)));
         }
 
         // Moves the plane along its normal.

@@ -1,7 +1,9 @@
 // Stand-in for the host's DSCROOTSCOMLib type library: Unit, one unit of measure with its display format.
 // A unit is three keys: the unit key (which unit, table below), the representation key and the
 // precision key (number of decimals = precision key modulo 10). Values are held in the host's base
-// units: mm, kg, rad, mm2, mm3, kN, kN*mm, N/mm2; getDisplayString converts to the unit and formats.
+// units: mm, kg, rad, mm2, mm3, kN, kN*m, N/mm2 (the design modules compute moments in kN*m, as
+// 1000*M/h and Fy*Wpl/1000 with kN and mm, and hand stresses over in kN/mm2 times 1000);
+// getDisplayString converts to the unit and formats.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -86,10 +88,10 @@ namespace DSCROOTSCOMLib
             { 6002, new UnitInfo(Quantity.Force, "kN", 1.0) },
             { 6010, new UnitInfo(Quantity.Force, "lbf", 0.0044482216152605) },
             { 6011, new UnitInfo(Quantity.Force, "kip", 4.4482216152605) },
-            { 7001, new UnitInfo(Quantity.Moment, "Nmm", 0.001) },
-            { 7002, new UnitInfo(Quantity.Moment, "kNm", 1000.0) },
-            { 7010, new UnitInfo(Quantity.Moment, "kip-in", 4.4482216152605 * 25.4) },
-            { 7011, new UnitInfo(Quantity.Moment, "kip-ft", 4.4482216152605 * 304.8) },
+            { 7001, new UnitInfo(Quantity.Moment, "Nmm", 1.0e-6) },
+            { 7002, new UnitInfo(Quantity.Moment, "kNm", 1.0) },
+            { 7010, new UnitInfo(Quantity.Moment, "kip-in", 4.4482216152605 * 0.0254) },
+            { 7011, new UnitInfo(Quantity.Moment, "kip-ft", 4.4482216152605 * 0.3048) },
             { 8001, new UnitInfo(Quantity.Stress, "N/mm²", 1.0) },
             { 8002, new UnitInfo(Quantity.Stress, "MPa", 1.0) },
             { 8010, new UnitInfo(Quantity.Stress, "psi", 0.0068947572931684) },

@@ -322,7 +322,7 @@ Partial Public Class UltraRoofAntiSag
         WeldToSRS = Me.ThisJoint.CreateWeld(m_WeldRole, UpperWeldType, UpperWeldSize, PointOnSRSLeft, CSSRSLeft)
         WeldToSRS.AssemblyLocation = AstSTEELAUTOMATIONLib.eAssembleLocation.ASSEMBLYLOCATION_1
 
-        WeldToSRS.ChangeSeamType(AstSTEELAUTOMATIONLib.eWeldSeam.SEAM_1, UpperWeldType, UpperWeldShape, UpperWeldPreparation, UpperWeldSize, LowerWeldUpperDist)
+        WeldToSRS.ChangeSeamType(AstSTEELAUTOMATIONLib.eWeldSeam.SEAM_0, UpperWeldType, UpperWeldShape, UpperWeldPreparation, UpperWeldSize, LowerWeldUpperDist)
         WeldToSRS.ChangeSeamType(AstSTEELAUTOMATIONLib.eWeldSeam.SEAM_2, LowerWeldType, LowerWeldShape, LowerWeldPreparation, LowerWeldSize, LowerWeldUpperDist)
         WeldToSRS.ChangeWeldInfos(WeldSingleLength, WeldContinuous, WeldText)
 

@@ -22,6 +22,10 @@ CREATE TABLE UK2_DFT_ZENLATROAccessories (Name TEXT NOT NULL, BoltsType TEXT, Bo
 INSERT INTO UK2_DFT_ZENLATROAccessories VALUES
     ('Default', 'SET', '8.8', 'Narrow', 'FinPlate', 'PCR_C200', 8, 100, 40, 10, 50, 6);
 
+-- A LorbeViaUltra rail outside the Ultra_BM range (the vertical rail at column rule refuses it).
+INSERT INTO UK_SPT_CR_Accessories VALUES
+    ('2101', 'Cold rolled C', 'C23220', 'LorbeViaUltra', 232, 2.0, 2, 81, 70, 32, 1, 1, 0, 'Ultra_SB230C', 2, 'HDS', '');
+
 -- Standards of the Ultra systems (UK_SPT_CR_Accessories_Stds).
 INSERT INTO UK_SPT_CR_Accessories_Stds VALUES
     ('JV1', 'Ultra_BM200', 'ROOF_SRS', '', '', 'Ultra_BM200_SRS', 'Ultra_BM200_SRS', '', '', '', '', 0, 'Ultra_BM200_TS', ''),

@@ -74,5 +74,5 @@ INSERT INTO UK2_TPT_TrimmerConnection_Double (Name, MainMember, SecondaryMember1
     VALUES ('Z20216_C20216_C20216', 'Z20216', 'C20216', 'C20216', 'Enddiststd', 10, 30,
     'Enddiststd', 10, 30, 1, 'Angle equal', 'L80x80x8');
 INSERT INTO UK2_TPT_TrimmerConnection_BaseCleat (Name, MainMember, SecEndSetout, Clearance, EndDist_Base, StandardCleat,
-    TrimmerBaseCleatClass, TrimmerBaseCleatSize, FixingBoltType, FixingBoltGrade, FixingBoltDiameter, FixingBoltLength)
-    VALUES ('C20216', 'CR_C#C20216', 'Enddiststd', 10, 30, 1, 'Angle equal', 'L80x80x8', 'Standard', '8.8', 12, 30);
+    TrimmerBaseCleatClass, TrimmerBaseCleatSize, FixingBoltType, FixingBoltGrade, FixingBoltDiameter, FixingBoltLength, AutoFormDirection)
+    VALUES ('C20216', 'CR_C#C20216', 'Enddiststd', 10, 30, 1, 'Angle equal', 'L80x80x8', 'Standard', '8.8', 12, 30, 'AutoformOut');

@@ -133,7 +133,7 @@ namespace EC3JointDesign.Tests
             Run(model, module, "Haunched end plate joint - EN 1993-1-8 verification", "Bolt shear checking");
         }
 
-        [Fact(Skip = GussetGeometry)]
+        [Fact]
         public void SingleGusset()
         {
             SingleGussetDesign module = new SingleGussetDesign();
@@ -142,7 +142,7 @@ namespace EC3JointDesign.Tests
             Run(model, module, "Single gusset joint - EN 1993-1-8 verification", "Bracing");
         }
 
-        [Fact(Skip = GussetGeometry)]
+        [Fact]
         public void DoubleGusset()
         {
             DoubleGussetDesign module = new DoubleGussetDesign();
@@ -152,7 +152,7 @@ namespace EC3JointDesign.Tests
             Run(model, module, "Double gusset joint - EN 1993-1-8 verification", "Bracing");
         }
 
-        [Fact(Skip = GussetGeometry)]
+        [Fact]
         public void TripleGusset()
         {
             TripleGussetDesign module = new TripleGussetDesign();

@@ -97,7 +97,7 @@ Public Class TrimmerTests
         Assert.Equal(New Integer() {91013, 91032, 91024, 71082, 83477}, Pages.Cast(Of RulePage)().Select(Function(P) P.title).ToArray())
         Dim FormedEnd As Control = Control.FromHandle(New IntPtr(Pages(2).hWnd)).Controls.Find("AutoformDirList", False)(0)
         Assert.False(FormedEnd.Enabled)
-        Assert.Equal(Rule("AutoFormDirection").Value, CType(FormedEnd, AxASTCONTROLSLib.AxAstComboTableControl).stringKey)
+        Assert.Equal("AutoformOut", CType(FormedEnd, AxASTCONTROLSLib.AxAstComboTableControl).stringKey)
 
         Dim Other As New Global.TrimmerConnection.TrimmerConnectionBaseCleat
         Dim AtEnd As JointClass = Place(Other, 2, New Object() {New AstUIPick(Member, Pt(3000, 3900, 2899))})

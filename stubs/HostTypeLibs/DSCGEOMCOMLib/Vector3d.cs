@@ -100,9 +100,12 @@ namespace DSCGEOMCOMLib
             return IsCodirectionalWithTol(vector, Geom.AngleTolerance);
         }
 
-        // Parallel and pointing the same way, within tolerance (radians).
+        // Parallel and pointing the same way, within tolerance (radians). A zero vector (shorter than
+        // the length tolerance) points no way, so it is codirectional with nothing.
         public bool IsCodirectionalWithTol(IVector3d vector, double tolerance)
         {
+            if (Geom.Length(Geom.Of(this)) < Geom.LengthTolerance || Geom.Length(Geom.Of(vector)) < Geom.LengthTolerance)
+                return false;
             return GetAngle(vector) <= tolerance;
         }
 

@@ -301,7 +301,7 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
 
         End If
 
-        If Left(Me.RailData.StandardKEY, 8) = "ZenreNia_C" Then
+        If Left(Me.RailData.StandardKEY, 10) = "ZenreNia_C" Then
             Me.IsCSection = True
         Else
             Me.IsCSection = False

@@ -269,7 +269,7 @@ Partial Public Class ZenreNiaVCRatColumn
 
         ' IsCSection is recomputed on every run from the standard key and is never taken from the
         ' dialog.
-        If Strings.Left(CStr(m_RailData.StandardKEY), 8) = "ZenreNia_C" Then
+        If Strings.Left(CStr(m_RailData.StandardKEY), 10) = "ZenreNia_C" Then
             IsCSection = True
         Else
             IsCSection = False

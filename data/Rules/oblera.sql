@@ -108,3 +108,7 @@ UPDATE UK2_DFT_TalvedexCRAccessories SET
     DiagonalBraceCoating = 'Galvanised',
     DiagonalBraceModelRoleName = 'Cold_Rolled_Diag_Tie'
 WHERE Name = 'Default';
+-- The angles a diagonal brace may make with the rails or purlins (degrees).
+ALTER TABLE UK2_DFT_TalvedexCRAccessories ADD COLUMN MinAngleOfDiagonalBrace REAL;
+ALTER TABLE UK2_DFT_TalvedexCRAccessories ADD COLUMN MaxAngleOfDiagonalBrace REAL;
+UPDATE UK2_DFT_TalvedexCRAccessories SET MinAngleOfDiagonalBrace = 27.5, MaxAngleOfDiagonalBrace = 47.5 WHERE Name = 'Default';

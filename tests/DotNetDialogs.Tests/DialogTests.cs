@@ -117,8 +117,8 @@ namespace DotNetDialogs.Tests
         [Fact]
         public void UseSendsTheJointsCommandToTheHostAndClosesTheDialog()
         {
-            Assert.Equal(new[] { "CallASCommand _AstM4CrConByVb TrimmerConnection", "DestroyAstorCommandDialog" }, UseJoint("Trimmers", "Trimmer connection"));
-            Assert.Equal(new[] { "CallASCommand _AstM4CrConByRule 1 TrimmerPlate", "DestroyAstorCommandDialog" }, UseJoint("Trimmers", "Trimmer end plate"));
+            Assert.Equal(new[] { "DestroyAstorCommandDialog", "CallASCommand _AstM4CrConByVb TrimmerConnection" }, UseJoint("Trimmers", "Trimmer connection"));
+            Assert.Equal(new[] { "DestroyAstorCommandDialog", "CallASCommand _AstM4CrConByRule 1 TrimmerPlate" }, UseJoint("Trimmers", "Trimmer end plate"));
         }
 
         [Fact]

@@ -87,8 +87,8 @@ Friend Class Model
     End Function
 
     ''' <summary>
-    ''' A column HEA200 at x = 0, rails of the walls on either side (left towards -x, right towards
-    ''' +x) 1800 apart from 1000 up on its outer flange, and an eaves beam on each side.
+    ''' A column HEA200 at x = 0 with C20216 rails 1800 apart from 1000 up on its outer flange running
+    ''' past it to the left (-x) and to the right (+x), and an eaves beam on each side.
     ''' </summary>
     Friend Shared Function Column(ByVal Rails As Integer) As List(Of StraightBeamClass)
         Dim Members As New List(Of StraightBeamClass)
@@ -96,11 +96,11 @@ Friend Class Model
         Members.Add(Beam("HEA", "HEA200", {0, 0, 0}, {0, 0, Top}))
         For Each Side As Double In New Double() {-1, 1}
             For Level As Integer = 0 To Rails - 1
-                Members.Add(Beam("CR_C", "C20216", {0, -196, 1000 + 1800 * Level}, {Side * 6000, -196, 1000 + 1800 * Level}, 90))
+                Members.Add(Beam("CR_C", "C20216", {-Side * 150, -196, 1000 + 1800 * Level}, {Side * 6000, -196, 1000 + 1800 * Level}, 90))
             Next
         Next
-        Members.Add(Beam("CR_EB", "EB20220", {0, -196, Top + 101}, {-6000, -196, Top + 101}))
-        Members.Add(Beam("CR_EB", "EB20220", {0, -196, Top + 101}, {6000, -196, Top + 101}))
+        Members.Add(Beam("CR_EB", "EB20220", {150, -196, Top + 101}, {-6000, -196, Top + 101}))
+        Members.Add(Beam("CR_EB", "EB20220", {-150, -196, Top + 101}, {6000, -196, Top + 101}))
         Return Members
     End Function
 
@@ -130,6 +130,15 @@ Friend Class Model
         Joint.Build()
         Return Joint
     End Function
+
+    ''' <summary>
+    ''' Sets a property the way the pages do and builds again.
+    ''' </summary>
+    Friend Shared Sub Change(ByVal Joint As JointClass, ByVal Rule As ASBaseLibrary.ASRuleBase, ByVal Name As String, ByVal Value As Object)
+        Rule(Name).Value = Value
+        Joint.SaveData(Rule)
+        Joint.UpdateDrivenConstruction()
+    End Sub
 
     ''' <summary>
     ''' A multiple pick of the members.

@@ -70,11 +70,6 @@ namespace EC3JointDesign.Tests
             return report;
         }
 
-        // The gusset modules stop in computeDistToGaugeLines4Angles: the stand-in's gauge points of the diagonal
-        // (IProfType.getDraftLines) lie on the planes of the profile faces, and a zero vector counts as
-        // codirectional, so the module's split of them comes out empty.
-        const string GussetGeometry = "stand-in geometry: the split of the diagonal's gauge points comes out empty";
-
         [Fact]
         public void ShearPlate()
         {

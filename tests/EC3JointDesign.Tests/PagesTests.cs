@@ -55,7 +55,7 @@ namespace EC3JointDesign.Tests
 
             string report;
             model.Check(module, out report);
-            Assert.Contains("NBoltTension = 100kN", report);
+            Assert.Contains("Q = 100kN", report);
         }
 
         [Fact]

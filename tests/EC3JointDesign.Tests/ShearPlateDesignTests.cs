@@ -33,9 +33,11 @@ namespace EC3JointDesign.Tests
             return lines.Skip(start).First(l => l.StartsWith("[OK]") || l.StartsWith("[FAILED]"));
         }
 
+        // A bolt takes V/4 plus its share of the moment V * e (e = 81 mm from the main web to the bolt
+        // group, bolts at +-45 x +-50): 0.504 * V in all.
         [Theory]
-        [InlineData(300.0, "[OK]")]      // 75 kN a bolt against Fv,Rd = 0.6 * 800 * 245 / 1.25 = 94.1 kN
-        [InlineData(400.0, "[FAILED]")]  // 100 kN a bolt
+        [InlineData(150.0, "[OK]")]      // 75.6 kN a bolt against Fv,Rd = 0.6 * 800 * 245 / 1.25 = 94.1 kN
+        [InlineData(200.0, "[FAILED]")]  // 100.8 kN a bolt
         public void BoltShearIsCheckedAgainstTheTensileStressArea(double V, string expected)
         {
             ShearPlateDesign module = new ShearPlateDesign();
@@ -48,9 +50,9 @@ namespace EC3JointDesign.Tests
         [Fact]
         public void UnthreadedShearPlaneUsesTheShankArea()
         {
-            // 100 kN a bolt against 0.6 * 800 * 314 / 1.25 = 120.6 kN through the shank.
+            // 100.8 kN a bolt against 0.6 * 800 * 314 / 1.25 = 120.6 kN through the shank.
             ShearPlateDesign module = new ShearPlateDesign();
-            JointModel model = Model(module, 400);
+            JointModel model = Model(module, 200);
             model.Joint.SetJointNSAModuleSpecificData(module, 1, "BoltThreadCondition");
             string report;
             model.Check(module, out report);

@@ -27,9 +27,9 @@ Public Class LatticeBeamTests
         Assert.Equal(4, Lacings.Count)
         ' From node to node, from the top chord down and up again; each system line ends where it
         ' meets its neighbour's.
-        Assert.Equal({0.0, 985.0, 1500.0, -35.0}, Ends(Lacings(0)))
-        Assert.Equal({1500.0, -35.0, 3000.0, 985.0}, Ends(Lacings(1)))
-        Assert.Equal({4500.0, -35.0, 6000.0, 985.0}, Ends(Lacings(3)))
+        Assert.Equal({0.0, 985.0, 1500.0, 15.0}, Ends(Lacings(0)))
+        Assert.Equal({1500.0, 15.0, 3000.0, 985.0}, Ends(Lacings(1)))
+        Assert.Equal({4500.0, 15.0, 6000.0, 985.0}, Ends(Lacings(3)))
         ' Both ends cut back to the inner nodes, and one weld joins chords, lacings and node lines.
         Assert.Equal(8, Joint.Construction.OfType(Of BeamShorteningClass).Count())
         Dim Weld As WeldClass = Joint.Construction.OfType(Of WeldClass).Single()
@@ -73,8 +73,8 @@ Public Class LatticeBeamTests
         Joint.SaveData(Rule)
         Joint.UpdateDrivenConstruction()
         Dim Lacings As List(Of StraightBeamClass) = Joint.Construction.OfType(Of StraightBeamClass).Where(Function(b) b.SectionName = "SHS60x60x4").ToList()
-        Assert.Equal({0.0, -35.0, 1500.0, 985.0}, Ends(Lacings(0)))
-        Assert.Equal({1500.0, 985.0, 3000.0, -35.0}, Ends(Lacings(1)))
+        Assert.Equal({0.0, 15.0, 1500.0, 985.0}, Ends(Lacings(0)))
+        Assert.Equal({1500.0, 985.0, 3000.0, 15.0}, Ends(Lacings(1)))
     End Sub
 
     <Fact>

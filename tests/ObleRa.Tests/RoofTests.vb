@@ -8,23 +8,37 @@ Public Class RoofTests
 
     <Fact>
     Public Sub ARoofBayGetsRoundLokSagBarsAtMidSpanAndAnEavesBrace()
-        Dim Members As List(Of StraightBeamClass) = Model.Roof(6000, 3)
+        Dim Members As List(Of StraightBeamClass) = Model.Roof(5000, 3)
         Dim Rule As New TalvedexRoofAntiSag
         ' Rafters, purlins out of order, the eaves beam (no cleats), no ridge eaves beam.
         Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members(5), Members(3), Members(4)), Members(2), _
                                               eUIErrorCodes.SelectionCancel, eUIErrorCodes.InputAbort)
         Assert.Equal("MidSpan", Rule.RoofSystemType)
-        Assert.Equal({3000.0, 3000.0}, {Rule.SettingOut1, Rule.SettingOut2})
+        Assert.Equal({2500.0, 2500.0}, {Rule.SettingOut1, Rule.SettingOut2})
 
         ' One sag bar in each gap between the purlins, at mid-span.
         Dim SagBars As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Tie")
         Assert.Equal(2, SagBars.Count)
         Assert.All(SagBars, Sub(b) Assert.Equal("MET RoundLok 16", b.SectionName))
-        Assert.All(SagBars, Sub(b) Assert.Equal(3000.0, Math.Round(b.StartPoint.x)))
+        Assert.All(SagBars, Sub(b) Assert.Equal(2500.0, Math.Round(b.StartPoint.x)))
         ' The eaves brace runs from a cleat bolted to the eaves beam up to the first purlin.
         Dim Brace As StraightBeamClass = Model.Created(Joint, "Cold_Rolled_Strut").Single(Function(b) b.SectionName = "L120x80x10")
         Assert.True(Brace.EndPoint.y > Members(3).StartPoint.y - 100)
         Assert.Contains(Joint.Construction.OfType(Of BoltClass), Function(b) b.ConnectedParts.Contains(Members(2)))
+    End Sub
+
+    <Fact>
+    Public Sub AThirdSpanSystemPutsTwoRowsOfSagBarsIntoEachGap()
+        Dim Members As List(Of StraightBeamClass) = Model.Roof(5000, 3)
+        Dim Rule As New TalvedexRoofAntiSag
+        Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members(3), Members(4), Members(5)), Members(2), _
+                                              eUIErrorCodes.SelectionCancel, eUIErrorCodes.InputAbort)
+        Rule.RoofSystemType = "ThirdSpan"
+        Joint.SaveData(Rule)
+        Joint.UpdateDrivenConstruction()
+        Dim SagBars As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Tie")
+        Assert.Equal({1667.0, 1667.0, 3333.0, 3333.0}, SagBars.Select(Function(b) Math.Round(b.StartPoint.x)).OrderBy(Function(x) x))
+        Assert.Equal(2, Model.Created(Joint, "Cold_Rolled_Strut").Count)
     End Sub
 
     <Fact>

@@ -25,7 +25,7 @@ Public Class SideRailTests
     End Sub
 
     <Fact>
-    Public Sub WithoutTheEavesHangerStrutTheEavesBeamGetsNothing()
+    Public Sub WithoutTheEavesHangerTheLowestGapIsBracedDiagonallyToTheColumns()
         Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
         Dim Rule As New TalvedexSideRailAntiSag
         Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members(2), Members(3), Members(4)), Members(5))
@@ -33,6 +33,12 @@ Public Class SideRailTests
         Joint.SaveData(Rule)
         Joint.UpdateDrivenConstruction()
         Assert.Equal(2, Model.Created(Joint, "Cold_Rolled_Strut").Count)
+        ' The design rule braces the lowest gap: from the strut row on the first rail up to the
+        ' columns at the second.
+        Dim Braces As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Diag_Tie")
+        Assert.Equal("1,", Rule.DiagonalBraceRailLevels)
+        Assert.Equal({35.0, 5965.0}, Braces.Select(Function(b) Math.Round(b.EndPoint.x)).OrderBy(Function(x) x))
+        Assert.All(Braces, Sub(b) Assert.Equal({1032.0, 2968.0}, {Math.Round(b.StartPoint.z), Math.Round(b.EndPoint.z)}))
         Assert.DoesNotContain(Joint.Construction.OfType(Of BoltClass), Function(b) b.ConnectedParts.Contains(Members(5)))
     End Sub
 End Class

@@ -1,0 +1,22 @@
+-- Prompts, captions and messages of the Talvedex rules of 018_ObleRa.
+INSERT INTO ErrorMessages VALUES
+    (91701, 'Select the bottom chord', 'UPS', 'PRP'),
+    (91702, 'Select the top chord', 'UPS', 'PRP'),
+    (91703, 'Select the node lines', 'UPS', 'PRP'),
+    (91710, 'Node lacings', 'UPS', 'PRP'),
+    (91704, 'The node line {0} is not drawn with the set-out section.{1}Select the node lines again?', 'GUI', 'PRP'),
+    (83945, 'Talvedex roof restraint', 'UPS', 'PRP'),
+    (83955, 'Talvedex apex tie', 'UPS', 'PRP'),
+    (83966, 'Talvedex side rail restraint', 'UPS', 'PRP'),
+    (83951, 'Apex tie', 'UPS', 'PRP'),
+    (83961, 'Vertical rails', 'UPS', 'PRP'),
+    (83947, 'Eaves hanger', 'UPS', 'PRP'),
+    (83905, 'Rail level', 'UPS', 'PRP'),
+    (83586, 'The cleats on the two eaves beams are not set out alike.', 'GUI', 'PRP'),
+    (83588, 'A cleat on the eaves beam lies beyond the bay.', 'GUI', 'PRP'),
+    (83589, 'A cleat on the ridge eaves beam lies beyond the bay.', 'GUI', 'PRP'),
+    (83600, 'The eaves brace cleat has no web bolt.', 'GUI', 'PRP'),
+    (83569, 'The bay is too wide for a standard system: two rows are used.', 'GUI', 'PRP'),
+    (83597, 'No diagonal brace fits above purlin {0}:', 'GUI', 'PRP'),
+    (83599, 'its angle must lie between {1} and {2} degrees.', 'GUI', 'PRP'),
+    (83596, 'Change the setting-outs or the levels.', 'GUI', 'PRP');

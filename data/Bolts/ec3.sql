@@ -16,23 +16,27 @@ INSERT INTO SetBolts VALUES
     ('6914', '10.9', 20, 32, 13),
     ('6914', '10.9', 24, 41, 15);
 
-CREATE TABLE IF NOT EXISTS SetOfBolts (Standard TEXT, Material TEXT, Diameter REAL,
+-- SetOfBolts: the catalogue of bolt sets by standard, set, material and diameter (the bolt picker and
+-- the presize searches choose from it, rows in ascending diameter) with the parts of each set.
+CREATE TABLE IF NOT EXISTS SetOfBolts (Standard TEXT, [Set] TEXT, Material TEXT, Diameter REAL,
     DIN1 TEXT, [Diameter1 (mm)] REAL, Material1 TEXT, Position1 INTEGER,
     DIN2 TEXT, [Diameter2 (mm)] REAL, Material2 TEXT, Position2 INTEGER,
     DIN3 TEXT, [Diameter3 (mm)] REAL, Material3 TEXT, Position3 INTEGER,
     DIN4 TEXT, [Diameter4 (mm)] REAL, Material4 TEXT, Position4 INTEGER);
 INSERT INTO SetOfBolts VALUES
-    ('ISO 4014', '8.8', 12, 'ISO 4032', 12, '8', 1, 'ISO 7089', 13, '200HV', 2, '', 0, '', 0, '', 0, '', 0),
-    ('ISO 4014', '8.8', 16, 'ISO 4032', 16, '8', 1, 'ISO 7089', 17, '200HV', 2, '', 0, '', 0, '', 0, '', 0),
-    ('ISO 4014', '8.8', 20, 'ISO 4032', 20, '8', 1, 'ISO 7089', 21, '200HV', 2, '', 0, '', 0, '', 0, '', 0),
-    ('ISO 4014', '8.8', 24, 'ISO 4032', 24, '8', 1, 'ISO 7089', 25, '200HV', 2, '', 0, '', 0, '', 0, '', 0),
-    ('ISO 4014', '10.9', 20, 'ISO 4032', 20, '10', 1, 'ISO 7089', 21, '300HV', 2, '', 0, '', 0, '', 0, '', 0),
-    ('6914', '8.8', 16, '6915', 16, '10', 1, '6916', 17, 'HV', 2, '', 0, '', 0, '', 0, '', 0),
-    ('6914', '8.8', 20, '6915', 20, '10', 1, '6916', 21, 'HV', 2, '', 0, '', 0, '', 0, '', 0),
-    ('6914', '8.8', 24, '6915', 24, '10', 1, '6916', 25, 'HV', 2, '', 0, '', 0, '', 0, '', 0),
-    ('6914', '10.9', 16, '6915', 16, '10', 1, '6916', 17, 'HV', 2, '', 0, '', 0, '', 0, '', 0),
-    ('6914', '10.9', 20, '6915', 20, '10', 1, '6916', 21, 'HV', 2, '', 0, '', 0, '', 0, '', 0),
-    ('6914', '10.9', 24, '6915', 24, '10', 1, '6916', 25, 'HV', 2, '', 0, '', 0, '', 0, '', 0);
+    ('ISO 4014', 'Set1', '8.8', 12, 'ISO 4032', 12, '8', 1, 'ISO 7089', 13, '200HV', 2, '', 0, '', 0, '', 0, '', 0),
+    ('ISO 4014', 'Set1', '8.8', 16, 'ISO 4032', 16, '8', 1, 'ISO 7089', 17, '200HV', 2, '', 0, '', 0, '', 0, '', 0),
+    ('ISO 4014', 'Set1', '8.8', 20, 'ISO 4032', 20, '8', 1, 'ISO 7089', 21, '200HV', 2, '', 0, '', 0, '', 0, '', 0),
+    ('ISO 4014', 'Set1', '8.8', 24, 'ISO 4032', 24, '8', 1, 'ISO 7089', 25, '200HV', 2, '', 0, '', 0, '', 0, '', 0),
+    ('ISO 4014', 'Set1', '10.9', 20, 'ISO 4032', 20, '10', 1, 'ISO 7089', 21, '300HV', 2, '', 0, '', 0, '', 0, '', 0),
+    ('6914', 'Set1', '8.8', 16, '6915', 16, '10', 1, '6916', 17, 'HV', 2, '', 0, '', 0, '', 0, '', 0),
+    ('6914', 'Set1', '8.8', 20, '6915', 20, '10', 1, '6916', 21, 'HV', 2, '', 0, '', 0, '', 0, '', 0),
+    ('6914', 'Set1', '8.8', 24, '6915', 24, '10', 1, '6916', 25, 'HV', 2, '', 0, '', 0, '', 0, '', 0),
+    ('6914', 'Set1', '10.9', 16, '6915', 16, '10', 1, '6916', 17, 'HV', 2, '', 0, '', 0, '', 0, '', 0),
+    ('6914', 'Set1', '10.9', 20, '6915', 20, '10', 1, '6916', 21, 'HV', 2, '', 0, '', 0, '', 0, '', 0),
+    ('6914', 'Set1', '10.9', 24, '6915', 24, '10', 1, '6916', 25, 'HV', 2, '', 0, '', 0, '', 0, '', 0),
+    ('SET', 'Standard', '8.8', 12, 'ISO 4032', 12, '8', 1, 'ISO 7089', 13, '200HV', 2, '', 0, '', 0, '', 0, '', 0),
+    ('SET', 'Standard', '8.8', 16, 'ISO 4032', 16, '8', 1, 'ISO 7089', 17, '200HV', 2, '', 0, '', 0, '', 0, '', 0);
 
 CREATE TABLE IF NOT EXISTS SetNutsBolts (Standard TEXT, Material TEXT, Diameter REAL, Aussendurchmesser REAL, Hoehe REAL);
 INSERT INTO SetNutsBolts VALUES

@@ -24,7 +24,9 @@ INSERT INTO UK_SPT_CR_Accessories_Stds VALUES
     ('205', 'JAL_Z200', 'Roof_Std_No_Valley', 'Restrained', 200, 'JAL_RS', 'JAL_RS', 0.5, 'DB_1', 'RS', 'RS', 0.5, '', ''),
     ('206', 'JAL_Z200', 'Roof_Std_No_Valley', 'NonRestrained', 200, 'JAL_RS', 'JAL_RS', 0.5, 'DB_1_Top', 'RS', 'RS', 0.5, '', ''),
     ('207', 'JAL_Z200', 'Roof_Apex_Tie', 'Restrained', 200, 'JAL_AT', '', 0.5, '', 'RS', '', 0, '', ''),
-    ('208', 'JAL_Z200', 'SideRail', 'Restrained', 200, 'JAL_RS', '', 0.5, 'DB_1', 'RS', '', 0.5, '', '');
+    ('208', 'JAL_Z200', 'SideRail', 'Restrained', 200, 'JAL_RS', '', 0.5, 'DB_1', 'RS', '', 0.5, '', ''),
+    ('209', 'MIV_Z200', 'Roof_Cantilever', 'Restrained', 200, 'MIV_RS', 'MIV_RS', 0.5, '', 'RS', 'RS', 0.5, '', ''),
+    ('210', 'JAL_Z200', 'Roof_Cantilever', 'Restrained', 200, 'JAL_RS', 'JAL_RS', 0.5, '', 'RS', 'RS', 0.5, '', '');
 
 -- Struts and ties, keyed "<strut key>_<beam type>" (apex ties "<key>_<beam type x depth>"): section
 -- key, cleat key, cleat rotation, cleat length / end gap, offset, hole shape, holes along and across,
@@ -33,9 +35,9 @@ INSERT INTO UK_SPT_CR_Accessories_Stds VALUES
 -- stagger factor, bolt diameter, offset text.
 INSERT INTO UK_SPT_CR_Accessories_Struts VALUES
     ('MIV_RS_1', 'MIN_RS', 'MIN_CL', 0, 10, 0, 'Round', 1, 2, 0, 60, 0, 0, 0, 0.5, 0, 0, 1, 2, 1, 12, '', 0),
-    ('MIV_AT_200', 'MIN_AT', 'MIN_CL', 0, 10, 0, 'Round', 1, 2, 0, 0, 0, 0, 0, 0.5, 0, 0, 1, 1, 1, 12, '', 0),
+    ('MIV_AT_200', 'MIN_AT', 'MIN_CL', 0, 10, 0, 'Round', 1, 2, 70, 0, 0, 0, 0, 0.5, 0, 0, 1, 1, 1, 12, '', 0),
     ('JAL_RS_1', 'JAL_RS', 'JAL_CL', 0, 10, 0, 'Round', 1, 2, 0, 60, 0, 0, 0, 0.5, 0, 0, 1, 2, 1, 12, '', 0),
-    ('JAL_AT_200', 'JAL_AT', 'JAL_CL', 0, 10, 0, 'Square', 1, 2, 0, 0, 0, 0, 0, 0.5, 0, 0, 1, 1, 1, 12, '', 0);
+    ('JAL_AT_200', 'JAL_AT', 'JAL_CL', 0, 10, 0, 'Square', 1, 2, 70, 0, 0, 0, 0, 0.5, 0, 0, 1, 1, 1, 12, '', 0);
 
 -- Accessory sections by key: section name and section class.
 INSERT INTO UK_SPT_CR_Accessories_Sections VALUES

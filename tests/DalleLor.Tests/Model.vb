@@ -16,15 +16,13 @@ Friend Class Model
         End Try
     End Sub
 
-    Private Shared ReadOnly Sine As Double = Math.Sin(10.0 * Math.PI / 180.0)
-    Private Shared ReadOnly Cosine As Double = Math.Cos(10.0 * Math.PI / 180.0)
 
     ''' <summary>
     ''' A straight beam whose section height runs along the z axis of a system turned about the beam
     ''' axis by Rotation degrees from the vertical plane (as a beam of the model is placed).
     ''' </summary>
     Friend Shared Function Beam(ByVal SectionClass As String, ByVal Section As String, ByVal StartPoint As Double(), ByVal EndPoint As Double(), _
-                                Optional ByVal Rotation As Double = 0.0, Optional ByVal Mirrored As Boolean = False) As StraightBeamClass
+                                Optional ByVal Rotation As Double = 0.0) As StraightBeamClass
         Dim Along As New Vector3d
         Along.x = EndPoint(0) - StartPoint(0) : Along.y = EndPoint(1) - StartPoint(1) : Along.z = EndPoint(2) - StartPoint(2)
         Along.Normalize()
@@ -39,9 +37,7 @@ Friend Class Model
         System.XAxis = Along
         System.YAxis = Turned.CrossProduct(Along)
         System.ZAxis = Turned
-        Dim Created As New StraightBeamClass(SectionClass, Section, Point(StartPoint), Point(EndPoint), System)
-        Created.CrossSectionMirrored = Mirrored
-        Return Created
+        Return New StraightBeamClass(SectionClass, Section, Point(StartPoint), Point(EndPoint), System)
     End Function
 
     Private Shared Function Point(ByVal Coordinates As Double()) As Point3d
@@ -49,23 +45,26 @@ Friend Class Model
     End Function
 
     ''' <summary>
-    ''' A point of a roof of 10 degrees pitch rising along y: At along the rafter, Above over its axis.
+    ''' A point of a roof rising along y at Pitch degrees: At along the rafter, Above over its axis.
     ''' </summary>
-    Private Shared Function OnRoof(ByVal x As Double, ByVal At As Double, ByVal Above As Double) As Double()
+    Friend Shared Function OnRoof(ByVal x As Double, ByVal At As Double, ByVal Above As Double, Optional ByVal Pitch As Double = 10.0) As Double()
+        Dim Sine As Double = Math.Sin(Pitch * Math.PI / 180.0)
+        Dim Cosine As Double = Math.Cos(Pitch * Math.PI / 180.0)
         Return New Double() {x, At * Cosine - Above * Sine, At * Sine + Above * Cosine}
     End Function
 
     ''' <summary>
-    ''' Rafters IPE300 at x = 0 and x = Span, an eaves beam 300 and purlins 1500 apart from 1500 up
-    ''' the rafter, all sitting on the rafters (the member's half depth above the rafter's).
+    ''' Rafters IPE300 at x = 0 and x = Span, an eaves beam 300 and purlins Spacing apart from Spacing
+    ''' up the rafter, all sitting on the rafters (the member's half depth above the rafter's).
     ''' </summary>
-    Friend Shared Function Roof(ByVal Maker As String, ByVal Span As Double, ByVal Purlins As Integer) As List(Of StraightBeamClass)
+    Friend Shared Function Roof(ByVal Maker As String, ByVal Span As Double, ByVal Purlins As Integer, _
+                                Optional ByVal Pitch As Double = 10.0, Optional ByVal Spacing As Double = 1500.0) As List(Of StraightBeamClass)
         Dim Members As New List(Of StraightBeamClass)
-        Members.Add(Beam("IPE", "IPE300", OnRoof(0, 0, 0), OnRoof(0, 8000, 0)))
-        Members.Add(Beam("IPE", "IPE300", OnRoof(Span, 0, 0), OnRoof(Span, 8000, 0)))
-        Members.Add(Beam(Maker.ToUpper & "_EB", Maker.Substring(0, 1) & "EB20220", OnRoof(0, 300, 251), OnRoof(Span, 300, 251), 10))
+        Members.Add(Beam("IPE", "IPE300", OnRoof(0, 0, 0, Pitch), OnRoof(0, 8000, 0, Pitch)))
+        Members.Add(Beam("IPE", "IPE300", OnRoof(Span, 0, 0, Pitch), OnRoof(Span, 8000, 0, Pitch)))
+        Members.Add(Beam(Maker.ToUpper & "_EB", Maker.Substring(0, 1) & "EB20220", OnRoof(0, 300, 251, Pitch), OnRoof(Span, 300, 251, Pitch), Pitch))
         For Level As Integer = 1 To Purlins
-            Members.Add(Beam(Maker.ToUpper & "_Z", Maker.Substring(0, 1) & "Z20216", OnRoof(0, 1500 * Level, 251), OnRoof(Span, 1500 * Level, 251), 10))
+            Members.Add(Beam(Maker.ToUpper & "_Z", Maker.Substring(0, 1) & "Z20216", OnRoof(0, Spacing * Level, 251, Pitch), OnRoof(Span, Spacing * Level, 251, Pitch), Pitch))
         Next
         Return Members
     End Function
@@ -85,15 +84,15 @@ Friend Class Model
     End Function
 
     ''' <summary>
-    ''' Two purlins facing each other across the ridge of a 10 degree roof (the second one mirrored),
+    ''' Two purlins facing each other across the ridge of a 10 degree roof (the second drawn the other way),
     ''' the rafters of that slope at x = 0 and x = Span, and apex ties of the maker at x = 1500 and 3000.
     ''' </summary>
     Friend Shared Function Apex(ByVal Maker As String, ByVal Span As Double, ByVal TieSection As String) As List(Of StraightBeamClass)
         Dim Members As New List(Of StraightBeamClass)
-        Dim Ridge As Double = 4000 * Cosine
+        Dim Ridge As Double = 4000 * Math.Cos(10.0 * Math.PI / 180.0)
         Dim Near As Double() = OnRoof(0, 3700, 251)
         Members.Add(Beam(Maker.ToUpper & "_Z", Maker.Substring(0, 1) & "Z20216", Near, {Span, Near(1), Near(2)}, 10))
-        Members.Add(Beam(Maker.ToUpper & "_Z", Maker.Substring(0, 1) & "Z20216", {0, 2 * Ridge - Near(1), Near(2)}, {Span, 2 * Ridge - Near(1), Near(2)}, -10, True))
+        Members.Add(Beam(Maker.ToUpper & "_Z", Maker.Substring(0, 1) & "Z20216", {Span, 2 * Ridge - Near(1), Near(2)}, {0, 2 * Ridge - Near(1), Near(2)}, 10))
         Members.Add(Beam("IPE", "IPE300", OnRoof(0, 0, 0), OnRoof(0, 4000, 0)))
         Members.Add(Beam("IPE", "IPE300", OnRoof(Span, 0, 0), OnRoof(Span, 4000, 0)))
         For Each x As Double In New Double() {1500, 3000}

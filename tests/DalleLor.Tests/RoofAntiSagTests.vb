@@ -55,6 +55,16 @@ Public Class RoofAntiSagTests
     End Sub
 
     <Fact>
+    Public Sub ASteeperRoofTakesTheRowsOfItsPitchBand()
+        ' Above 15 degrees the standard asks for mid span rows whatever the span.
+        Dim Members As List(Of StraightBeamClass) = Model.Roof("Mivira", 6000, 2, 20, 2000)
+        Dim Rule As New MiviraRoofAntiSag
+        Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members(3), Members(4)), Members(2))
+        Assert.Equal({3000.0, 3000.0, 0.0}, {Rule("SettingOut1").Value, Rule("SettingOut2").Value, Rule("SettingOut3").Value})
+        Assert.Single(Model.Created(Joint, "Cold_Rolled_Strut"))
+    End Sub
+
+    <Fact>
     Public Sub ARestraintBracketOnTheEavesBeamReplacesItsFixingBracket()
         Dim Members As List(Of StraightBeamClass) = Model.Roof("Mivira", 6000, 3)
         Dim Rule As New MiviraRoofAntiSag
@@ -67,6 +77,25 @@ Public Class RoofAntiSagTests
         Assert.Equal({"MINELIA ERB200", "MINELIA ERB200"}, Parts.Select(Function(p) p.BlockName))
         Assert.Equal(2, Joint.Construction.OfType(Of StraightBeamClass).Count(Function(b) b.SectionName = "MINELIA FB50"))
         Assert.Equal(2, Model.Created(Joint, "Cold_Rolled_Tie").Count)
+    End Sub
+
+    <Fact>
+    Public Sub OverASingleRafterTheShorterCantileverIsRestrainedNearItsEnd()
+        Dim Rafter As StraightBeamClass = Model.Beam("IPE", "IPE300", Model.OnRoof(0, 0, 0), Model.OnRoof(0, 8000, 0))
+        Dim Purlins As New AstObjectsArrClass
+        For Level As Integer = 1 To 3
+            Purlins.Add(Model.Beam("MIVIRA_Z", "MZ20216", Model.OnRoof(-1500, 1500 * Level, 251), Model.OnRoof(2500, 1500 * Level, 251), 10))
+        Next
+        Dim Rule As New MiviraRoofAntiSag
+        Dim Joint As JointClass = Model.Place(Rule, Rafter, eUIErrorCodes.InputAbort, Purlins, eUIErrorCodes.InputAbort, eUIErrorCodes.InputAbort)
+
+        Assert.Equal({"Cantilever", "Left"}, {Rule("RoofCondition").Value, Rule("CantileverPurlinRestraintPosition").Value})
+        ' The restraint offset (100) in from the end of the 1500 stub.
+        Assert.Equal({-1400.0, -1400.0}, Model.Created(Joint, "Cold_Rolled_Strut").Select(Function(s) Math.Round(s.StartPoint.x)))
+        Assert.Empty(Model.Created(Joint, "Cold_Rolled_Diag_Tie"))
+        Dim Pages As New RulePageArrayClass
+        Rule.GetUserPages(Pages, New PropertySheetDataClass)
+        Assert.Equal(83910, Pages(0).title)
     End Sub
 
     <Fact>

@@ -87,7 +87,7 @@ namespace DotNetDialogs.Tests
         [Fact]
         public void TreeHoldsTheCategoriesAndNamedJointsOfTheDatabase()
         {
-            using (ConnectionManagerDlg dialog = new ConnectionManagerDlg())
+            using (Form dialog = StartConnectionManager(new AstDotNetExchangeUtilitiesClass()))
             {
                 TreeView tree = Find<TreeView>(dialog, "treeView");
                 Assert.Equal("Connection Manager", dialog.Text);
@@ -100,9 +100,8 @@ namespace DotNetDialogs.Tests
         [Fact]
         public void SelectingAJointShowsItsPictureAndDescription()
         {
-            using (ConnectionManagerDlg dialog = new ConnectionManagerDlg())
+            using (Form dialog = StartConnectionManager(new AstDotNetExchangeUtilitiesClass()))
             {
-                dialog.Show();
                 TreeView tree = Find<TreeView>(dialog, "treeView");
                 tree.SelectedNode = Node(tree, "Mezzanine floors", "Mezzanine floor - inset");
                 Assert.StartsWith("Mezzanine floor joists set in", Find<RichTextBox>(dialog, "richTextBox").Text);
@@ -125,7 +124,7 @@ namespace DotNetDialogs.Tests
         public void TheNextStartSelectsTheJointLastUsed()
         {
             UseJoint("Cold-rolled restraints", "Roof apex tie");
-            using (ConnectionManagerDlg dialog = new ConnectionManagerDlg())
+            using (Form dialog = StartConnectionManager(new AstDotNetExchangeUtilitiesClass()))
                 Assert.Equal("Roof apex tie", Find<TreeView>(dialog, "treeView").SelectedNode.Text);
         }
 

@@ -85,6 +85,8 @@ namespace DSCODBCCOMLib
 
         public virtual void SetCurrentKey(object key)
         {
+            // -1 is the "no row" key that the searches answer: it clears the current row.
+            if (sameValue(-1, key)) { m_current = null; return; }
             m_current = m_table.Rows.Cast<DataRow>().FirstOrDefault(row => sameValue(row[0], key));
             if (m_current == null)
                 throw new ArgumentException("no row with key " + key + " in " + m_table.TableName, "key");

@@ -363,10 +363,9 @@ namespace AutoConnectionConfig
             // One and only one row is selected.
             if (nCount == 1 && dataGridView1.SelectedRows.Contains(dataGridView1.CurrentRow))
             {
-                // A single-row grid takes the first branch, so down is enabled even though no row
-                // lies below; downBtn_Click would then index past the end.
+                // The first row can go down unless it is the only one.
                 if (nIndex == 0)
-                    downBtn.Enabled = true;
+                    downBtn.Enabled = dataGridView1.Rows.Count > 1;
                 else if (nIndex == dataGridView1.Rows.Count - 1)            
                     upBtn.Enabled = true;
                 else

@@ -891,6 +891,7 @@ namespace CyvaBex
             //===================================================
             if (m_bVerfiyConditions)
                 ReturnState |= VerifyConditions();
+            System.IO.File.AppendAllText("/tmp/datafix/dbg.txt", " cond " + ReturnState + " C=" + C + " rn=" + rn + " d=" + m_BoltPattern.BoltDiameter + " elastic=" + UseElasticMethod + "\n");
             //===================================================
             if ((m_NAJoint == NAJoints.BracingToPlate ||
                 m_NAJoint == NAJoints.SingleGusset ||
@@ -936,6 +937,7 @@ namespace CyvaBex
             }
             //===================================================
 
+            System.IO.File.AppendAllText("/tmp/datafix/dbg.txt", " strength " + ReturnState + "\n");
             if (!UsedForChecking)
                 OnlyCheck = ReturnState;
 

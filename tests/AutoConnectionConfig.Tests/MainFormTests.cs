@@ -263,6 +263,21 @@ namespace AutoConnectionConfig.Tests
         }
 
         [Fact]
+        public void TheOnlyRowOfACategoryCanBeMovedNeitherUpNorDown()
+        {
+            Open();
+            CopyToUser("My building", "Program data", "Cold-rolled building");
+            Select("User data", "My building", "Roof apex");
+            DataGridView grid = Find<DataGridView>(m_form, "dataGridView1");
+            grid.CurrentCell = grid.Rows[0].Cells[1];
+            grid.Rows[0].Selected = true;
+            ToolStrip tools = (ToolStrip)grid.Parent.Controls["toolStrip1"];
+            Assert.Single(grid.Rows);
+            Assert.False(tools.Items["downBtn"].Enabled);
+            Assert.False(tools.Items["upBtn"].Enabled);
+        }
+
+        [Fact]
         public void DefaultSettingsButtonHandsTheRowsParametersToTheHostsPagesReadOnlyInProgramData()
         {
             Open();

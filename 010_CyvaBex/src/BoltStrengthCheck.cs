@@ -891,7 +891,6 @@ namespace CyvaBex
             //===================================================
             if (m_bVerfiyConditions)
                 ReturnState |= VerifyConditions();
-            System.IO.File.AppendAllText("/tmp/datafix/dbg.txt", " cond " + ReturnState + " C=" + C + " rn=" + rn + " d=" + m_BoltPattern.BoltDiameter + " elastic=" + UseElasticMethod + "\n");
             //===================================================
             if ((m_NAJoint == NAJoints.BracingToPlate ||
                 m_NAJoint == NAJoints.SingleGusset ||
@@ -937,7 +936,6 @@ namespace CyvaBex
             }
             //===================================================
 
-            System.IO.File.AppendAllText("/tmp/datafix/dbg.txt", " strength " + ReturnState + "\n");
             if (!UsedForChecking)
                 OnlyCheck = ReturnState;
 

@@ -1347,7 +1347,6 @@ namespace CyvaBex
                 else
                     eJSRet = eJointStatus.eJointFailed;
 
-                System.IO.File.AppendAllText("/tmp/datafix/dbg.txt", "try " + m_dfBoltDiameter + " " + BoltPattern.BoltDiameter + " -> " + eJSRet + " " + NormType + "|" + BoltSet + "|" + Material + "\n");
                 if (eJSRet != eJointStatus.eJointChecked)
                 {
                     double BoltDiameter = m_dfBoltDiameter;

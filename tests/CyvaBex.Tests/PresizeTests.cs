@@ -1,31 +1,24 @@
-using AstSTEELAUTOMATIONLib;
 using Xunit;
 
 namespace CyvaBex.Tests
 {
+    /// <summary>Presize of an overloaded joint: the bolts step up through the bolt catalogue.</summary>
     public class PresizeTests
     {
-        [Theory]
-        
-        
-        
-        
-        
-        [InlineData(400.0)]
-        public void Explore(double v)
+        [Fact]
+        public void PresizeTakesTheNextLargerBoltWhenTheBoltsFail()
         {
+            // The settings start the W12X26 with 3/4 in bolts, which carry about 340 kN here; the next
+            // bolt of the default set (ISO 4014, Set1, 8.8) is 20 mm, which carries 360 kN.
             ShearPlateDesign m = new ShearPlateDesign();
-            JointModel model = ModuleTests.Model(m, "beam", v);
+            JointModel model = ModuleTests.Model(m, "beam", 360);
+            model.CreatedPlate("LugPlate#1", "A36", 115, 230, 9.525, new[] { 2.92, 3.5 + 57.5, 0 }, new[] { 0.0, 1, 0 }, new[] { 1.0, 0, 0 });
+            model.Param("HorizEdgeDistStart", 60.0);
+            model.Param("HorizEdgeDistEnd", 45.0);
             m.Joint = model.Joint;
-            eJointStatus s = m.PresizeJoint();
+            m.PresizeJoint();
             bool exists = false;
-            object d = model.Joint.GetJointParam("BoltsDiameter", ref exists);
-            object lines = null; try { lines = model.Joint.GetJointParam("Gr1NoLines", ref exists); } catch { }
-            object hb = null; try { hb = model.Joint.GetJointParam("HorizNoBolts", ref exists); } catch { }
-            bool f; double n = (double)typeof(ShearPlateDesign).Assembly.GetType("CyvaBex.Utils").GetMethod("getNextAvailableBoltDiameter").Invoke(null, new object[] { "ISO 4014", "Set1", "8.8", 19.05, false }); f = false; // ("ISO 4014", "Set1", "8.8", 19.05, out f);
-            string rep = System.IO.File.ReadAllText(m.GetLastReportFilename(false));
-            rep = System.Text.RegularExpressions.Regex.Replace(rep, @"\\[a-z]+-?\d* ?|[{}]", ""); int i = rep.IndexOf("Bolt Strength Verification"); int cnt = 0; for (int k = i; k >= 0; k = rep.IndexOf("Bolt Strength Verification", k + 1)) { cnt++; i = k; }
-            Assert.True(false, "count=" + cnt + " next=" + n + " " + f + " " + (i >= 0 ? rep.Substring(i, System.Math.Min(1200, rep.Length - i)) : rep.Substring(0, 300)) + " V=" + v + " status=" + s + " dia=" + d + " lines=" + lines + " horiz=" + hb);
+            Assert.Equal(20.0, (double)model.Joint.GetJointParam("BoltsDiameter", ref exists));
         }
     }
 }

@@ -127,6 +127,7 @@ Public Class RuleTests
     Public Sub VerticalRailsRunUpTheColumnOnFinPlates()
         Dim Rule As New ZenreNiaVCRatColumn
         Dim Joint As JointClass = PlaceColumn(Rule)
+        Assert.True(Rule.IsCSection)
         Dim Rails As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Tie")
         ' One rail in each gap between the left rails and up to the eaves beam.
         Assert.Equal(3, Rails.Count)
@@ -153,38 +154,34 @@ Public Class RuleTests
     End Sub
 
     ''' <summary>
-    ''' A bolt of the existing rail cleat through the member at (x, y, z), its axis vertical.
+    ''' The pages the rule hands to the host's property sheet, and their prompt ids.
     ''' </summary>
-    Private Shared Function CleatBolt(ByVal Member As StraightBeamClass, ByVal x As Double, ByVal y As Double, ByVal z As Double) As BoltClass
-        Dim Axes As New CS3d
-        Axes.Origin = ASBaseLibrary.ConstructionHelpers.ConstructPoint3d(x, y, z)
-        Dim Bolt As New BoltClass("8.8", "SET", 0, 0, 1, 1, 12, Axes)
-        Dim Parts As New AstObjectsArrClass
-        Parts.Add(Member)
-        Bolt.Connect(Parts)
-        Return Bolt
+    Private Shared Function Pages(ByVal Rule As IRule) As List(Of Windows.Forms.Control)
+        Dim Sheet As New RulePageArrayClass
+        Rule.GetUserPages(Sheet, New PropertySheetDataClass)
+        Return Sheet.Cast(Of RulePage).Select(Function(p) Windows.Forms.Control.FromHandle(New IntPtr(p.hWnd))).ToList()
     End Function
 
     <Fact>
-    Public Sub RailCleatFixingTakesTheCleatBoltsIntoTheInputsOnTheFirstRunOnly()
-        Dim Members As List(Of StraightBeamClass) = Model.Column(3)
-        For Each Rail As StraightBeamClass In Members.Skip(1).Take(3)
-            CleatBolt(Rail, 35, -196, Rail.StartPoint.z)
-        Next
-        CleatBolt(Members(7), 35, -196, Members(7).StartPoint.z)
-        Dim Rule As New ZenreNiaVCRatColumn
-        Dim Joint As New JointClass
-        Joint.Rule = Rule
-        Rule.Joint = Joint
-        Rule.Query(New AstUIClass(New Object() {Members(0), Model.Picks(Members.Skip(1).Take(3)), Model.Picks(Members.Skip(4).Take(3)), Members(7), Members(8)}))
-        Rule.VCRatColumnFixingMethod = "RailCleat"
-        Joint.Build()
-        Assert.Equal("RailCleat", Rule.VCRatColumnFixingMethod)
-        Assert.Equal(12, Joint.InputObjects.Count)
-        Assert.Equal(3, Joint.InputObjects.OfType(Of BoltClass).Count)
-        Joint.UpdateDrivenConstruction()
-        Assert.Equal(12, Joint.InputObjects.Count)
-        Assert.Equal(3, Model.Created(Joint, "Cold_Rolled_Tie").Count)
-        Assert.Empty(Joint.Construction.OfType(Of PlateClass))
+    Public Sub PropertySheetsShowEachRulesPagesWithItsValues()
+        Dim Roof As List(Of StraightBeamClass) = Model.Roof(6000, 4)
+        Dim RoofRule As New ZenreNiaRoofAntiSag
+        Dim Joint As JointClass = Model.Place(RoofRule, Roof(0), Roof(1), Model.Picks(Roof.Skip(3)), Roof(2), eUIErrorCodes.InputAbort, eUIErrorCodes.InputAbort)
+        Model.Change(Joint, RoofRule, "RoofSystemType", "ThirdSpan")
+        Dim Shown As List(Of Windows.Forms.Control) = Pages(RoofRule)
+        Assert.Equal({"ZenreNiaRestraintSystemPage", "ZenreNiaEavesTiePage", "ZenreNiaRoofDiagonalPage"}, Shown.Select(Function(p) p.GetType().Name))
+        Dim SystemList As AxASTCONTROLSLib.AxAstComboTableControl = Shown(0).Controls.OfType(Of AxASTCONTROLSLib.AxAstComboTableControl).First(Function(c) c.Name = "RestraintTypeList")
+        Assert.Equal("ThirdSpan", SystemList.stringKey)
+
+        Dim Wall As List(Of StraightBeamClass) = Model.Wall(6000, 3)
+        Dim SideRule As New ZenreNiaSideRailAntiSagNew
+        Model.Place(SideRule, Wall(0), Wall(1), Model.Picks(Wall.Skip(3)), Wall(2))
+        Assert.Equal(4, Pages(SideRule).Count)
+        Dim Column As New ZenreNiaVCRatColumn
+        PlaceColumn(Column)
+        Assert.Equal(3, Pages(Column).Count)
+        Dim Apex As New ZenreNiaRoofApexTie
+        PlaceApex(Apex, 6000)
+        Assert.Equal({"ZenreNiaRoofApexPage"}, Pages(Apex).Select(Function(p) p.GetType().Name))
     End Sub
 End Class

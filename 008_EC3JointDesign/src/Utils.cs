@@ -1280,14 +1280,14 @@ namespace EC3JointDesign
 
                     spLineTmp.CreateFromVectorAndPoint(secPoint, secBeam.PhysicalCSMid.XAxis);
                     spPointsArray = mainOuterModeler.intersectWithLine(spLineTmp);
-                    SortPoints(ref spPointsArray, mainCS.ZAxis);
+                    SortPoints(ref spPointsArray, vAngleNorm);
                     // The line must hit the main outer body. An empty array here throws, and the
                     // profile-based fallback in the catch runs instead.
                     secPoint = spPointsArray[0];
                     IVector3d vDir = (IVector3d)new DSCGEOMCOMLib.Vector3d();
-                    vDir.setFrom(mainCS.ZAxis);
+                    vDir.setFrom(vAngleNorm);
                     vDir.Normalize();
-                    // The reference point is shifted along the cut Z axis by the cutback, so the
+                    // The reference point is shifted along the angle normal by the cutback, so the
                     // section is measured where the secondary beam actually ends.
                     vDir.Multiply(dfSecBeamCutBack);
                     secPoint.Add(vDir);
@@ -1298,10 +1298,10 @@ namespace EC3JointDesign
                         SortPoints(ref spPointsArray, vTopDir);
                         IPoint3d secPoint1 = spPointsArray[0];
                         IPlane proj = (IPlane)new DSCGEOMCOMLib.plane();
-                        proj.CreateFromPointAndNormal(mainPoint, mainCS.YAxis);
-                        secPoint1.Project(proj, mainCS.YAxis);
-                        proj.CreateFromPointAndNormal(mainPoint, mainCS.ZAxis);
-                        secPoint1.Project(proj, mainCS.ZAxis);
+                        proj.CreateFromPointAndNormal(mainPoint, vAngleSideDir);
+                        secPoint1.Project(proj, vAngleSideDir);
+                        proj.CreateFromPointAndNormal(mainPoint, vAngleNorm);
+                        secPoint1.Project(proj, vAngleNorm);
                         distTmp = mainPoint.DistanceTo(secPoint1);
                         getHighestPt(mainPoint, secPoint1, vTopDir, out IPoint3d ptHighest);
                         // The sign is negative when the secondary point is the higher one along

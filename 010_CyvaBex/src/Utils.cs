@@ -1035,7 +1035,7 @@ namespace CyvaBex
 			string sTableName = "SetOfBolts";
 			string strSqlSelect = "SELECT " + sTableName + ".Diameter FROM " + sTableName + 
 				" WHERE " + sTableName + ".Standard = ? And "
-				+ sTableName + ".[Set] = ? And "
+				+ sTableName + ".Set = ? And "
 				+ sTableName + ".Material = ? And "
 				+ sTableName + ".Diameter > " + doubleToString(dDiameter);
 

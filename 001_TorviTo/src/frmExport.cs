@@ -1,6 +1,7 @@
 using System;
 using System.Drawing;
 using System.Windows.Forms;
+using DataDynamics.ActiveReports.Export;
 using DataDynamics.ActiveReports.Export.Pdf;
 using DataDynamics.ActiveReports.Export.Html;
 using DataDynamics.ActiveReports.Export.Text;

@@ -1,5 +1,6 @@
 // The typed DataSet dsAdvance: one DataTable per auto-connection table of the program, user and project
-// databases (the column order is the order of the Add...Row arguments), and its ODBC table adapters.
+// databases (the column order is the order of the Add...Row arguments; typed members only for the columns the
+// code reads or writes), and its ODBC table adapters.
 using System;
 using System.Collections;
 using System.Data;
@@ -171,12 +172,6 @@ namespace AutoConnectionConfig
             {
                 get { return (string)this["RunName"]; }
                 set { this["RunName"] = value; }
-            }
-
-            public string Owner
-            {
-                get { return (string)this["Owner"]; }
-                set { this["Owner"] = value; }
             }
         }
 
@@ -432,12 +427,6 @@ namespace AutoConnectionConfig
                 get { return (int)this["ObjectsOrderForJoints"]; }
                 set { this["ObjectsOrderForJoints"] = value; }
             }
-
-            public string OwnerText
-            {
-                get { return (string)this["OwnerText"]; }
-                set { this["OwnerText"] = value; }
-            }
         }
 
         public partial class AutoConnectionGeomConditionsDataTable : AutoConnectionTableBase
@@ -515,12 +504,6 @@ namespace AutoConnectionConfig
             {
                 get { return (int)this["EndAngle"]; }
                 set { this["EndAngle"] = value; }
-            }
-
-            public string OwnerText
-            {
-                get { return (string)this["OwnerText"]; }
-                set { this["OwnerText"] = value; }
             }
         }
 
@@ -630,12 +613,6 @@ namespace AutoConnectionConfig
             {
                 get { return (string)this["RunName"]; }
                 set { this["RunName"] = value; }
-            }
-
-            public string OwnerText
-            {
-                get { return (string)this["OwnerText"]; }
-                set { this["OwnerText"] = value; }
             }
 
             public int Items
@@ -752,12 +729,6 @@ namespace AutoConnectionConfig
                 set { this["RunName"] = value; }
             }
 
-            public string OwnerText
-            {
-                get { return (string)this["OwnerText"]; }
-                set { this["OwnerText"] = value; }
-            }
-
             public int Items
             {
                 get { return (int)this["Items"]; }
@@ -786,24 +757,6 @@ namespace AutoConnectionConfig
             {
                 get { return (int)this["Item4"]; }
                 set { this["Item4"] = value; }
-            }
-
-            public int Item5
-            {
-                get { return (int)this["Item5"]; }
-                set { this["Item5"] = value; }
-            }
-
-            public int Item6
-            {
-                get { return (int)this["Item6"]; }
-                set { this["Item6"] = value; }
-            }
-
-            public int Item7
-            {
-                get { return (int)this["Item7"]; }
-                set { this["Item7"] = value; }
             }
         }
 
@@ -1035,12 +988,6 @@ namespace AutoConnectionConfig
                 set { this["RuleParamKey"] = value; }
             }
 
-            public string OwnerText
-            {
-                get { return (string)this["OwnerText"]; }
-                set { this["OwnerText"] = value; }
-            }
-
             public bool IsRuleInternalNameNull()
             {
                 return IsNull("RuleInternalName");
@@ -1109,12 +1056,6 @@ namespace AutoConnectionConfig
             {
                 get { return (int)this["RuleParamKey"]; }
                 set { this["RuleParamKey"] = value; }
-            }
-
-            public string OwnerText
-            {
-                get { return (string)this["OwnerText"]; }
-                set { this["OwnerText"] = value; }
             }
 
             public bool IsRuleInternalNameNull()
@@ -1187,17 +1128,6 @@ namespace AutoConnectionConfig
                 set { this["RuleParamKey"] = value; }
             }
 
-            public string OwnerText
-            {
-                get { return (string)this["OwnerText"]; }
-                set { this["OwnerText"] = value; }
-            }
-
-            public bool IsRuleInternalNameNull()
-            {
-                return IsNull("RuleInternalName");
-            }
-
             public bool IsRuleParamKeyNull()
             {
                 return IsNull("RuleParamKey");
@@ -1257,12 +1187,6 @@ namespace AutoConnectionConfig
                 set { this["RuleParamKey"] = value; }
             }
 
-            public string OwnerText
-            {
-                get { return (string)this["OwnerText"]; }
-                set { this["OwnerText"] = value; }
-            }
-
             public int Category
             {
                 get { return (int)this["Category"]; }
@@ -1279,11 +1203,6 @@ namespace AutoConnectionConfig
             {
                 get { return (int)this["InputSetConds"]; }
                 set { this["InputSetConds"] = value; }
-            }
-
-            public bool IsRuleInternalNameNull()
-            {
-                return IsNull("RuleInternalName");
             }
 
             public bool IsRuleParamKeyNull()
@@ -1313,11 +1232,6 @@ namespace AutoConnectionConfig
             {
                 return (AutoConnectionParamSetItemsRow)AddRow(Key, ConfigKey, FilerVersion, NameOnFiler, ParamType, Value, Override);
             }
-
-            public AutoConnectionParamSetItemsRow FindByKey(int Key)
-            {
-                return (AutoConnectionParamSetItemsRow)Rows.Find(Key);
-            }
         }
 
         public partial class AutoConnectionParamSetItemsRow : DataRow
@@ -1325,12 +1239,6 @@ namespace AutoConnectionConfig
             internal AutoConnectionParamSetItemsRow(DataRowBuilder builder)
                 : base(builder)
             {
-            }
-
-            public int Key
-            {
-                get { return (int)this["Key"]; }
-                set { this["Key"] = value; }
             }
 
             public int ConfigKey

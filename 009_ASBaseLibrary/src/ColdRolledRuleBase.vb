@@ -1,8 +1,8 @@
 Imports a = AstSTEELAUTOMATIONLib
 
 ''' <summary>
-''' What the roof restraint and apex tie rules share: the manufacturer, the objects created, the
-''' setting-outs of the rows and the bolt and weld settings.
+''' What the cold-rolled roof restraint, apex tie and side-rail restraint rules share: the
+''' manufacturer, the objects created and the setting-outs of the rows.
 ''' </summary>
 Public MustInherit Class ColdRolledRuleBase
     Inherits ASRuleBase
@@ -10,18 +10,18 @@ Public MustInherit Class ColdRolledRuleBase
     Protected m_RowCount As Integer
     Protected m_NumberOfRows As Integer
     Protected m_SettingOut() As Double
-    Protected m_StrutData As New ColdRolledStrut
-    Protected m_WeldRole As a.Role
 
     Private m_ManufacturerName As String = ""
     Private m_ResultObjects As a.AstObjectsArr
+    Private m_AllowSelectingMixedSections As Boolean = False
+    Private m_ReferenceProfileHint As String = ""
 
     Public Sub New()
         MyBase.New()
     End Sub
 
     ''' <summary>
-    ''' Registers the setting-outs and the bolt and weld settings.
+    ''' Registers the setting-outs.
     ''' </summary>
     Protected Overrides Sub SupplyProperties()
         MyBase.SupplyProperties()
@@ -30,22 +30,6 @@ Public MustInherit Class ColdRolledRuleBase
             .Add("SettingOut2", 0.0, ePersistency.Persistent, 1, New NonNegativeValidation, True, True)
             .Add("SettingOut3", 0.0, ePersistency.Persistent, 1, New NonNegativeValidation, True, True)
             .Add("SettingOut4", 0.0, ePersistency.Persistent, 1, New NonNegativeValidation, True, True)
-            .Add("BoltsType", "SET", ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("BoltsGrade", "8.8", ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("BoltsAssembly", "Standard", ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("BoltsModelRoleName", "Bolt", ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("UpperWeldType", 9, ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("UpperWeldSurfaceShape", 0, ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("UpperWeldPreparation", 0, ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("UpperWeldSize", 6.0, ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("LowerWeldType", 9, ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("LowerWeldSurfaceShape", 0, ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("LowerWeldPreparation", 0, ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("LowerWeldSize", 6.0, ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("LowerWeldDistanceFromUpper", 0.1, ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("WeldSingleLength", 0.0, ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("WeldContinuous", 0, ePersistency.Dynamic, 1, Nothing, True, False)
-            .Add("WeldText", "", ePersistency.Dynamic, 1, Nothing, True, False)
         End With
     End Sub
 
@@ -55,11 +39,97 @@ Public MustInherit Class ColdRolledRuleBase
     Public Overrides Sub CreateObjects()
         MyBase.CreateObjects()
         m_ResultObjects = ThisJoint.CreateObjectsArray()
-        m_WeldRole = ConstructionHelpers.ConstructRole("Weld", a.eClassType.kWeld, False)
         ' One row gap per setting-out (the rules use up to five), all 0 until the rule fills them.
         ReDim m_SettingOut(4)
-        m_NumberOfRows = 0
     End Sub
+
+    ''' <summary>
+    ''' The setting-outs (the gaps between the rows, from the first rafter) of a standard system across
+    ''' Width: one row at mid-span, or two at the thirds. Any other system keeps its own.
+    ''' </summary>
+    Protected Sub SetStandardSettingOuts(ByVal SystemType As String, ByVal Width As Double)
+        Dim Rows As Integer
+        Select Case SystemType
+            Case "MidSpan"
+                Rows = 2
+            Case "ThirdSpan"
+                Rows = 3
+            Case Else
+                Exit Sub
+        End Select
+        SettingOut1 = Width / Rows
+        SettingOut2 = Width / Rows
+        SettingOut3 = IIf(Rows = 3, Width / Rows, 0.0)
+        SettingOut4 = 0.0
+    End Sub
+
+    ''' <summary>
+    ''' Checks the purlins or rails against the manufacturer's accessories (FlagColumn as
+    ''' ColdRolledSectionData.Read takes it) and, unless mixed sections are allowed, against the
+    ''' first one's section. Gives the section data of the first member whose standard starts with
+    ''' ReferenceProfileHint, or of the first member when none does or the hint is empty.
+    ''' </summary>
+    Protected Function ReferenceSectionData(ByVal Members As List(Of a.StraightBeam), ByVal FlagColumn As Short) As ColdRolledSectionData
+        Dim Sections As New List(Of ColdRolledSectionData)
+        For Each Member As a.StraightBeam In Members
+            If Not AllowSelectingMixedSections AndAlso Member.getProfType().getKey() <> Members(0).getProfType().getKey() Then
+                Throw New CancelRuleException("All purlins or rails must have the same section.")
+            End If
+            Sections.Add(ColdRolledSectionData.Read(Member, ManufacturerName, FlagColumn))
+        Next
+        If ReferenceProfileHint <> "" Then
+            For Each Data As ColdRolledSectionData In Sections
+                If Data.StandardKEY.StartsWith(ReferenceProfileHint, StringComparison.OrdinalIgnoreCase) Then Return Data
+            Next
+        End If
+        Return Sections(0)
+    End Function
+
+    ''' <summary>
+    ''' Lets the user edit the attributes of the beams made with a beam role.
+    ''' </summary>
+    Public Shared Sub EnableBeamAttributes(ByRef BeamRole As a.Role)
+        If BeamRole.ClassType <> a.eClassType.ctBeam Then Exit Sub
+        For Each Code As a.eAttributeCodes In New a.eAttributeCodes() {a.eAttributeCodes.attrAxis, a.eAttributeCodes.attrDoNotSetHoles, _
+                a.eAttributeCodes.attrActivateUnify, a.eAttributeCodes.attrBeam_WinHistory, a.eAttributeCodes.attrLinkingSysCS, _
+                a.eAttributeCodes.attrUpdateBeam, a.eAttributeCodes.attrDoNotBack, a.eAttributeCodes.attrInputProfileAxis, _
+                a.eAttributeCodes.attrBeam_BeamRotCs, a.eAttributeCodes.attrFlatInputProfileAxis, a.eAttributeCodes.attrFlatOutputProfileAxis}
+            BeamRole.Attribute(Code) = 1
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Lets the user edit the attributes of the bolts made with a bolt role.
+    ''' </summary>
+    Public Shared Sub EnableBoltAttributes(ByRef BoltRole As a.Role)
+        For Each Code As a.eAttributeCodes In New a.eAttributeCodes() {a.eAttributeCodes.attrBoltBoltCenteringMember, a.eAttributeCodes.attrDoNotSetBolt, _
+                a.eAttributeCodes.attrBoltEquallySpaced, a.eAttributeCodes.attrBoltParallelToAxis, a.eAttributeCodes.attrBoltOffsetFromAxisOnX, _
+                a.eAttributeCodes.attrBoltOffsetFromAxisOnZ}
+            BoltRole.Attribute(Code) = 1
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' When False every purlin or rail must have the section of the first; the roof and side-rail
+    ''' rules set it.
+    ''' </summary>
+    Public Property AllowSelectingMixedSections() As Boolean
+        Get
+            Return m_AllowSelectingMixedSections
+        End Get
+        Set(ByVal Value As Boolean)
+            m_AllowSelectingMixedSections = Value
+        End Set
+    End Property
+
+    Public Property ReferenceProfileHint() As String
+        Get
+            Return m_ReferenceProfileHint
+        End Get
+        Set(ByVal Value As String)
+            m_ReferenceProfileHint = Value
+        End Set
+    End Property
 
     Public Property ManufacturerName() As String
         Get
@@ -117,6 +187,55 @@ Public MustInherit Class ColdRolledRuleBase
             Me("SettingOut4").Value = Value
         End Set
     End Property
+End Class
+
+''' <summary>
+''' What the roof restraint and apex tie rules share beyond that: the strut data, the weld role and
+''' the bolt and weld settings.
+''' </summary>
+Public MustInherit Class ColdRolledRoofRuleBase
+    Inherits ColdRolledRuleBase
+
+    Protected m_StrutData As New ColdRolledStrut
+    Protected m_WeldRole As a.Role
+
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
+    ''' <summary>
+    ''' Registers the bolt and weld settings after the setting-outs.
+    ''' </summary>
+    Protected Overrides Sub SupplyProperties()
+        MyBase.SupplyProperties()
+        With JointProperties
+            .Add("BoltsType", "SET", ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("BoltsGrade", "8.8", ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("BoltsAssembly", "Standard", ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("BoltsModelRoleName", "Bolt", ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("UpperWeldType", 9, ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("UpperWeldSurfaceShape", 0, ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("UpperWeldPreparation", 0, ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("UpperWeldSize", 6.0, ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("LowerWeldType", 9, ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("LowerWeldSurfaceShape", 0, ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("LowerWeldPreparation", 0, ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("LowerWeldSize", 6.0, ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("LowerWeldDistanceFromUpper", 0.1, ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("WeldSingleLength", 0.0, ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("WeldContinuous", 0, ePersistency.Dynamic, 1, Nothing, True, False)
+            .Add("WeldText", "", ePersistency.Dynamic, 1, Nothing, True, False)
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Creates the weld role and starts the row count at 0; the derived rules create the objects after this call.
+    ''' </summary>
+    Public Overrides Sub CreateObjects()
+        MyBase.CreateObjects()
+        m_WeldRole = ConstructionHelpers.ConstructRole("Weld", a.eClassType.kWeld, False)
+        m_NumberOfRows = 0
+    End Sub
 
     Public Property BoltType() As String
         Get

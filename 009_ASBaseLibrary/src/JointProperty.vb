@@ -111,18 +111,16 @@ Public Class JointProperty
     Private m_Persistent As ePersistency
     Private m_Version As Integer
     Private m_Validation As PropertyValidation
-    Private m_PropVisibility As Boolean
     Private m_IsInput As Boolean
     Private m_TemplateMatching As eTemplateMatching
 
     Friend Sub New(ByVal Name As String, ByVal DefaultValue As Object, ByVal Persistency As ePersistency, ByVal Version As Integer, _
-                   ByVal Validation As PropertyValidation, ByVal PropVisibility As Boolean, ByVal IsInput As Boolean, ByVal TemplateMatching As eTemplateMatching)
+                   ByVal Validation As PropertyValidation, ByVal IsInput As Boolean, ByVal TemplateMatching As eTemplateMatching)
         m_Name = Name
         m_Value = DefaultValue
         m_Persistent = Persistency
         m_Version = Version
         m_Validation = Validation
-        m_PropVisibility = PropVisibility
         m_IsInput = IsInput
         m_TemplateMatching = TemplateMatching
     End Sub
@@ -164,22 +162,16 @@ Public Class JointProperty
         End Get
     End Property
 
-    Public ReadOnly Property PropVisibility() As Boolean
-        Get
-            Return m_PropVisibility
-        End Get
-    End Property
-
     ''' <summary>
     ''' True when the template table may give the value.
     ''' </summary>
-    Public ReadOnly Property IsInput() As Boolean
+    Friend ReadOnly Property IsInput() As Boolean
         Get
             Return m_IsInput
         End Get
     End Property
 
-    Public ReadOnly Property TemplateMatching() As eTemplateMatching
+    Friend ReadOnly Property TemplateMatching() As eTemplateMatching
         Get
             Return m_TemplateMatching
         End Get
@@ -218,14 +210,15 @@ Public Class JointPropertyList
     Private m_ByName As New Dictionary(Of String, JointProperty)(StringComparer.OrdinalIgnoreCase)
 
     ''' <summary>
-    ''' Registers a property. Left out, the property is saved with the joint, has version 1, is
-    ''' shown and may come from the template table.
+    ''' Registers a property. Left out, the property is saved with the joint, has version 1 and may
+    ''' come from the template table. PropVisibility concerns the host's own properties page and is
+    ''' not kept.
     ''' </summary>
     Public Sub Add(ByVal Name As String, Optional ByVal DefaultValue As Object = "", Optional ByVal Persistency As ePersistency = ePersistency.adOnlyDefinition, _
                    Optional ByVal Version As Integer = 1, Optional ByVal Validation As PropertyValidation = Nothing, _
                    Optional ByVal PropVisibility As Boolean = True, Optional ByVal IsInput As Boolean = True, _
                    Optional ByVal TemplateMatching As eTemplateMatching = 0)
-        Dim NewProperty As New JointProperty(Name, DefaultValue, Persistency, Version, Validation, PropVisibility, IsInput, TemplateMatching)
+        Dim NewProperty As New JointProperty(Name, DefaultValue, Persistency, Version, Validation, IsInput, TemplateMatching)
         m_Properties.Add(NewProperty)
         m_ByName(Name) = NewProperty
     End Sub

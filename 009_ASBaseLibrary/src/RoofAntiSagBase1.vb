@@ -12,7 +12,7 @@ Imports a = AstSTEELAUTOMATIONLib
 ''' line the origin lies, under the lowest purlin.
 ''' </summary>
 Public MustInherit Class RoofAntiSagBase1
-    Inherits ColdRolledRuleBase
+    Inherits ColdRolledRoofRuleBase
 
 #Region "Prompts and keys"
     Private Const PROMPT_FIRST_RAFTER As Integer = 83036
@@ -64,8 +64,6 @@ Public MustInherit Class RoofAntiSagBase1
 #End Region
 
 #Region "What the base found"
-    Private m_AllowSelectingMixedSections As Boolean = False
-    Private m_ReferenceProfileHint As String = ""
     Private m_IsLowerEavesStiffenerSelectionRequired As Boolean = False
     Private m_IsUpperEavesStiffenerSelectionRequired As Boolean = False
     Private m_IsCantileverRoofConditionTobeChange As Boolean = True
@@ -93,31 +91,6 @@ Public MustInherit Class RoofAntiSagBase1
     End Sub
 
 #Region "Settings of the derived constructors"
-    ''' <summary>
-    ''' When False every purlin must have the section of the first.
-    ''' </summary>
-    Public Property AllowSelectingMixedSections() As Boolean
-        Get
-            Return m_AllowSelectingMixedSections
-        End Get
-        Set(ByVal Value As Boolean)
-            m_AllowSelectingMixedSections = Value
-        End Set
-    End Property
-
-    ''' <summary>
-    ''' With mixed sections, PurlinData comes from the first purlin whose standard starts with this
-    ''' text (the first purlin when none does or the hint is empty).
-    ''' </summary>
-    Public Property ReferenceProfileHint() As String
-        Get
-            Return m_ReferenceProfileHint
-        End Get
-        Set(ByVal Value As String)
-            m_ReferenceProfileHint = Value
-        End Set
-    End Property
-
     ''' <summary>
     ''' Query asks for the eaves brace cleats on the eaves beam.
     ''' </summary>
@@ -520,14 +493,7 @@ Public MustInherit Class RoofAntiSagBase1
             Index = TakeCleats(Inputs, Index, NumberOfUpperEbCleats, m_UpperEavesBraceCleats)
         End If
 
-        Dim Sections As New List(Of ColdRolledSectionData)
-        For Each Purlin As a.StraightBeam In Selected
-            If Not AllowSelectingMixedSections AndAlso Purlin.getProfType().getKey() <> Selected(0).getProfType().getKey() Then
-                Throw New CancelRuleException("All purlins must have the same section.")
-            End If
-            Sections.Add(ColdRolledSectionData.Read(Purlin, ManufacturerName, 11))
-        Next
-        m_PurlinData = ReferenceData(Sections, ReferenceProfileHint)
+        m_PurlinData = ReferenceSectionData(Selected, 11)
 
         SetupRoofSystem(Selected)
         m_Purlins = SideAntiSagBase2.SortedBy(Selected, m_SystemCS, 1)
@@ -540,7 +506,7 @@ Public MustInherit Class RoofAntiSagBase1
         End If
         m_IsRidgeHotRolled = IsRidgeEavesBeam AndAlso Not ReadEavesData(m_RidgeEavesBeam, m_RidgeEaves)
 
-        If UserDefinedControlInBase Then SetStandardSettingOuts()
+        If UserDefinedControlInBase Then SetStandardSettingOuts(RoofSystemType, RoofBaySpan)
         If IsEbCleatsRowsApplyToRoof AndAlso Math.Max(NumberOfLowerEbCleats, NumberOfUpperEbCleats) > 0 Then
             NumberOfRows = Math.Max(NumberOfLowerEbCleats, NumberOfUpperEbCleats)
         End If
@@ -587,18 +553,6 @@ Public MustInherit Class RoofAntiSagBase1
             Index += 1
         Next
         Return Index
-    End Function
-
-    ''' <summary>
-    ''' The section data of the first member whose standard starts with the hint, or of the first.
-    ''' </summary>
-    Friend Shared Function ReferenceData(ByVal Sections As List(Of ColdRolledSectionData), ByVal Hint As String) As ColdRolledSectionData
-        If Hint <> "" Then
-            For Each Data As ColdRolledSectionData In Sections
-                If Data.StandardKEY.StartsWith(Hint, StringComparison.OrdinalIgnoreCase) Then Return Data
-            Next
-        End If
-        Return Sections(0)
     End Function
 
     ''' <summary>
@@ -674,52 +628,9 @@ Public MustInherit Class RoofAntiSagBase1
         m_SystemCS.Origin = Origin
     End Sub
 
-    ''' <summary>
-    ''' The setting-outs (the gaps between the rows, from the first rafter) of the mid-span and
-    ''' third-span systems.
-    ''' </summary>
-    Private Sub SetStandardSettingOuts()
-        Dim Rows As Integer
-        Select Case RoofSystemType
-            Case "MidSpan"
-                Rows = 2
-            Case "ThirdSpan"
-                Rows = 3
-            Case Else
-                Exit Sub
-        End Select
-        SettingOut1 = RoofBaySpan / Rows
-        SettingOut2 = RoofBaySpan / Rows
-        SettingOut3 = IIf(Rows = 3, RoofBaySpan / Rows, 0.0)
-        SettingOut4 = 0.0
-    End Sub
 #End Region
 
 #Region "Shared helpers of the cold-rolled rules"
-    ''' <summary>
-    ''' Lets the user edit the attributes of the beams made with a beam role.
-    ''' </summary>
-    Public Shared Sub EnableBeamAttributes(ByRef BeamRole As a.Role)
-        If BeamRole.ClassType <> a.eClassType.ctBeam Then Exit Sub
-        For Each Code As a.eAttributeCodes In New a.eAttributeCodes() {a.eAttributeCodes.attrAxis, a.eAttributeCodes.attrDoNotSetHoles, _
-                a.eAttributeCodes.attrActivateUnify, a.eAttributeCodes.attrBeam_WinHistory, a.eAttributeCodes.attrLinkingSysCS, _
-                a.eAttributeCodes.attrUpdateBeam, a.eAttributeCodes.attrDoNotBack, a.eAttributeCodes.attrInputProfileAxis, _
-                a.eAttributeCodes.attrBeam_BeamRotCs, a.eAttributeCodes.attrFlatInputProfileAxis, a.eAttributeCodes.attrFlatOutputProfileAxis}
-            BeamRole.Attribute(Code) = 1
-        Next
-    End Sub
-
-    ''' <summary>
-    ''' Lets the user edit the attributes of the bolts made with a bolt role.
-    ''' </summary>
-    Public Shared Sub EnableBoltAttributes(ByRef BoltRole As a.Role)
-        For Each Code As a.eAttributeCodes In New a.eAttributeCodes() {a.eAttributeCodes.attrBoltBoltCenteringMember, a.eAttributeCodes.attrDoNotSetBolt, _
-                a.eAttributeCodes.attrBoltEquallySpaced, a.eAttributeCodes.attrBoltParallelToAxis, a.eAttributeCodes.attrBoltOffsetFromAxisOnX, _
-                a.eAttributeCodes.attrBoltOffsetFromAxisOnZ}
-            BoltRole.Attribute(Code) = 1
-        Next
-    End Sub
-
     ''' <summary>
     ''' Fills the strut from its row of UK_SPT_CR_Accessories_Struts (key in column 0); the sections
     ''' are keys into UK_SPT_CR_Accessories_Sections. The rule is cancelled without a row.

@@ -10,7 +10,7 @@ Imports a = AstSTEELAUTOMATIONLib
 ''' the bay and the points where the existing ties cross the first purlin.
 ''' </summary>
 Public MustInherit Class RoofApexTieBase1
-    Inherits ColdRolledRuleBase
+    Inherits ColdRolledRoofRuleBase
 
     Private Const PROMPT_FIRST_PURLIN As Integer = 83033
     Private Const PROMPT_SECOND_PURLIN As Integer = 83034
@@ -246,7 +246,7 @@ Public MustInherit Class RoofApexTieBase1
             Dim Width As Double = SecondRafter.Subtract(FirstRafter).DotProduct(XAxis)
             m_RoofWidth = Math.Abs(Width)
             Start = IIf(Width < 0, SecondRafter, FirstRafter)
-            SetStandardSettingOuts()
+            SetStandardSettingOuts(ApexSystemType, m_RoofWidth)
         Else
             For Index As Integer = 2 To NumberOfExistingItems + 1
                 m_ExistingItems.Add(Inputs(Index))

@@ -7,10 +7,11 @@ Imports a = AstSTEELAUTOMATIONLib
 ''' and the optional eaves beam on top; CreateObjects sorts the rails from the bottom up, builds the
 ''' wall system and reads the accessories data of the rail standard and of the eaves beam. The wall
 ''' system: x along the rails from the first column to the second, y up, z = x × y normal to the
-''' wall; its origin lies on the first column at the lowest rail's centre line.
+''' wall; its origin lies on the first column at the lowest rail's height, on the rails' face on
+''' the -z side.
 ''' </summary>
 Public MustInherit Class SideAntiSagBase2
-    Inherits ASRuleBase
+    Inherits ColdRolledRuleBase
 
     Private Const PROMPT_FIRST_COLUMN As Integer = 83043
     Private Const PROMPT_SECOND_COLUMN As Integer = 83044
@@ -22,17 +23,10 @@ Public MustInherit Class SideAntiSagBase2
 
 #Region "Fields the derived rules fill"
     Protected m_RailCount As Integer
-    Protected m_RowCount As Integer
-    Protected m_NumberOfRows As Integer
-    Protected m_SettingOut() As Double
     Protected m_IsDiagonalBrace(,) As Boolean
     Protected m_StrutFixingBolts(,) As a.Bolt
 #End Region
 
-    Private m_ManufacturerName As String = ""
-    Private m_AllowSelectingMixedSections As Boolean = False
-    Private m_ReferenceProfileHint As String = ""
-    Private m_ResultObjects As a.AstObjectsArr
     Private m_SideRails As a.AstObjectsArr
     Private m_Support1 As a.StraightBeam
     Private m_Support2 As a.StraightBeam
@@ -54,10 +48,6 @@ Public MustInherit Class SideAntiSagBase2
         MyBase.SupplyProperties()
         With JointProperties
             .Add("SideRailSystemType", "Standard", ePersistency.Persistent, 1, Nothing, True, True)
-            .Add("SettingOut1", 0.0, ePersistency.Persistent, 1, New NonNegativeValidation, True, True)
-            .Add("SettingOut2", 0.0, ePersistency.Persistent, 1, New NonNegativeValidation, True, True)
-            .Add("SettingOut3", 0.0, ePersistency.Persistent, 1, New NonNegativeValidation, True, True)
-            .Add("SettingOut4", 0.0, ePersistency.Persistent, 1, New NonNegativeValidation, True, True)
             .Add("NumberOfRows", 1, ePersistency.Persistent, 1, New NonNegativeValidation, True, False)
             .Add(P_NUMBER_OF_RAILS, 0, ePersistency.Persistent, 1, Nothing, False, False)
             .Add(P_NUMBER_OF_EAVES_BEAMS, 0, ePersistency.Persistent, 1, Nothing, False, False)
@@ -65,81 +55,12 @@ Public MustInherit Class SideAntiSagBase2
         End With
     End Sub
 
-    Public Property ManufacturerName() As String
-        Get
-            Return m_ManufacturerName
-        End Get
-        Set(ByVal Value As String)
-            m_ManufacturerName = Value
-        End Set
-    End Property
-
-    ''' <summary>
-    ''' When False every rail must have the section of the first.
-    ''' </summary>
-    Public Property AllowSelectingMixedSections() As Boolean
-        Get
-            Return m_AllowSelectingMixedSections
-        End Get
-        Set(ByVal Value As Boolean)
-            m_AllowSelectingMixedSections = Value
-        End Set
-    End Property
-
-    ''' <summary>
-    ''' With mixed sections, RailData comes from the first rail whose standard starts with this text.
-    ''' </summary>
-    Public Property ReferenceProfileHint() As String
-        Get
-            Return m_ReferenceProfileHint
-        End Get
-        Set(ByVal Value As String)
-            m_ReferenceProfileHint = Value
-        End Set
-    End Property
-
     Public Property SideRailSystemType() As String
         Get
             Return CStr(Me("SideRailSystemType").Value)
         End Get
         Set(ByVal Value As String)
             Me("SideRailSystemType").Value = Value
-        End Set
-    End Property
-
-    Public Property SettingOut1() As Double
-        Get
-            Return CDbl(Me("SettingOut1").Value)
-        End Get
-        Set(ByVal Value As Double)
-            Me("SettingOut1").Value = Value
-        End Set
-    End Property
-
-    Public Property SettingOut2() As Double
-        Get
-            Return CDbl(Me("SettingOut2").Value)
-        End Get
-        Set(ByVal Value As Double)
-            Me("SettingOut2").Value = Value
-        End Set
-    End Property
-
-    Public Property SettingOut3() As Double
-        Get
-            Return CDbl(Me("SettingOut3").Value)
-        End Get
-        Set(ByVal Value As Double)
-            Me("SettingOut3").Value = Value
-        End Set
-    End Property
-
-    Public Property SettingOut4() As Double
-        Get
-            Return CDbl(Me("SettingOut4").Value)
-        End Get
-        Set(ByVal Value As Double)
-            Me("SettingOut4").Value = Value
         End Set
     End Property
 
@@ -154,15 +75,6 @@ Public MustInherit Class SideAntiSagBase2
 #End Region
 
 #Region "The wall found by CreateObjects"
-    Public Property ResultObjects() As a.AstObjectsArr
-        Get
-            Return m_ResultObjects
-        End Get
-        Set(ByVal Value As a.AstObjectsArr)
-            m_ResultObjects = Value
-        End Set
-    End Property
-
     ''' <summary>
     ''' The rails from the bottom (0) to the top.
     ''' </summary>
@@ -275,25 +187,16 @@ Public MustInherit Class SideAntiSagBase2
     ''' </summary>
     Public Overrides Sub CreateObjects()
         MyBase.CreateObjects()
-        m_ResultObjects = ThisJoint.CreateObjectsArray()
-        ' One row gap per setting-out (the rules use up to five), all 0 until the rule fills them.
-        ReDim m_SettingOut(4)
         ' The bolt that fixes a strut at each row and rail (a rail's bolt is shared by its struts).
         ReDim m_StrutFixingBolts(4, NumberOfRails)
         Dim Inputs As a.AstObjectsArr = ThisJoint.InputObjects
         m_Support1 = Inputs(0)
         m_Support2 = Inputs(1)
         Dim Selected As New List(Of a.StraightBeam)
-        Dim Sections As New List(Of ColdRolledSectionData)
         For Index As Integer = 2 To NumberOfRails + 1
-            Dim Rail As a.StraightBeam = Inputs(Index)
-            If Not AllowSelectingMixedSections AndAlso Rail.getProfType().getKey() <> CType(Inputs(2), a.IBeam).getProfType().getKey() Then
-                Throw New CancelRuleException("All rails must have the same section.")
-            End If
-            Selected.Add(Rail)
-            Sections.Add(ColdRolledSectionData.Read(Rail, ManufacturerName, 10))
+            Selected.Add(Inputs(Index))
         Next
-        m_RailData = RoofAntiSagBase1.ReferenceData(Sections, ReferenceProfileHint)
+        m_RailData = ReferenceSectionData(Selected, 10)
         m_EavesBeam = Nothing
         m_EavesBraceData = New EavesBrace
         If IsEavesBeam Then
@@ -374,12 +277,4 @@ Public MustInherit Class SideAntiSagBase2
             Return Rail.getProfType().getGeometricalData(a.eProfCommonData.kWebThickness)
         End Try
     End Function
-
-    Protected Shared Sub EnableBeamAttributes(ByRef BeamRole As a.Role)
-        RoofAntiSagBase1.EnableBeamAttributes(BeamRole)
-    End Sub
-
-    Protected Shared Sub EnableBoltAttributes(ByRef BoltRole As a.Role)
-        RoofAntiSagBase1.EnableBoltAttributes(BoltRole)
-    End Sub
 End Class

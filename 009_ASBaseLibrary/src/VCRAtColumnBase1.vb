@@ -134,13 +134,13 @@ Public MustInherit Class VCRAtColumnBase1
         m_SupportingColumn = Inputs(Index) : Index += 1
         Dim Left As New List(Of a.StraightBeam)
         Dim Right As New List(Of a.StraightBeam)
-        Dim Sections As New List(Of ColdRolledSectionData)
         For Count As Integer = 1 To NumberOfLeftRails + NumberOfRightRails
             Dim Rail As a.StraightBeam = Inputs(Index) : Index += 1
             If Count <= NumberOfLeftRails Then Left.Add(Rail) Else Right.Add(Rail)
-            Sections.Add(ColdRolledSectionData.Read(Rail, m_ManufacturerName, 10))
+            ' Every rail must be one of the manufacturer's; the first gives the rail data.
+            Dim Data As ColdRolledSectionData = ColdRolledSectionData.Read(Rail, m_ManufacturerName, 10)
+            If Count = 1 Then m_RailData = Data
         Next
-        m_RailData = Sections(0)
         m_LeftEavesBeam = Nothing
         m_RightEavesBeam = Nothing
         If CInt(Me(P_NUMBER_OF_LEFT_EAVES_BEAMS).Value) > 0 Then m_LeftEavesBeam = Inputs(Index) : Index += 1

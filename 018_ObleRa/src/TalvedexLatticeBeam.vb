@@ -653,18 +653,18 @@ Public Class TalvedexLatticeBeam
         m_RotateAdditionalLacings = New JointPropertyList
         Dim i As Integer
         For i = 0 To CInt(NumberOfNodes - 1)
-            m_LacingInserted.Add("LacingInserted_" & i, False, ePersistency.SavedInModel, 1, , False, False)
-            m_FreeEdnDistances.Add("FreeEndDistances_" & i, 0.0, ePersistency.SavedInModel, 1, , False, False)
-            m_AdditionalLaceClassNames.Add("AdditionalLaceClassName_" & i, "", ePersistency.SavedInModel, 1, , False, False)
-            m_AdditionalLaceSectionNames.Add("AdditionalLaceSectionName_" & i, "", ePersistency.SavedInModel, 1, , False, False)
-            m_AdditionalLacingWidths.Add("AdditionalLaceWidth_" & i, "", ePersistency.SavedInModel, 1, , False, False)
-            m_RotateAdditionalLacings.Add("RotateAdditionalLacings_" & i, False, ePersistency.SavedInModel, 1, , False, False)
+            m_LacingInserted.Add("LacingInserted_" & i, False, ePersistency.[Global], 1, , False, False)
+            m_FreeEdnDistances.Add("FreeEndDistances_" & i, 0.0, ePersistency.[Global], 1, , False, False)
+            m_AdditionalLaceClassNames.Add("AdditionalLaceClassName_" & i, "", ePersistency.[Global], 1, , False, False)
+            m_AdditionalLaceSectionNames.Add("AdditionalLaceSectionName_" & i, "", ePersistency.[Global], 1, , False, False)
+            m_AdditionalLacingWidths.Add("AdditionalLaceWidth_" & i, "", ePersistency.[Global], 1, , False, False)
+            m_RotateAdditionalLacings.Add("RotateAdditionalLacings_" & i, False, ePersistency.[Global], 1, , False, False)
         Next
 
         Dim lVersion As Integer
         lVersion = pFiler.readVersion
         For Each lJointProperty As JointProperty In m_LacingInserted
-            If lJointProperty.Persistent = ePersistency.SavedInModel Then
+            If lJointProperty.Persistent = ePersistency.[Global] Then
                 ' Entries newer than the stored version are skipped and keep their defaults.
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
@@ -672,35 +672,35 @@ Public Class TalvedexLatticeBeam
             End If
         Next
         For Each lJointProperty As JointProperty In m_FreeEdnDistances
-            If lJointProperty.Persistent = ePersistency.SavedInModel Then
+            If lJointProperty.Persistent = ePersistency.[Global] Then
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
                 End If
             End If
         Next
         For Each lJointProperty As JointProperty In m_AdditionalLaceClassNames
-            If lJointProperty.Persistent = ePersistency.SavedInModel Then
+            If lJointProperty.Persistent = ePersistency.[Global] Then
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
                 End If
             End If
         Next
         For Each lJointProperty As JointProperty In m_AdditionalLaceSectionNames
-            If lJointProperty.Persistent = ePersistency.SavedInModel Then
+            If lJointProperty.Persistent = ePersistency.[Global] Then
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
                 End If
             End If
         Next
         For Each lJointProperty As JointProperty In m_AdditionalLacingWidths
-            If lJointProperty.Persistent = ePersistency.SavedInModel Then
+            If lJointProperty.Persistent = ePersistency.[Global] Then
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
                 End If
             End If
         Next
         For Each lJointProperty As JointProperty In m_RotateAdditionalLacings
-            If lJointProperty.Persistent = ePersistency.SavedInModel Then
+            If lJointProperty.Persistent = ePersistency.[Global] Then
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
                 End If
@@ -714,32 +714,32 @@ Public Class TalvedexLatticeBeam
     Public Overrides Sub OutField(ByVal pFiler As AstSTEELAUTOMATIONLib.IFiler)
         MyBase.OutField(pFiler)
         For Each lJointProperty As JointProperty In m_LacingInserted
-            If lJointProperty.Persistent = ePersistency.SavedInModel Then
+            If lJointProperty.Persistent = ePersistency.[Global] Then
                 lJointProperty.WriteToFiler(pFiler)
             End If
         Next
         For Each lJointProperty As JointProperty In m_FreeEdnDistances
-            If lJointProperty.Persistent = ePersistency.SavedInModel Then
+            If lJointProperty.Persistent = ePersistency.[Global] Then
                 lJointProperty.WriteToFiler(pFiler)
             End If
         Next
         For Each lJointProperty As JointProperty In m_AdditionalLaceClassNames
-            If lJointProperty.Persistent = ePersistency.SavedInModel Then
+            If lJointProperty.Persistent = ePersistency.[Global] Then
                 lJointProperty.WriteToFiler(pFiler)
             End If
         Next
         For Each lJointProperty As JointProperty In m_AdditionalLaceSectionNames
-            If lJointProperty.Persistent = ePersistency.SavedInModel Then
+            If lJointProperty.Persistent = ePersistency.[Global] Then
                 lJointProperty.WriteToFiler(pFiler)
             End If
         Next
         For Each lJointProperty As JointProperty In m_AdditionalLacingWidths
-            If lJointProperty.Persistent = ePersistency.SavedInModel Then
+            If lJointProperty.Persistent = ePersistency.[Global] Then
                 lJointProperty.WriteToFiler(pFiler)
             End If
         Next
         For Each lJointProperty As JointProperty In m_RotateAdditionalLacings
-            If lJointProperty.Persistent = ePersistency.SavedInModel Then
+            If lJointProperty.Persistent = ePersistency.[Global] Then
                 lJointProperty.WriteToFiler(pFiler)
             End If
         Next
@@ -797,12 +797,12 @@ Public Class TalvedexLatticeBeam
             Dim count As Integer
             For count = 0 To CInt(NumberOfNodes - 1)
                 resultPoints.Add(m_NodeLines(count))
-                m_LacingInserted.Add("LacingInserted_" & count, False, ePersistency.SavedInModel, 1, , False, False) 'True : An additional lacing will be inserted to fill the gap between node lines.
-                m_FreeEdnDistances.Add("FreeEndDistances_" & count, 0.0, ePersistency.SavedInModel, 1, , False, False) 'Additional lace length
-                m_AdditionalLaceClassNames.Add("AdditionalLaceClassName_" & count, AdditionalLacingProfileClassName, ePersistency.SavedInModel, 1, , False, False)
-                m_AdditionalLaceSectionNames.Add("AdditionalLaceSectionName_" & count, AdditionalLacingProfileSectionName, ePersistency.SavedInModel, 1, , False, False)
-                m_AdditionalLacingWidths.Add("AdditionalLaceWidth_" & count, "", ePersistency.SavedInModel, 1, , False, False)
-                m_RotateAdditionalLacings.Add("RotateAdditionalLacings_" & count, False, ePersistency.SavedInModel, 1, , False, False)
+                m_LacingInserted.Add("LacingInserted_" & count, False, ePersistency.[Global], 1, , False, False) 'True : An additional lacing will be inserted to fill the gap between node lines.
+                m_FreeEdnDistances.Add("FreeEndDistances_" & count, 0.0, ePersistency.[Global], 1, , False, False) 'Additional lace length
+                m_AdditionalLaceClassNames.Add("AdditionalLaceClassName_" & count, AdditionalLacingProfileClassName, ePersistency.[Global], 1, , False, False)
+                m_AdditionalLaceSectionNames.Add("AdditionalLaceSectionName_" & count, AdditionalLacingProfileSectionName, ePersistency.[Global], 1, , False, False)
+                m_AdditionalLacingWidths.Add("AdditionalLaceWidth_" & count, "", ePersistency.[Global], 1, , False, False)
+                m_RotateAdditionalLacings.Add("RotateAdditionalLacings_" & count, False, ePersistency.[Global], 1, , False, False)
             Next
             ThisJoint.InputObjects = resultPoints
         Catch ex As Exception

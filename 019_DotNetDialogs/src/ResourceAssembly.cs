@@ -61,8 +61,9 @@ namespace DotNetDialogs
 			}
      	// If the embedded resource is missing, a file in the JointBitmaps folder under the image
      	// path is used instead.
-     	if(result == null && File.Exists(Path.Combine(m_ImageResPath, "JointBitmaps", _bmpName)))
+     	if(result == null && File.Exists(m_ImageResPath + @"JointBitmaps\" + _bmpName))
 			{
+			  // GDI+ opens the file itself, so the path gets the platform's separators (MONO_IOMAP does not reach it).
 			  result = (Bitmap)Bitmap.FromFile(Path.Combine(m_ImageResPath, "JointBitmaps", _bmpName));
 			}
 			return result;

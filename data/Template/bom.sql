@@ -5,7 +5,7 @@ CREATE TABLE TemplateField ([Key] INTEGER PRIMARY KEY, RunName TEXT, DataField T
 CREATE TABLE TemplateField_BomSpecific ([Key] INTEGER PRIMARY KEY, RunName TEXT, DataField TEXT);
 CREATE TABLE TemplateFieldHeader ([Key] INTEGER PRIMARY KEY, RunName TEXT, DataField TEXT, DStV INTEGER, Kernel TEXT,
     SummaryRunning INTEGER, SummaryType INTEGER, SummaryFunc INTEGER, OutputFormatTable TEXT, Example TEXT);
-CREATE TABLE TemplateFieldPicture ([Key] INTEGER PRIMARY KEY, RunName TEXT, DataField TEXT);
+CREATE TABLE TemplateFieldPicture ([Key] INTEGER PRIMARY KEY, RunName TEXT, DataField TEXT, Example TEXT);
 CREATE TABLE TemplateReportObjects ([Key] INTEGER PRIMARY KEY, RunName TEXT);
 INSERT INTO TemplateField VALUES (1, 'User text', NULL, 0, NULL, NULL, NULL, NULL, NULL, 0, 0, 0, NULL, NULL, NULL),
     (2, 'Name', 'IName', 1, '%IName', 0, 0, 0, NULL, 1, 1, 1, 'HEA200', 'PL 20x300', 'M20'),
@@ -23,7 +23,7 @@ INSERT INTO TemplateField_BomSpecific VALUES (1, 'Used object ids', 'UpdReqUsedI
 INSERT INTO TemplateFieldHeader VALUES (1, 'User text', NULL, 0, NULL, NULL, NULL, NULL, NULL, NULL), (2, 'Project', '/report/header/Name', 1, '%Name', 0, 0, 0, NULL, 'Hall 1'),
     (3, 'Order number', '/report/header/Number', 1, '%Number', 0, 0, 0, NULL, 'P-2031'), (4, 'File', '/report/header/File', 0, '%File', 0, 0, 0, NULL, NULL),
     (5, 'Total weight', '/report/header/Weight', 0, '%Weight', 0, 0, 0, NULL, NULL), (6, 'Page', 'Page', 0, NULL, 0, 4, 0, NULL, NULL);
-INSERT INTO TemplateFieldPicture VALUES (1, 'Saw cut web', 'SawCutWeb'), (2, 'Saw cut flange', 'SawCutFlange');
+INSERT INTO TemplateFieldPicture VALUES (1, 'Saw cut web', 'SawCutWeb', NULL), (2, 'Saw cut flange', 'SawCutFlange', NULL);
 INSERT INTO TemplateReportObjects VALUES
     (1, 'Beams'),
     (2, 'Bent beams'),

@@ -295,7 +295,7 @@ namespace DataDynamics.ActiveReports
             ClosePage(ds);
         }
 
-        private Section Find(SectionType type)
+        internal Section Find(SectionType type)
         {
             foreach (Section s in m_sections)
                 if (s.Type == type) return s;

@@ -132,7 +132,6 @@ namespace DataDynamics.ActiveReports
     {
         private Font m_font = new Font("Arial", 8f);
         public string Text { get; set; }
-        public bool Checked { get; set; }
         public Font Font { get { return m_font; } set { m_font = value; } }
         public string ClassName { get; set; } = "Normal";
     }
@@ -156,8 +155,6 @@ namespace DataDynamics.ActiveReports
         private readonly Dictionary<string, Field> m_fields = new Dictionary<string, Field>();
         public Field this[string name] { get { Field f; m_fields.TryGetValue(name, out f); return f; } }
         public void Add(string name) { if (!m_fields.ContainsKey(name)) m_fields.Add(name, new Field { Name = name }); }
-        public bool Contains(string name) { return m_fields.ContainsKey(name); }
-        public void Clear() { m_fields.Clear(); }
     }
 
     [System.ComponentModel.TypeConverter(typeof(System.ComponentModel.ExpandableObjectConverter))]

@@ -44,11 +44,10 @@ namespace AstHost
             }
             try
             {
-                // The host's start: its installation settings, its add-in folders, and the managed side
-                // of its native joints utility library.
+                // The host's start: its installation settings and its add-in folders. (The managed side
+                // of its native joints utility library registers itself when HostTypeLibs loads.)
                 Console.WriteLine("data " + DotNetRoots.AstRegistry.registerInstallation());
                 new DotNetHelper.AstAddinsLocator10().InstallLocator(DotNetRoots.AstRegistry.InstallationKey);
-                AstSTEELAUTOMATIONLib.JointsUtilities.Register();
                 string dll = System.IO.Path.GetFullPath(positional[1]);
                 Model model = positional.Count > 3 ? Model.Read(positional[3]) : null;
                 switch (mode)

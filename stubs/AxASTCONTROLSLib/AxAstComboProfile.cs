@@ -100,10 +100,7 @@ namespace AxASTCONTROLSLib
             }
             else
                 Fill(m_class, Catalogue, "SELECT [TypeNameText] FROM ProfileMasterTable ORDER BY [TypeNameText]");
-            if (current != null && m_class.Items.Contains(current) || m_class.Items.Count == 0)
-                Select(m_class, current);
-            else
-                m_class.SelectedIndex = 0;
+            KeepOrFirst(m_class, current);
             FillSections(CurrentSection);
         }
 
@@ -119,10 +116,7 @@ namespace AxASTCONTROLSLib
                             m_classOfSection.Add(section, cls);
                             m_section.Items.Add(section);
                         }
-            if (current != null && m_section.Items.Contains(current) || m_section.Items.Count == 0)
-                Select(m_section, current);
-            else
-                m_section.SelectedIndex = 0;
+            KeepOrFirst(m_section, current);
         }
 
         // sections of each class, read once per program run

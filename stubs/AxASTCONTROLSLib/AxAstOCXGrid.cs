@@ -1,7 +1,7 @@
 // Stand-in for the host's grid control (AxASTCONTROLSLib.AxAstOCXGrid): a table of text cells whose first
-// FixedRowCount rows and FixedColumnCount columns are headers. Columns carry a type, a data type and a unit
-// kind as the dialogs set them; numbers are held and shown as given (no units manager is handed to the
-// grid). OnGridCellEdited is raised when the user has edited a cell.
+// FixedRowCount rows and FixedColumnCount columns are headers. Every cell is edited as text; numbers are
+// held and shown as given (no units manager is handed to the grid). OnGridCellEdited is raised when the
+// user has edited a cell.
 using System;
 using System.ComponentModel;
 using System.Drawing;
@@ -128,21 +128,21 @@ namespace AxASTCONTROLSLib
             m_grid.Columns[nColumn].Width = param0;
         }
 
+        /// <summary>Every cell is edited as text, whatever the column's type.</summary>
         public void set_ColumnType(int nCol, eColumnType param0)
         {
-            m_grid.Columns[nCol].Tag = new ColumnFormat(param0, ColumnOf(nCol).DataType, ColumnOf(nCol).Units);
         }
 
+        /// <summary>Text columns are aligned left, numbers right.</summary>
         public void set_DataTypeForColumn(int nCol, eColumnDataType param0)
         {
-            m_grid.Columns[nCol].Tag = new ColumnFormat(ColumnOf(nCol).Type, param0, ColumnOf(nCol).Units);
             m_grid.Columns[nCol].DefaultCellStyle.Alignment = param0 == eColumnDataType.kString
                 ? DataGridViewContentAlignment.MiddleLeft : DataGridViewContentAlignment.MiddleRight;
         }
 
+        /// <summary>Numbers are held and shown as given: no units manager is handed to the grid.</summary>
         public void set_ColumnUnits(int nCol, eColumnUnitType param0)
         {
-            m_grid.Columns[nCol].Tag = new ColumnFormat(ColumnOf(nCol).Type, ColumnOf(nCol).DataType, param0);
         }
 
         public int GetFocusCellRow()
@@ -194,11 +194,6 @@ namespace AxASTCONTROLSLib
             return m_grid.Rows[nRow].Cells[nCol];
         }
 
-        ColumnFormat ColumnOf(int nCol)
-        {
-            return m_grid.Columns[nCol].Tag as ColumnFormat ?? new ColumnFormat(eColumnType.kEditBox, eColumnDataType.kString, eColumnUnitType.kUnitDistance);
-        }
-
         // Header rows and columns are grey and read-only, as are cells switched off with EnableCell.
         void Restyle()
         {
@@ -213,21 +208,6 @@ namespace AxASTCONTROLSLib
             cell.ReadOnly = header || cell.Tag != null;
             cell.Style.BackColor = header ? SystemColors.Control : cell.Tag != null ? SystemColors.ControlLight : SystemColors.Window;
             cell.Style.ForeColor = cell.Tag != null ? SystemColors.GrayText : SystemColors.WindowText;
-        }
-
-        /// <summary>How a column's cells are edited and what they hold, as the dialogs set it.</summary>
-        class ColumnFormat
-        {
-            public readonly eColumnType Type;
-            public readonly eColumnDataType DataType;
-            public readonly eColumnUnitType Units;
-
-            public ColumnFormat(eColumnType type, eColumnDataType dataType, eColumnUnitType units)
-            {
-                Type = type;
-                DataType = dataType;
-                Units = units;
-            }
         }
     }
 }

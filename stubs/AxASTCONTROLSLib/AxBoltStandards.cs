@@ -69,8 +69,7 @@ namespace AxASTCONTROLSLib
             set { Quietly(() => Select(m_diameter, value.ToString(CultureInfo.InvariantCulture))); }
         }
 
-        // Each refill keeps the current choice of the list it refills where the catalogue offers it, else takes
-        // the first entry (or keeps the choice when the catalogue offers nothing).
+        // Each refill keeps the current choice of the list it refills (KeepOrFirst).
         void FillSets()
         {
             string current = BoltSet;
@@ -96,14 +95,6 @@ namespace AxASTCONTROLSLib
                 BoltStandard ?? "", BoltSet ?? "", BoltMaterial ?? "").Rows)
                 m_diameter.Items.Add(Convert.ToDouble(row[0]).ToString(CultureInfo.InvariantCulture));
             KeepOrFirst(m_diameter, current);
-        }
-
-        static void KeepOrFirst(ComboBox box, string current)
-        {
-            if (current != null && box.Items.Contains(current) || box.Items.Count == 0)
-                Select(box, current);
-            else
-                box.SelectedIndex = 0;
         }
 
         void Raise(EventHandler handler)

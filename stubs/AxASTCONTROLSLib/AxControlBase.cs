@@ -77,5 +77,15 @@ namespace AxASTCONTROLSLib
             if (index < 0) index = box.Items.Add(text);
             box.SelectedIndex = index;
         }
+
+        /// <summary>Keeps a list's choice where the list offers it, else takes the first entry (or keeps
+        /// the choice when the list is empty).</summary>
+        internal static void KeepOrFirst(ComboBox box, string current)
+        {
+            if (current != null && box.Items.Contains(current) || box.Items.Count == 0)
+                Select(box, current);
+            else
+                box.SelectedIndex = 0;
+        }
     }
 }

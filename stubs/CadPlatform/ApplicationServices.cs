@@ -11,13 +11,13 @@ namespace Autodesk.AutoCAD.ApplicationServices
         private static readonly Dictionary<string, object> s_SystemVariables = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
 
         [DllImport("acad.exe")]
-        private static extern int acad_queue_count();
+        private static extern int queued_count();
 
         [DllImport("acad.exe")]
-        private static extern IntPtr acad_queue_item(int index);
+        private static extern IntPtr queued_expression(int index);
 
         [DllImport("acad.exe")]
-        private static extern void acad_queue_clear();
+        private static extern void queued_clear();
 
         /// <summary>Value of a system variable, or null when the platform does not hold it.</summary>
         public static object GetSystemVariable(string name)
@@ -38,10 +38,10 @@ namespace Autodesk.AutoCAD.ApplicationServices
         /// </summary>
         public static string[] TakeQueuedExpressions()
         {
-            string[] expressions = new string[acad_queue_count()];
+            string[] expressions = new string[queued_count()];
             for (int i = 0; i < expressions.Length; i++)
-                expressions[i] = Marshal.PtrToStringUni(acad_queue_item(i));
-            acad_queue_clear();
+                expressions[i] = Marshal.PtrToStringUni(queued_expression(i));
+            queued_clear();
             return expressions;
         }
     }

@@ -1,7 +1,7 @@
 /* Stand-in for the host's native joints utility library (JointsUtilities9x64.dll): the design
  * modules call these four functions by P/Invoke with COM interface pointers of the host's objects.
- * This shim forwards each call, pointers unchanged, to the managed stand-in that the host program
- * registers at start (AstSTEELAUTOMATIONLib.JointsUtilities in HostTypeLibs), which does the work.
+ * This shim forwards each call, pointers unchanged, to the managed stand-in, which registers itself
+ * when HostTypeLibs loads (AstSTEELAUTOMATIONLib.JointsUtilities) and does the work.
  * Built with gcc by stubs/HostTypeLibs/native.targets. */
 #include <stdio.h>
 

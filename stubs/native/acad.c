@@ -21,11 +21,11 @@ int ads_queueexpr(const uint16_t *expression)
     return 0;
 }
 
-int acad_queue_count(void) { return count; }
+int queued_count(void) { return count; }
 
-const uint16_t *acad_queue_item(int index) { return queue[index]; }
+const uint16_t *queued_expression(int index) { return queue[index]; }
 
-void acad_queue_clear(void)
+void queued_clear(void)
 {
     for (int i = 0; i < count; i++)
         free(queue[i]);

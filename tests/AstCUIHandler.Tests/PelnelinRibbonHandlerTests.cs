@@ -37,10 +37,13 @@ namespace AstCUIHandler.Tests
         }
 
         [Fact]
-        public void ReplaceWithoutRibbonChangesNothingAndDoesNotThrow()
+        public void ReplaceBeforeTheRibbonExistsIsNotKeptForLater()
         {
             RibbonServices.CloseRibbonPaletteSet();
             new PelnelinRibbonHandlerR18().ReplaceToolbarRibbon("ID_Bolt", "", "", "", "Bolts", "", "");
+            RibbonCommandButton button = new RibbonCommandButton { Id = "ID_Bolt", Text = "Bolt" };
+            RibbonHost.CreateRibbon(button);
+            Assert.Equal("Bolt", button.Text);
         }
 
         [Fact]

@@ -35,7 +35,6 @@ namespace AutoConnectionConfig.Tests
             File.Copy(Path.Combine(s_builtDatabases, "Kernel", "Data", "model.mdb"), Path.Combine(db, "Kernel", "Data", "model.mdb"));
             DataSources.DatabaseDirectory = db;
             AstRegistry.registerInstallation();
-            AstRegistry.registerPaths();
             DataSources.registerDBFile(eDSN.kPROJECT, Path.Combine(db, "Project.sqlite"));
             m_dwg = Path.Combine(m_dir, "house.dwg");
             File.WriteAllText(m_dwg, "");
@@ -304,16 +303,29 @@ namespace AutoConnectionConfig.Tests
         }
 
         [Fact]
-        public void RenameRefusesANameAnotherEntryHasButKeepsItsOwn()
+        public void RenameRefusesANameAnotherProfileHasAndApplyWritesTheNewOne()
         {
-            RenameProfile dialog = new RenameProfile(new System.Collections.Generic.Dictionary<int, string> { { 1, "Roof" }, { 2, "Floor" } }, 1);
-            Button ok = (Button)dialog.Controls.Find("btnOk", true)[0];
-            Assert.True(ok.Enabled);
-            dialog.Controls.Find("txtName", true)[0].Text = "Floor";
-            Assert.False(ok.Enabled);
-            dialog.Controls.Find("txtName", true)[0].Text = "Walls";
-            Assert.True(ok.Enabled);
-            Assert.Equal("Walls", dialog.ProfileName);
+            Open();
+            CopyToUser("My building", "Program data", "Cold-rolled building");
+            CopyToUser("My floor", "Program data", "Mezzanine floor");
+            Apply();
+            int profile = (int)Select("User data", "My floor").Tag;
+            bool[] okEnabled = new bool[2];
+            WhenDialog("RenameProfile", d =>
+            {
+                Button ok = (Button)d.Controls.Find("btnOk", true)[0];
+                okEnabled[0] = ok.Enabled;
+                d.Controls.Find("txtName", true)[0].Text = "My building";
+                okEnabled[1] = ok.Enabled;
+                d.Controls.Find("txtName", true)[0].Text = "Floors";
+                ok.PerformClick();
+            });
+            Strip("propertiesStripButton").PerformClick();
+            Apply();
+
+            Assert.Equal(new[] { true, false }, okEnabled);
+            Assert.Equal("Floors", Scalar(eDSN.kAddinDatabase, "SELECT RunName FROM AutoConnectionProfiles WHERE [Key] = " + profile));
+            Assert.Equal(new[] { "My building", "Floors" }, Select("User data").Nodes.Cast<TreeNode>().Select(n => n.Text));
         }
 
         [Fact]

@@ -154,6 +154,45 @@ Public Class RuleTests
     End Sub
 
     ''' <summary>
+    ''' A bolt of the existing rail cleat through the member at (x, y, z), its axis vertical.
+    ''' </summary>
+    Private Shared Function CleatBolt(ByVal Member As StraightBeamClass, ByVal x As Double, ByVal y As Double, ByVal z As Double) As BoltClass
+        Dim Axes As New CS3d
+        Axes.Origin = ASBaseLibrary.ConstructionHelpers.ConstructPoint3d(x, y, z)
+        Dim Bolt As New BoltClass("8.8", "SET", 0, 0, 1, 1, 12, Axes)
+        Dim Parts As New AstObjectsArrClass
+        Parts.Add(Member)
+        Bolt.Connect(Parts)
+        Return Bolt
+    End Function
+
+    <Fact>
+    Public Sub RailCleatFixingTakesTheCleatBoltsIntoTheInputsOnTheFirstRunOnly()
+        Dim Members As List(Of StraightBeamClass) = Model.Column(3)
+        For Each Rail As StraightBeamClass In Members.Skip(1).Take(3)
+            CleatBolt(Rail, 35, -196, Rail.StartPoint.z)
+        Next
+        CleatBolt(Members(7), 35, -196, Members(7).StartPoint.z)
+        Dim Rule As New ZenreNiaVCRatColumn
+        Dim Joint As New JointClass
+        Joint.Rule = Rule
+        Rule.Joint = Joint
+        Rule.Query(New AstUIClass(New Object() {Members(0), Model.Picks(Members.Skip(1).Take(3)), Model.Picks(Members.Skip(4).Take(3)), Members(7), Members(8)}))
+        Rule.VCRatColumnFixingMethod = "RailCleat"
+        Using Box As New MessageAnswers
+            Joint.Build()
+            Assert.Empty(Box.Messages)
+        End Using
+        Assert.Equal("RailCleat", Rule.VCRatColumnFixingMethod)
+        Assert.Equal(12, Joint.InputObjects.Count)
+        Assert.Equal(3, Joint.InputObjects.OfType(Of BoltClass).Count)
+        Joint.UpdateDrivenConstruction()
+        Assert.Equal(12, Joint.InputObjects.Count)
+        Assert.Equal(3, Model.Created(Joint, "Cold_Rolled_Tie").Count)
+        Assert.Empty(Joint.Construction.OfType(Of PlateClass))
+    End Sub
+
+    ''' <summary>
     ''' The pages the rule hands to the host's property sheet, and their prompt ids.
     ''' </summary>
     Private Shared Function Pages(ByVal Rule As IRule) As List(Of Windows.Forms.Control)

@@ -29,23 +29,23 @@ Public Class RuleTests
         Dim Rule As New UltraRoofAntiSag
         Dim Joint As JointClass = PlaceRoof(Rule, Model.Roof(6000, 4))
         Assert.Equal("ROOF_PURLINTIE", Rule.MainStrutType)
-        Dim Ties As List(Of StraightBeamClass) = Model.Created(Joint, "C20216")
+        Dim Ties As List(Of StraightBeamClass) = Model.CreatedWithSection(Joint, "C20216")
         Assert.Equal(3, Ties.Count)
         Assert.All(Ties, Sub(Tie) Assert.Equal(3000.0, Tie.StartPoint.x, 0))
-        Assert.Single(Model.Created(Joint, "L120x80x10"))
+        Assert.Single(Model.CreatedWithSection(Joint, "L120x80x10"))
     End Sub
 
     <Fact>
     Public Sub RoofAntiSagTakesRowsAndStrutsFromTheSpanAndSlopeBands()
         ' 12 m at 10 degrees: restraint struts in thirds of the bay, one per purlin gap and row.
         Dim Rule As New UltraRoofAntiSag
-        Dim Struts As List(Of StraightBeamClass) = Model.Created(PlaceRoof(Rule, Model.Roof(12000, 4)), "C20216")
+        Dim Struts As List(Of StraightBeamClass) = Model.CreatedWithSection(PlaceRoof(Rule, Model.Roof(12000, 4)), "C20216")
         Assert.Equal("ROOF_SRS", Rule.MainStrutType)
         Assert.Equal(New Double() {4040, 8040}, Struts.Select(Function(s) Math.Round(s.StartPoint.x)).Distinct().OrderBy(Function(x) x).ToArray())
         Assert.Equal(6, Struts.Count)
         ' 9 m at 2 degrees: purlin ties in thirds.
         Rule = New UltraRoofAntiSag
-        Dim Ties As List(Of StraightBeamClass) = Model.Created(PlaceRoof(Rule, Model.Roof(9000, 4, 2)), "C20216")
+        Dim Ties As List(Of StraightBeamClass) = Model.CreatedWithSection(PlaceRoof(Rule, Model.Roof(9000, 4, 2)), "C20216")
         Assert.Equal("ROOF_PURLINTIE", Rule.MainStrutType)
         Assert.Equal(New Double() {3000, 6000}, Ties.Select(Function(s) Math.Round(s.StartPoint.x)).Distinct().OrderBy(Function(x) x).ToArray())
     End Sub
@@ -60,8 +60,8 @@ Public Class RuleTests
         Model.Change(Joint, Rule, "SagbarTypeAdjacentToSRS", AdjacentType)
         Model.Change(Joint, Rule, "DiagonalBracePurlinLevels", "2")
         ' Two diagonal braces in the braced bay (purlins 2 to 3), struts of the type in the bays below and above it.
-        Assert.Equal(2, Model.Created(Joint, Section).Count)
-        Assert.Equal(2, Model.Created(Joint, "C20216").Where(Function(b) Math.Abs(b.StartPoint.x - b.EndPoint.x) > 2000).Count)
+        Assert.Equal(2, Model.CreatedWithSection(Joint, Section).Count)
+        Assert.Equal(2, Model.CreatedWithSection(Joint, "C20216").Where(Function(b) Math.Abs(b.StartPoint.x - b.EndPoint.x) > 2000).Count)
         Assert.Equal("2,", Rule.DiagonalBracePurlinLevels)
     End Sub
 
@@ -70,7 +70,7 @@ Public Class RuleTests
         Dim Rule As New UltraRoofApexTie
         Dim Joint As JointClass = PlaceApex(Rule, 6000)
         Assert.Equal("APEX_TS", Rule.RestraintType)
-        Dim Strut As StraightBeamClass = Assert.Single(Model.Created(Joint, "C20216"))
+        Dim Strut As StraightBeamClass = Assert.Single(Model.CreatedWithSection(Joint, "C20216"))
         Assert.InRange(Strut.StartPoint.x, 2900.0, 3100.0)
     End Sub
 
@@ -81,8 +81,8 @@ Public Class RuleTests
         Dim Joint As JointClass = PlaceApex(Rule, 12000)
         Assert.Equal("Restraining", Rule.CladdingType)
         Assert.Equal("APEX_AS", Rule.RestraintType)
-        Assert.Empty(Model.Created(Joint, "C20216"))
-        Assert.Equal(3, Model.Created(Joint, "L80x80x8").Count)
+        Assert.Empty(Model.CreatedWithSection(Joint, "C20216"))
+        Assert.Equal(3, Model.CreatedWithSection(Joint, "L80x80x8").Count)
     End Sub
 
     <Fact>
@@ -90,24 +90,24 @@ Public Class RuleTests
         Dim Rule As New UltraSideRailAntiSag
         Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
         Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2))
-        Dim Struts As List(Of StraightBeamClass) = Model.Created(Joint, "C20216")
+        Dim Struts As List(Of StraightBeamClass) = Model.CreatedWithSection(Joint, "C20216")
         Assert.Equal(2, Struts.Count)
         Assert.All(Struts, Sub(Strut) Assert.InRange(Strut.StartPoint.x, 2900.0, 3100.0))
         ' Each strut hangs on two cleats bolted to the rails.
-        Assert.Equal(4, Model.Created(Joint, "L100x100x10").Count)
+        Assert.Equal(4, Model.CreatedWithSection(Joint, "L100x100x10").Count)
     End Sub
 
     <Fact>
     Public Sub VerticalRailAtColumnRunsUpTheColumnOnTheHandedSide()
         Dim Rule As New UltraVRatColumn
         Dim Joint As JointClass = PlaceColumn(Rule, "C20216")
-        Dim Rails As List(Of StraightBeamClass) = Model.Created(Joint, "C20216")
+        Dim Rails As List(Of StraightBeamClass) = Model.CreatedWithSection(Joint, "C20216")
         Assert.Equal(3, Rails.Count)
         Assert.All(Rails, Sub(Rail) Assert.True(Rail.StartPoint.x > 0))
         Assert.Equal(6, Joint.Construction.OfType(Of PlateClass).Count)
         ' The fixing bolts found on the first run became inputs.
         Model.Change(Joint, Rule, "VerticalRailatColumnChangeHanding", 1)
-        Rails = Model.Created(Joint, "C20216")
+        Rails = Model.CreatedWithSection(Joint, "C20216")
         Assert.Equal(3, Rails.Count)
         Assert.All(Rails, Sub(Rail) Assert.True(Rail.StartPoint.x < 0))
     End Sub

@@ -83,7 +83,7 @@ Public Class LatticeBeamTests
         Members.Add(Model.Beam("SHS", "SHS60x60x4", {3000, 0, -100}, {3000, 0, 1100}))
         Dim Rule As New TalvedexLatticeBeam
         ' The warning offers to select again or to cancel: the answer is cancel.
-        Using Answers As New DialogAnswers(2)
+        Using Answers As New MessageAnswers(2)
             Assert.Throws(Of CancelRuleException)(Sub() Place(Rule, Members, Members(2), Members(3), Members(4)))
             Assert.Contains(Rule.ApplicationTitle, Answers.Captions)
         End Using

@@ -28,13 +28,13 @@ namespace AstSTEELAUTOMATIONLib
         /// <summary>What the dialogs asked, in order ("CallASCommand &lt;command&gt;", "OnUseProfile &lt;dsn&gt; &lt;key&gt;"...).</summary>
         public readonly List<string> Requests = new List<string>();
 
-        public virtual void CallASCommand(string command) { Requests.Add("CallASCommand " + command); }
-        public virtual void DestroyAstorCommandDialog() { Requests.Add("DestroyAstorCommandDialog"); }
-        public virtual void OnUseProfile(int dsn, int profileKey) { Requests.Add("OnUseProfile " + dsn + " " + profileKey); }
-        public virtual void OnUseCategory(int dsn, int categoryKey) { Requests.Add("OnUseCategory " + dsn + " " + categoryKey); }
-        public virtual IFiler GetFiler() { return new FilerClass(); }
+        public void CallASCommand(string command) { Requests.Add("CallASCommand " + command); }
+        public void DestroyAstorCommandDialog() { Requests.Add("DestroyAstorCommandDialog"); }
+        public void OnUseProfile(int dsn, int profileKey) { Requests.Add("OnUseProfile " + dsn + " " + profileKey); }
+        public void OnUseCategory(int dsn, int categoryKey) { Requests.Add("OnUseCategory " + dsn + " " + categoryKey); }
+        public IFiler GetFiler() { return new FilerClass(); }
 
-        public virtual void OnShowAutoConnectionSituationPages(IFiler filer, string ruleInternalName, bool readOnly)
+        public void OnShowAutoConnectionSituationPages(IFiler filer, string ruleInternalName, bool readOnly)
         {
             Requests.Add("OnShowAutoConnectionSituationPages " + ruleInternalName + " " + filer.Length() / 2 + (readOnly ? " read-only" : ""));
         }

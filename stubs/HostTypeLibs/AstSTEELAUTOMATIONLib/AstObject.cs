@@ -142,15 +142,15 @@ namespace AstSTEELAUTOMATIONLib
             foreach (IAstObject connection in Connections)
             {
                 AstObjectClass joiner = connection as AstObjectClass;
-                // Bolts and welds lead on to the parts they join.
+                if (!result.Contains(connection))
+                    result.Add(connection);
+                // Bolts and welds are listed, and lead on to the parts they join.
                 if (joiner is BoltClass || joiner is WeldClass)
                 {
                     foreach (IAstObject other in joiner.Connections)
                         if (other != this && !result.Contains(other))
                             result.Add(other);
                 }
-                else if (!result.Contains(connection))
-                    result.Add(connection);
             }
             return result;
         }

@@ -235,7 +235,8 @@ namespace AstSTEELAUTOMATIONLib
         public double StartLengthOffset { get { return m_startOffset; } }
         public double EndLengthOffset { get { return m_endOffset; } }
 
-        /// <summary>The point of the named reference axis at the start, and the direction of the axis.</summary>
+        /// <summary>The point of the named reference axis at the start, and the axis itself: the
+        /// vector from its start to its end (as long as the system line).</summary>
         public void getRefAxisWCS(eProfRefAxis axis, ref IPoint3d point, ref IVector3d direction)
         {
             double[][] a = Axes;
@@ -244,12 +245,13 @@ namespace AstSTEELAUTOMATIONLib
             double[] p = M.Add(M.Add(m_start, Sys2Phys()), M.Add(M.Mul(a[1], mirror * r[0]), M.Mul(a[2], r[1])));
             if (point == null) point = new Point3dClass();
             point.Create(p[0], p[1], p[2]);
+            double[] line = M.Sub(m_end, m_start);
             if (direction == null) direction = new Vector3dClass();
-            direction.Create(a[0][0], a[0][1], a[0][2]);
+            direction.Create(line[0], line[1], line[2]);
         }
 
-        /// <summary>With a point: its foot on the system line. With a vector: sets it to the axis
-        /// direction (x) or the section's y or z axis, and gives the start point.</summary>
+        /// <summary>With a point: its foot on the system line. With a vector: sets it to the
+        /// reference line from start to end, and gives the start point.</summary>
         public Point3d BeamRefAxis(eProfRefAxis axis, ref object pointOrVector)
         {
             double[][] a = Axes;
@@ -262,7 +264,7 @@ namespace AstSTEELAUTOMATIONLib
             IVector3d vector = pointOrVector as IVector3d;
             if (vector != null)
             {
-                double[] d = axis == eProfRefAxis.kYAxis ? a[1] : a[0];
+                double[] d = M.Sub(m_end, m_start);
                 vector.Create(d[0], d[1], d[2]);
             }
             return M.Point(m_start);
@@ -302,23 +304,18 @@ namespace AstSTEELAUTOMATIONLib
             }
         }
 
-        /// <summary>The coordinate system on this beam's face towards the other beam, at the point
-        /// nearest the other beam's axis: z is the face's outward normal, x the beam axis.</summary>
+        /// <summary>The outer cross section of this beam at its end nearer the other beam: origin
+        /// the section centre at the physical end, z along the beam out of that end, y the
+        /// section's height (up the web), x = y × z.</summary>
         public ICS3d GetOuterCS(IBeam otherBeam, ref eBeamEnd nearEnd)
         {
             StraightBeamClass other = (StraightBeamClass)otherBeam;
             double[] here, there;
             Closest(other, out here, out there);
-            double[] towards = M.Sub(there, here);
-            if (M.Length(towards) < 1e-9)
-                towards = M.Sub(M.Add(other.m_start, other.m_end), M.Add(m_start, m_end));
-            double[] n;
-            double d;
-            FaceTowards(towards, out n, out d);
-            double[] x = Axes[0];
             nearEnd = NearerEnd(there);
-            double[] o = M.Add(M.Add(here, Sys2Phys()), M.Mul(n, d));
-            return M.CS(o, x, M.Cross(n, x), n);
+            double[][] a = Axes;
+            double[] z = nearEnd == eBeamEnd.kStart ? M.Mul(a[0], -1.0) : a[0];
+            return M.CS(M.Of(PhysicalCSAt(nearEnd).Origin), M.Cross(a[2], z), a[2], z);
         }
 
         /// <summary>Where this beam meets the other one: the coordinate system of this beam's cut at

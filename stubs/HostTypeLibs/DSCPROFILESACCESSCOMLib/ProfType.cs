@@ -2,11 +2,7 @@
 // the profile catalogue (data/Profiles: ProfileMasterTable names the table of each profile class, that
 // table holds one row per section). Lengths in mm, areas in mm2, moments of inertia in mm4.
 using System;
-using System.Collections.Generic;
-using System.Data.Odbc;
 using System.Runtime.InteropServices;
-using DotNetRoots;
-using DSCROOTSCOMLib;
 
 namespace DSCPROFILESACCESSCOMLib
 {
@@ -73,71 +69,27 @@ namespace DSCPROFILESACCESSCOMLib
 
     public partial class ProfTypeClass : ProfType
     {
-        // column of the section tables for each quantity code
-        static readonly Dictionary<int, string> s_columns = new Dictionary<int, string>
-        {
-            { 1, "[h = Height]" },
-            { 2, "[b = Width]" },
-            { 3, "[tf = Flange thickness]" },
-            { 4, "[tw = Web thickness]" },
-            { 5, "[r = Root radius]" },
-            { 6, "[A = Sectional Area]" },
-        };
-
-        readonly Dictionary<string, double> m_values = new Dictionary<string, double>();
-        protected string m_profileClass, m_sectionName, m_typeName, m_tableName;
+        // The section as the model's sections read it (AstSTEELAUTOMATIONLib/IProfType.cs).
+        AstSTEELAUTOMATIONLib.SectionData m_data;
 
         /// <summary>Reads the section: profileClass is the class's internal name or its type name
         /// (ProfileMasterTable.ClassName or TypeNameText), sectionName the row's SectionName.</summary>
         public virtual void createProfType(string profileClass, string sectionName)
         {
-            m_values.Clear();
-            using (OdbcConnection connection = new OdbcConnection(DataSources.getDBConnectionString(eDSN.kPROFILES)))
-            {
-                connection.Open();
-                OdbcCommand master = new OdbcCommand("SELECT TableName, ClassName, TypeNameText FROM ProfileMasterTable WHERE ClassName = ? OR TypeNameText = ?", connection);
-                master.Parameters.AddWithValue("@ClassName", profileClass ?? "");
-                master.Parameters.AddWithValue("@TypeNameText", profileClass ?? "");
-                using (OdbcDataReader reader = master.ExecuteReader())
-                {
-                    if (!reader.Read())
-                        throw new ArgumentException("unknown profile class " + profileClass, "profileClass");
-                    m_tableName = reader.GetString(0);
-                    m_profileClass = reader.GetString(1);
-                    m_typeName = reader.GetString(2);
-                }
-                OdbcCommand section = new OdbcCommand("SELECT * FROM [" + m_tableName + "] WHERE SectionName = ?", connection);
-                section.Parameters.AddWithValue("@SectionName", sectionName ?? "");
-                using (OdbcDataReader reader = section.ExecuteReader())
-                {
-                    if (!reader.Read())
-                        throw new ArgumentException("unknown section " + sectionName + " of " + profileClass, "sectionName");
-                    for (int i = 0; i < reader.FieldCount; i++)
-                        if (!reader.IsDBNull(i) && reader.GetName(i) != "SectionName")
-                            m_values["[" + reader.GetName(i) + "]"] = Convert.ToDouble(reader.GetValue(i));
-                }
-            }
-            m_sectionName = sectionName;
-        }
-
-        double column(string name)
-        {
-            double value;
-            return m_values.TryGetValue(name, out value) ? value : 0.0;
+            m_data = AstSTEELAUTOMATIONLib.SectionData.Find(profileClass, sectionName);
+            if (!m_data.Exists)
+                throw new ArgumentException("unknown section " + sectionName + " of " + profileClass, "sectionName");
         }
 
         public virtual double getGeometricalData(eProfCommonData data)
         {
-            string name;
-            if (!s_columns.TryGetValue((int)data, out name))
-                throw new ArgumentOutOfRangeException("data");
-            return column(name);
+            return m_data.Values[(int)data];
         }
 
         /// <summary>The gauge distances W1..W3 of the section (DSTV).</summary>
         public virtual IProfTypeDSTVValues getDSTVValues()
         {
-            return new ProfTypeDSTVValuesClass { W1 = column("[W1]"), W2 = column("[W2]"), W3 = column("[W3]") };
+            return new ProfTypeDSTVValuesClass { W1 = m_data.W1, W2 = m_data.W2, W3 = m_data.W3 };
         }
     }
 }

@@ -31,15 +31,14 @@ namespace DSCROOTSCOMLib
 
     public partial class UnitClass : Unit
     {
-        /// <summary>The quantity a unit key measures.</summary>
-        public enum Quantity { Distance, Weight, Angle, Area, WeightPerDistance, AreaPerDistance, Volume, Force, Moment, Stress, SectionModulus, MomentInertia }
+        /// <summary>The quantities the units manager keeps a unit for.</summary>
+        internal enum Quantity { Distance, Weight, Angle, Area, WeightPerDistance, AreaPerDistance, Volume, Force, Moment, Stress, SectionModulus, MomentInertia }
 
         sealed class UnitInfo
         {
-            public Quantity Quantity;
             public string Symbol;
             public double Factor; // base units per one of this unit
-            public UnitInfo(Quantity quantity, string symbol, double factor) { Quantity = quantity; Symbol = symbol; Factor = factor; }
+            public UnitInfo(string symbol, double factor) { Symbol = symbol; Factor = factor; }
         }
 
         // Unit keys. Distance 1-99 (metric 3-6, imperial 10-21), weight 1000s, angle 2000s, area 3000s,
@@ -47,61 +46,61 @@ namespace DSCROOTSCOMLib
         // section modulus 9000s, moment of inertia 9500s.
         static readonly Dictionary<int, UnitInfo> s_units = new Dictionary<int, UnitInfo>
         {
-            { 3, new UnitInfo(Quantity.Distance, "mm", 1.0) },
-            { 4, new UnitInfo(Quantity.Distance, "cm", 10.0) },
-            { 5, new UnitInfo(Quantity.Distance, "m", 1000.0) },
-            { 6, new UnitInfo(Quantity.Distance, "km", 1.0e6) },
-            { 10, new UnitInfo(Quantity.Distance, "in", 25.4) },
-            { 11, new UnitInfo(Quantity.Distance, "in", 25.4) },       // fractional inch
-            { 12, new UnitInfo(Quantity.Distance, "ft", 304.8) },      // feet and inches
-            { 13, new UnitInfo(Quantity.Distance, "ft", 304.8) },      // feet and fractional inches
-            { 14, new UnitInfo(Quantity.Distance, "ft", 304.8) },
-            { 15, new UnitInfo(Quantity.Distance, "yd", 914.4) },
-            { 16, new UnitInfo(Quantity.Distance, "mi", 1609344.0) },
-            { 17, new UnitInfo(Quantity.Distance, "mil", 0.0254) },
-            { 18, new UnitInfo(Quantity.Distance, "nmi", 1852000.0) },
-            { 19, new UnitInfo(Quantity.Distance, "ft", 1200000.0 / 3937.0) }, // US survey foot
-            { 20, new UnitInfo(Quantity.Distance, "in", 25.4) },
-            { 21, new UnitInfo(Quantity.Distance, "in", 25.4) },
-            { 1001, new UnitInfo(Quantity.Weight, "g", 0.001) },
-            { 1002, new UnitInfo(Quantity.Weight, "kg", 1.0) },
-            { 1003, new UnitInfo(Quantity.Weight, "t", 1000.0) },
-            { 1010, new UnitInfo(Quantity.Weight, "lb", 0.45359237) },
-            { 1011, new UnitInfo(Quantity.Weight, "kip", 453.59237) },
-            { 2001, new UnitInfo(Quantity.Angle, "rad", 1.0) },
-            { 2006, new UnitInfo(Quantity.Angle, "°", Math.PI / 180.0) },
-            { 3001, new UnitInfo(Quantity.Area, "mm²", 1.0) },
-            { 3002, new UnitInfo(Quantity.Area, "cm²", 100.0) },
-            { 3005, new UnitInfo(Quantity.Area, "m²", 1.0e6) },
-            { 3010, new UnitInfo(Quantity.Area, "in²", 645.16) },
-            { 3014, new UnitInfo(Quantity.Area, "ft²", 92903.04) },
-            { 4001, new UnitInfo(Quantity.WeightPerDistance, "kg/m", 0.001) },
-            { 4010, new UnitInfo(Quantity.WeightPerDistance, "lb/ft", 0.45359237 / 304.8) },
-            { 4100, new UnitInfo(Quantity.AreaPerDistance, "m²/m", 1000.0) },
-            { 4110, new UnitInfo(Quantity.AreaPerDistance, "ft²/ft", 304.8) },
-            { 5001, new UnitInfo(Quantity.Volume, "mm³", 1.0) },
-            { 5002, new UnitInfo(Quantity.Volume, "cm³", 1000.0) },
-            { 5005, new UnitInfo(Quantity.Volume, "m³", 1.0e9) },
-            { 5010, new UnitInfo(Quantity.Volume, "in³", 16387.064) },
-            { 5014, new UnitInfo(Quantity.Volume, "ft³", 28316846.592) },
-            { 6001, new UnitInfo(Quantity.Force, "N", 0.001) },
-            { 6002, new UnitInfo(Quantity.Force, "kN", 1.0) },
-            { 6010, new UnitInfo(Quantity.Force, "lbf", 0.0044482216152605) },
-            { 6011, new UnitInfo(Quantity.Force, "kip", 4.4482216152605) },
-            { 7001, new UnitInfo(Quantity.Moment, "Nmm", 1.0e-6) },
-            { 7002, new UnitInfo(Quantity.Moment, "kNm", 1.0) },
-            { 7010, new UnitInfo(Quantity.Moment, "kip-in", 4.4482216152605 * 0.0254) },
-            { 7011, new UnitInfo(Quantity.Moment, "kip-ft", 4.4482216152605 * 0.3048) },
-            { 8001, new UnitInfo(Quantity.Stress, "N/mm²", 1.0) },
-            { 8002, new UnitInfo(Quantity.Stress, "MPa", 1.0) },
-            { 8010, new UnitInfo(Quantity.Stress, "psi", 0.0068947572931684) },
-            { 8011, new UnitInfo(Quantity.Stress, "ksi", 6.8947572931684) },
-            { 9001, new UnitInfo(Quantity.SectionModulus, "cm³", 1000.0) },
-            { 9002, new UnitInfo(Quantity.SectionModulus, "mm³", 1.0) },
-            { 9010, new UnitInfo(Quantity.SectionModulus, "in³", 16387.064) },
-            { 9501, new UnitInfo(Quantity.MomentInertia, "cm⁴", 1.0e4) },
-            { 9502, new UnitInfo(Quantity.MomentInertia, "mm⁴", 1.0) },
-            { 9510, new UnitInfo(Quantity.MomentInertia, "in⁴", 416231.4256) },
+            { 3, new UnitInfo("mm", 1.0) },
+            { 4, new UnitInfo("cm", 10.0) },
+            { 5, new UnitInfo("m", 1000.0) },
+            { 6, new UnitInfo("km", 1.0e6) },
+            { 10, new UnitInfo("in", 25.4) },
+            { 11, new UnitInfo("in", 25.4) },       // fractional inch
+            { 12, new UnitInfo("ft", 304.8) },      // feet and inches
+            { 13, new UnitInfo("ft", 304.8) },      // feet and fractional inches
+            { 14, new UnitInfo("ft", 304.8) },
+            { 15, new UnitInfo("yd", 914.4) },
+            { 16, new UnitInfo("mi", 1609344.0) },
+            { 17, new UnitInfo("mil", 0.0254) },
+            { 18, new UnitInfo("nmi", 1852000.0) },
+            { 19, new UnitInfo("ft", 1200000.0 / 3937.0) }, // US survey foot
+            { 20, new UnitInfo("in", 25.4) },
+            { 21, new UnitInfo("in", 25.4) },
+            { 1001, new UnitInfo("g", 0.001) },
+            { 1002, new UnitInfo("kg", 1.0) },
+            { 1003, new UnitInfo("t", 1000.0) },
+            { 1010, new UnitInfo("lb", 0.45359237) },
+            { 1011, new UnitInfo("kip", 453.59237) },
+            { 2001, new UnitInfo("rad", 1.0) },
+            { 2006, new UnitInfo("°", Math.PI / 180.0) },
+            { 3001, new UnitInfo("mm²", 1.0) },
+            { 3002, new UnitInfo("cm²", 100.0) },
+            { 3005, new UnitInfo("m²", 1.0e6) },
+            { 3010, new UnitInfo("in²", 645.16) },
+            { 3014, new UnitInfo("ft²", 92903.04) },
+            { 4001, new UnitInfo("kg/m", 0.001) },
+            { 4010, new UnitInfo("lb/ft", 0.45359237 / 304.8) },
+            { 4100, new UnitInfo("m²/m", 1000.0) },
+            { 4110, new UnitInfo("ft²/ft", 304.8) },
+            { 5001, new UnitInfo("mm³", 1.0) },
+            { 5002, new UnitInfo("cm³", 1000.0) },
+            { 5005, new UnitInfo("m³", 1.0e9) },
+            { 5010, new UnitInfo("in³", 16387.064) },
+            { 5014, new UnitInfo("ft³", 28316846.592) },
+            { 6001, new UnitInfo("N", 0.001) },
+            { 6002, new UnitInfo("kN", 1.0) },
+            { 6010, new UnitInfo("lbf", 0.0044482216152605) },
+            { 6011, new UnitInfo("kip", 4.4482216152605) },
+            { 7001, new UnitInfo("Nmm", 1.0e-6) },
+            { 7002, new UnitInfo("kNm", 1.0) },
+            { 7010, new UnitInfo("kip-in", 4.4482216152605 * 0.0254) },
+            { 7011, new UnitInfo("kip-ft", 4.4482216152605 * 0.3048) },
+            { 8001, new UnitInfo("N/mm²", 1.0) },
+            { 8002, new UnitInfo("MPa", 1.0) },
+            { 8010, new UnitInfo("psi", 0.0068947572931684) },
+            { 8011, new UnitInfo("ksi", 6.8947572931684) },
+            { 9001, new UnitInfo("cm³", 1000.0) },
+            { 9002, new UnitInfo("mm³", 1.0) },
+            { 9010, new UnitInfo("in³", 16387.064) },
+            { 9501, new UnitInfo("cm⁴", 1.0e4) },
+            { 9502, new UnitInfo("mm⁴", 1.0) },
+            { 9510, new UnitInfo("in⁴", 416231.4256) },
         };
 
         int m_unitKey = 3, m_reprKey = 3, m_precKey = 1;
@@ -132,12 +131,6 @@ namespace DSCROOTSCOMLib
         public virtual int getPrecision()
         {
             return m_precKey;
-        }
-
-        /// <summary>The quantity this unit measures.</summary>
-        public Quantity getQuantity()
-        {
-            return s_units[m_unitKey].Quantity;
         }
 
         /// <summary>Formats a value given in base units: converted, rounded to the precision, trailing

@@ -53,7 +53,7 @@ namespace DSCROOTSCOMLib
         }
 
         /// <summary>Copies the chosen keys of a quantity into a unit.</summary>
-        public void getUnitOf(UnitClass.Quantity quantity, IUnit unit)
+        internal void getUnitOf(UnitClass.Quantity quantity, IUnit unit)
         {
             int[] keys = m_keys[quantity];
             unit.setKeys(keys[0], keys[1], keys[2]);
@@ -61,7 +61,7 @@ namespace DSCROOTSCOMLib
         }
 
         /// <summary>Takes the keys of a unit as the choice for a quantity.</summary>
-        public void setUnitOf(UnitClass.Quantity quantity, IUnit unit)
+        internal void setUnitOf(UnitClass.Quantity quantity, IUnit unit)
         {
             int unitKey, reprKey, precKey;
             unit.getKeys(out unitKey, out reprKey, out precKey);

@@ -20,7 +20,7 @@ namespace DotNetRoots
     {
         /// <summary>The data source -> database name map (data/&lt;DbName&gt;/*.sql -> data/db/&lt;DbName&gt;.sqlite).
         /// Names that share a value in eDSN share the entry.</summary>
-        public static readonly Dictionary<eDSN, string> DbNames = new Dictionary<eDSN, string>
+        static readonly Dictionary<eDSN, string> DbNames = new Dictionary<eDSN, string>
         {
             { eDSN.kRulesDatabase, "Rules" },        // also eAutoConnection, DSN_BOLTS_DETAILS
             { eDSN.eReplicate, "Rules" },

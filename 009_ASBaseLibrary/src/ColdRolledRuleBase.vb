@@ -1,3 +1,4 @@
+Imports d = DSCGEOMCOMLib
 Imports a = AstSTEELAUTOMATIONLib
 
 ''' <summary>
@@ -83,6 +84,15 @@ Public MustInherit Class ColdRolledRuleBase
             Next
         End If
         Return Sections(0)
+    End Function
+
+    ''' <summary>
+    ''' A new vector Length times Direction; the roof and wall systems are built with it.
+    ''' </summary>
+    Protected Shared Function VectorAlong(ByVal Direction As d.Vector3d, ByVal Length As Double) As d.Vector3d
+        Dim Result As d.Vector3d = ConstructionHelpers.ConstructVector3d(Direction)
+        Result.Multiply(Length)
+        Return Result
     End Function
 
     ''' <summary>

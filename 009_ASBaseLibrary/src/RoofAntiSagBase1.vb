@@ -576,9 +576,7 @@ Public MustInherit Class RoofAntiSagBase1
         XAxis.Normalize()
         ' Up the slope: the rafter's direction without its part along the purlins.
         Dim YAxis As d.Vector3d = ConstructionHelpers.ConstructVector3d(m_Rafter1.getSysCSStart().XAxis)
-        Dim Along As d.Vector3d = ConstructionHelpers.ConstructVector3d(XAxis)
-        Along.Multiply(-YAxis.DotProduct(XAxis))
-        YAxis = YAxis.Add(Along)
+        YAxis = YAxis.Add(VectorAlong(XAxis, -YAxis.DotProduct(XAxis)))
         YAxis.Normalize()
         If YAxis.z < 0 Then YAxis.Multiply(-1.0)
         Dim ZAxis As d.Vector3d = XAxis.CrossProduct(YAxis)
@@ -619,12 +617,8 @@ Public MustInherit Class RoofAntiSagBase1
             If Purlin.StartPoint.Subtract(Lowest.StartPoint).DotProduct(YAxis) < 0 Then Lowest = Purlin
         Next
         Dim Origin As d.Point3d = GeometryHelpers.CrossSectionCentre(Lowest, a.eBeamEnd.kStart)
-        Dim ToRafter As d.Vector3d = ConstructionHelpers.ConstructVector3d(XAxis)
-        ToRafter.Multiply(FirstCentre.Subtract(Origin).DotProduct(XAxis))
-        Origin.Add(ToRafter)
-        Dim Down As d.Vector3d = ConstructionHelpers.ConstructVector3d(ZAxis)
-        Down.Multiply(-Lowest.getProfType().getGeometricalData(a.eProfCommonData.kProfHeight) / 2.0)
-        Origin.Add(Down)
+        Origin.Add(VectorAlong(XAxis, FirstCentre.Subtract(Origin).DotProduct(XAxis)))
+        Origin.Add(VectorAlong(ZAxis, -Lowest.getProfType().getGeometricalData(a.eProfCommonData.kProfHeight) / 2.0))
         m_SystemCS.Origin = Origin
     End Sub
 

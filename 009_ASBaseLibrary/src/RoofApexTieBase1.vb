@@ -297,10 +297,4 @@ Public MustInherit Class RoofApexTieBase1
         CS.Origin = Centre
         Return CS
     End Function
-
-    Private Shared Function VectorAlong(ByVal Direction As d.Vector3d, ByVal Length As Double) As d.Vector3d
-        Dim Result As d.Vector3d = ConstructionHelpers.ConstructVector3d(Direction)
-        Result.Multiply(Length)
-        Return Result
-    End Function
 End Class

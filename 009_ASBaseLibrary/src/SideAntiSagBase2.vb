@@ -228,9 +228,7 @@ Public MustInherit Class SideAntiSagBase2
     ''' </summary>
     Friend Shared Function WallSystem(ByVal XAxis As d.Vector3d, ByVal Rails As IList(Of a.StraightBeam), ByVal AtPoint As d.Point3d) As d.CS3d
         Dim YAxis As d.Vector3d = ConstructionHelpers.ConstructVector3d(0, 0, 1)
-        Dim Along As d.Vector3d = ConstructionHelpers.ConstructVector3d(XAxis)
-        Along.Multiply(-YAxis.DotProduct(XAxis))
-        YAxis = YAxis.Add(Along)
+        YAxis = YAxis.Add(VectorAlong(XAxis, -YAxis.DotProduct(XAxis)))
         YAxis.Normalize()
         Dim CS As New d.CS3d
         CS.XAxis = XAxis
@@ -241,9 +239,7 @@ Public MustInherit Class SideAntiSagBase2
             If Rail.StartPoint.z < Lowest.StartPoint.z Then Lowest = Rail
         Next
         Dim Origin As d.Point3d = GeometryHelpers.CrossSectionCentre(Lowest, a.eBeamEnd.kStart)
-        Dim ToPoint As d.Vector3d = ConstructionHelpers.ConstructVector3d(XAxis)
-        ToPoint.Multiply(AtPoint.Subtract(Origin).DotProduct(XAxis))
-        Origin.Add(ToPoint)
+        Origin.Add(VectorAlong(XAxis, AtPoint.Subtract(Origin).DotProduct(XAxis)))
         CS.Origin = Origin
         Return CS
     End Function

@@ -28,7 +28,7 @@ namespace AstSTEELAUTOMATIONLib
         // Columns of the section tables in the order of eProfCommonData 1..8.
         static readonly string[] s_columns =
         {
-            "h = Height", "b = Width", "tf = Flange thickness", "tw = Web thickness",
+            "h = Height", "b = Width", "tw = Web thickness", "tf = Flange thickness",
             "r = Root radius", "A = Sectional Area", null, "G = Weight",
         };
         static readonly Dictionary<string, SectionData> s_cache = new Dictionary<string, SectionData>();
@@ -102,8 +102,8 @@ namespace AstSTEELAUTOMATIONLib
 
         internal double H { get { return Values[1]; } }
         internal double B { get { return Values[2]; } }
-        internal double Tf { get { return Values[3]; } }
-        internal double Tw { get { return Values[4]; } }
+        internal double Tf { get { return Values[4]; } }
+        internal double Tw { get { return Values[3]; } }
         internal double Area { get { return Values[6]; } }
 
     }

@@ -3,7 +3,7 @@
 // share a value.
 namespace AstSTEELAUTOMATIONLib
 {
-    /// <summary>Reference axis of a profile: the point of the cross section that lies on the system line. 0 centre, 1 top left, 2 top centre, 3 top right, 4 middle left (+y), 5 middle right (-y), 6 bottom left, 7 bottom centre, 8 bottom right (z is the height direction, y the width); the rest as named.</summary>
+    /// <summary>Reference axis of a profile: the point of the cross section that lies on the system line. 0 centre, 1 top left, 2 top centre, 3 top right, 4 middle left (+y), 5 middle right (-y), 6 bottom left, 7 bottom centre, 8 bottom right (z is the height direction, y the width); the rest as named. The gusset modules read an angle's points by these names: its heel (lower left: eKLowLeft, eProfRefIndex_7, ipRA_MxyzR, eRef_FaceTop), the section centre (eProfRefIndex_5, ipRA_MxyzL, eRef_FaceBottom), the end of the upright leg (upper left: eProfRefIndex_1, ipRA_M_RxyzR, eRef_TopLeft) and of the flat leg (lower right: eProfRefIndex_9, ipRA_M_RxyzL, eRef_BottomRight).</summary>
     public enum eProfRefAxis
     {
         kRefAxisCenter = 0,
@@ -68,18 +68,18 @@ namespace AstSTEELAUTOMATIONLib
         eProfRefAxisMiddle_CenterOfGravity = 0,
         eProfRefAxisTopFlange = 2,
         eProfRefAxisWCS = 117,
-        eProfRefIndex_1 = 118,
-        eProfRefIndex_5 = 119,
-        eProfRefIndex_7 = 120,
-        eProfRefIndex_9 = 121,
+        eProfRefIndex_1 = 1,
+        eProfRefIndex_5 = 0,
+        eProfRefIndex_7 = 6,
+        eProfRefIndex_9 = 8,
         eProfRefY = 122,
         eProfWEBAXIS = 123,
         eProfWebRefAxis = 124,
         eRef_BottomRight = 8,
-        eRef_FaceBottom = 7,
+        eRef_FaceBottom = 0,
         eRef_FaceMiddleWebL = 4,
         eRef_FaceMiddleWebR = 5,
-        eRef_FaceTop = 2,
+        eRef_FaceTop = 6,
         eRef_MiddleWebBottom = 7,
         eRef_MiddleWebTop = 2,
         eRef_TopLeft = 1,
@@ -99,11 +99,11 @@ namespace AstSTEELAUTOMATIONLib
         ipRA_M_L = 4,
         ipRA_M_LR = 129,
         ipRA_M_M = 0,
-        ipRA_M_RxyzL = 4,
-        ipRA_M_RxyzR = 5,
+        ipRA_M_RxyzL = 8,
+        ipRA_M_RxyzR = 1,
         ipRA_M_U = 2,
-        ipRA_MxyzL = 4,
-        ipRA_MxyzR = 5,
+        ipRA_MxyzL = 0,
+        ipRA_MxyzR = 6,
         kAxisBack = 130,
         kAxisBottom = 7,
         kAxisCC = 0,

@@ -7,9 +7,9 @@ using System.Runtime.InteropServices;
 namespace DSCPROFILESACCESSCOMLib
 {
     /// <summary>Quantities of a section. Each caller spells them its own way; names for the same
-    /// quantity share a value, numbered as AstSTEELAUTOMATIONLib.eProfCommonData: 1 height, 2 width,
-    /// 3 flange thickness, 4 web thickness, 5 root radius, 6 area. An angle's rows hold the longer leg
-    /// as height and the shorter as width; both thicknesses are its leg thickness.</summary>
+    /// quantity share a value: 1 height, 2 width, 3 flange thickness, 4 web thickness, 6 area. An
+    /// angle's rows hold the longer leg as height and the shorter as width; both thicknesses are its
+    /// leg thickness.</summary>
     public enum eProfCommonData
     {
         ProfCommonData_d = 1,
@@ -83,7 +83,15 @@ namespace DSCPROFILESACCESSCOMLib
 
         public virtual double getGeometricalData(eProfCommonData data)
         {
-            return m_data.Values[(int)data];
+            switch (data)
+            {
+                case eProfCommonData.PROF_A: return m_data.H;
+                case eProfCommonData.PROF_B: return m_data.B;
+                case eProfCommonData.PROF_TF: return m_data.Tf;
+                case eProfCommonData.COMPROF_WebThickness: return m_data.Tw;
+                case eProfCommonData.PT_geo_Area: return m_data.Area;
+            }
+            throw new ArgumentOutOfRangeException("data");
         }
 
         /// <summary>The gauge distances W1..W3 of the section (DSTV).</summary>

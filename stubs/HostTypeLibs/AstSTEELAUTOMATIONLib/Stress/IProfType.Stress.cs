@@ -91,13 +91,14 @@ namespace AstSTEELAUTOMATIONLib
                     pts.Add(new[] { -x, y });
                     break;
                 case Shape.Angle:
-                    // Heel at the bottom left: the leg of length h up, the leg of length b across.
-                    pts.Add(new[] { -x, -y });
+                    // Heel at +x, the bottom (the beam's lower left): the leg of length h up, the
+                    // leg of length b across.
                     pts.Add(new[] { x, -y });
-                    pts.Add(new[] { x, -y + tf });
-                    pts.Add(new[] { -x + tf, -y + tf });
-                    pts.Add(new[] { -x + tf, y });
-                    pts.Add(new[] { -x, y });
+                    pts.Add(new[] { x, y });
+                    pts.Add(new[] { x - tf, y });
+                    pts.Add(new[] { x - tf, -y + tf });
+                    pts.Add(new[] { -x, -y + tf });
+                    pts.Add(new[] { -x, -y });
                     break;
                 case Shape.Circle:
                     for (int i = 0; i < 72; i++)
@@ -160,9 +161,9 @@ namespace AstSTEELAUTOMATIONLib
                     break;
                 case Shape.Angle:
                     if (gauges.W1 > 0)
-                        lines.Add(ModelMath.Point(new[] { -x, -y + gauges.W1, 0.0 }));
+                        lines.Add(ModelMath.Point(new[] { x, -y + gauges.W1, 0.0 }));
                     if (gauges.W3 > 0)
-                        lines.Add(ModelMath.Point(new[] { -x + gauges.W3, -y, 0.0 }));
+                        lines.Add(ModelMath.Point(new[] { x - gauges.W3, -y, 0.0 }));
                     break;
             }
             return lines;

@@ -13,7 +13,7 @@ namespace CyvaBex
         {
             // status1 drives the resize loop. status2 keeps the combined result that is returned,
             // including the bearing and condition failures.
-            eJointStatus status1 = default(eJointStatus);
+            eJointStatus status1 = eJointStatus.eJointStatus_NotOK;
             eJointStatus status2 = default(eJointStatus);
 
             var memberBoltStandard = (string)Utils.getJointParameter(this.m_joint, "MemberBoltsStandard", Utils.getDefaultSTR("C401_Norm"));

@@ -59,8 +59,6 @@ namespace CyvaBex {
 			foreach (Control c in this.Controls) {
 				c.Enabled = !bReadOnly;
 			}
-
-			axBolts.Enabled = !bReadOnly;
 		}
 		
 		/// <summary>

@@ -647,7 +647,7 @@ namespace CyvaBex
         private eJointStatus presizeBoltsOnColumn(ref JointFillerData fillerData, JointDesignReport Report,
             ref RectangularBoltPattern BoltPattern, ref double dLeftOffset, ref double dRightOffset, int nTorsorsIndex)
         {
-            eJointStatus nStatusMoment = default(eJointStatus);
+            eJointStatus nStatusMoment = eJointStatus.eJSHadErrors;
             eJointStatus nStatusShear = default(eJointStatus);
 
             string sBoltStandard = fillerData.sBoltsStandard;

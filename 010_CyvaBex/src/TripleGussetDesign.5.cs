@@ -18,7 +18,7 @@ namespace CyvaBex
         /// </summary>
         private eJointStatus presizeWeldAtBrace(ref JointFillerData fillerData, JointDesignReport Report, RectangularBoltPattern BoltPattern, int nTorsorsIndex, int nDiagIndex)
         {
-            eJointStatus RETVAL = 0;
+            eJointStatus RETVAL = eJointStatus.eJointStatus_NotOK;
 
             bool bRotated = false;
             // bRotated picks which flange of the brace profile the weld lands on, bottom or top,
@@ -213,7 +213,7 @@ namespace CyvaBex
         /// </summary>
         private eJointStatus presizeWeldOnColumn(ref JointFillerData fillerData, JointDesignReport Report, bool bMemberConnection, int nTorsorsIndex)
         {
-            eJointStatus RETVAL = 0;
+            eJointStatus RETVAL = eJointStatus.eJointStatus_NotOK;
 
             double dPlateThickness = fillerData.dPlateThickness;
             double dWeldLength = m_dGussetLengthAtColumn;

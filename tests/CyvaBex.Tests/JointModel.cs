@@ -16,11 +16,21 @@ namespace CyvaBex.Tests
         readonly AstObjectsArrClass m_input = new AstObjectsArrClass();
         readonly AstObjectsArrClass m_created = new AstObjectsArrClass();
 
+        // The reports of one test run, removed when the run ends.
+        static readonly string s_reports = Path.Combine(Path.GetTempPath(), "cyvabex-" + Path.GetRandomFileName());
+
+        static JointModel()
+        {
+            EventHandler remove = (s, e) => { if (Directory.Exists(s_reports)) Directory.Delete(s_reports, true); };
+            AppDomain.CurrentDomain.DomainUnload += remove;
+            AppDomain.CurrentDomain.ProcessExit += remove;
+        }
+
         public JointModel(string jointName)
         {
             DotNetRoots.AstRegistry.registerInstallation();
             Joint.JointName = jointName;
-            Joint.OutputFolder = Path.Combine(Path.GetTempPath(), "cyvabex-" + Path.GetRandomFileName());
+            Joint.OutputFolder = Path.Combine(s_reports, Path.GetRandomFileName());
             Directory.CreateDirectory(Joint.OutputFolder);
             Joint.InputObjects = m_input;
             Joint.CreatedObjects = m_created;

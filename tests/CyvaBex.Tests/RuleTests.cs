@@ -24,7 +24,7 @@ namespace CyvaBex.Tests
 
         static JointDesignReport Report()
         {
-            new JointModel("Rules");
+            DotNetRoots.AstRegistry.registerInstallation();
             JointDesignReport report = new JointDesignReport(new UnitsManager(new StressModuleJointClass().Units));
             typeof(JointDesignReport).GetMethod("AddChapter", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(report, new object[] { "Rules" });
             return report;

@@ -235,7 +235,7 @@ namespace EC3JointDesign
 		}
 
 		/// <summary>
-		/// Returns a gauge-line distance on the diagonal measured in the chord's frame, used as the
+		/// Returns a gauge-line distance on the diagonal measured in the diagonal's frame, used as the
 		/// default edge distance for that diagonal. Index 1 is the first diagonal, 2 the input at
 		/// Count / 2, and any other value the last input. With four inputs (chord plus three
 		/// diagonals), index 2 gives InputObjects[2].
@@ -267,11 +267,11 @@ namespace EC3JointDesign
 
 			IVector3d vect = (IVector3d)new Vector3dClass();
 
-			// The names are crossed on purpose: vectBeamZ holds the chord's X axis and vectBeamX
-			// holds its Z axis.
-			IVector3d vectBeamZ = pCSBeamStart.XAxis;
-			IVector3d vectBeamY = pCSBeamStart.YAxis;
-			IVector3d vectBeamX = pCSBeamStart.ZAxis;
+			// The diagonal's own axes, as in the single gusset: the gauge points are split and
+			// carried along the diagonal (vectBeamX), so where on its length they lie does not count.
+			IVector3d vectBeamZ = pCSDiagStart.ZAxis;
+			IVector3d vectBeamY = pCSDiagStart.YAxis;
+			IVector3d vectBeamX = pCSDiagStart.XAxis;
 
 			ICS3d csBeamStartCut = null, csDiagStartCut = null;
 			eBeamEnd eBeamCutEnd = default(eBeamEnd), eGussetBeamCutEnd = default(eBeamEnd);
@@ -293,12 +293,12 @@ namespace EC3JointDesign
 			IPlane plPlane1 = (IPlane)new planeClass();
 			IPlane plPlane2 = (IPlane)new planeClass();
 			plPlane1.CreateFromPointAndNormal(ptDiagCutStart, vectDiagStart);
-			// Project changes vectBeamY in place, so it is read again from the chord's coordinate
+			// Project changes vectBeamY in place, so it is read again from the diagonal's coordinate
 			// system once the orthogonality test is done.
 			vectBeamY.Project(plPlane1);
 			bool bAreVectorsOrtho = vectBeamY.IsParallelWith(vect);
 
-			vectBeamY = pCSBeamStart.YAxis;
+			vectBeamY = pCSDiagStart.YAxis;
 
 			IProfType pProfInfo = pDiagOcc.getProfType();
 			IPoint3dArray aPointsGauge = pProfInfo.getDraftLines();
@@ -354,8 +354,8 @@ namespace EC3JointDesign
 				IPoint3dArray aPointsSplitted = (IPoint3dArray)new Point3dArrayClass();
 				splitGaugePoints(aPointsGauge, ptLowLLCorner, plGLProj1, out aPointsSplitted);
 				getHighestPt(aPointsSplitted, vectGLProjDir, out ptHigh);
-				plPlane1.CreateFromPointAndNormal(ptLowLLCorner, vectDiagStart);
-				ptHigh.Project(plPlane1, vectDiagStart);
+				plPlane1.CreateFromPointAndNormal(ptLowLLCorner, vectBeamX);
+				ptHigh.Project(plPlane1, vectBeamX);
 				vectGLProjDir = ptLowLLCorner.Subtract(ptHigh);
 			}
 			vectGLProjDir.Project(plGLProj2);

@@ -587,7 +587,7 @@ namespace CyvaBex
             double dfFu = 0.0, dfFy = 0.0;
             dfFu = m_AngleMaterial.Fu;
             dfFy = m_AngleMaterial.Fy;
-            double dfBeamFlangeThickness = (double)((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.eProfMaxFlange);
+            double dfBeamFlangeThickness = (double)((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.eProfFlangeThickness);
             
             bool bWeldStrenthException = true;
             int nWeldedAt = (int)Utils.getJointParameter(m_joint, "WeldedAt", 0);
@@ -613,7 +613,7 @@ namespace CyvaBex
             dfFu = m_AngleMaterial.Fu;
             dfFy = m_AngleMaterial.Fy;
             IProfType pProfType = ((IBeam)m_joint.InputObjects[1]).getProfType();
-            double dfBeamFlangeThickness = (double)pProfType.getGeometricalData(eProfCommonData.eProfMaxFlange);
+            double dfBeamFlangeThickness = (double)pProfType.getGeometricalData(eProfCommonData.eProfFlangeThickness);
 
             bool bWeldStrenthException = true;
             int nWeldedAt = (int)Utils.getJointParameter(m_joint, "WeldedAt", 0);

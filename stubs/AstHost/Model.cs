@@ -2,6 +2,7 @@
 // keeps blanks in a word, '#' starts a comment). The beams and plates become the host's model objects
 // (AstSTEELAUTOMATIONLib stand-in); the other statements are kept in order for the mode that reads them:
 //   beam <name> class=<c> section=<s> [material=<m>] start=x,y,z end=x,y,z [rotation=<degrees>] [role=<r>]
+//   bentbeam <name> ... center=x,y,z   (as beam; the system line is the arc about the centre from start to end)
 //   plate <name> length=<l> width=<w> thickness=<t> [material=<m>] [origin=x,y,z] [normal=x,y,z] [xaxis=x,y,z] [role=<r>]
 //   rule:    pick <answer>   set <property> <value>
 //   design:  joint <name>   detailed 1   input <names>   created <names>   param <key> <value>
@@ -88,10 +89,10 @@ namespace AstHost
         void Add(Word[] words)
         {
             string keyword = words[0].Text.ToLowerInvariant();
-            if (keyword == "beam" || keyword == "plate")
+            if (keyword == "beam" || keyword == "bentbeam" || keyword == "plate")
             {
                 Dictionary<string, string> named = Named(words, 2);
-                EqualPartObjectClass part = keyword == "beam" ? (EqualPartObjectClass)Beam(named) : Plate(named);
+                EqualPartObjectClass part = keyword == "plate" ? Plate(named) : (EqualPartObjectClass)Beam(named, keyword == "bentbeam");
                 string value;
                 if (named.TryGetValue("material", out value)) part.Material = value;
                 if (named.TryGetValue("role", out value)) part.RoleObject = new RoleClass(value);
@@ -123,8 +124,9 @@ namespace AstHost
         }
 
         /// <summary>A beam from start to end; the section's height axis is the vertical plane's normal
-        /// to the beam axis, turned by the rotation (degrees) about the axis.</summary>
-        static StraightBeamClass Beam(Dictionary<string, string> named)
+        /// to the beam axis, turned by the rotation (degrees) about the axis. A bent beam's axis is the
+        /// chord from start to end.</summary>
+        static StraightBeamClass Beam(Dictionary<string, string> named, bool bent)
         {
             double[] s = Vec(Need(named, "start")), e = Vec(Need(named, "end"));
             double[] x = Unit(Sub(e, s));
@@ -136,6 +138,8 @@ namespace AstHost
             string rotation;
             double r = named.TryGetValue("rotation", out rotation) ? Number(rotation) * Math.PI / 180.0 : 0.0;
             z = Sub(Mul(z, Math.Cos(r)), Mul(y, Math.Sin(r)));
+            if (bent)
+                return new BentBeamClass(Need(named, "class"), Need(named, "section"), Point(s), Point(e), Point(Vec(Need(named, "center"))), CS(s, x, Cross(z, x), z));
             return new StraightBeamClass(Need(named, "class"), Need(named, "section"), Point(s), Point(e), CS(s, x, Cross(z, x), z));
         }
 

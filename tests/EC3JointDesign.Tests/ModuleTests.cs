@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Text.RegularExpressions;
 using AstSTEELAUTOMATIONLib;
 using Xunit;
 
@@ -156,6 +157,30 @@ namespace EC3JointDesign.Tests
             model.Load(module, "Beam 2 #@#@#-", 0, 50, 0);
             model.Load(module, "Beam 3 #@#@#-", 0, -60, 0);
             Run(model, module, "Triple gusset joint - EN 1993-1-8 verification", "Bracing");
+        }
+
+        /// <summary>The default edge distance of an angle diagonal is taken from its gauge line, whatever its slope:
+        /// the rising, the level and the falling angle get the same distance (e2), never one across the diagonal's
+        /// length.</summary>
+        [Fact]
+        public void TripleGussetEdgeDistanceOfAnglesIsSlopeFree()
+        {
+            TripleGussetDesign module = new TripleGussetDesign();
+            JointModel model = new JointModel("TripleGusset");
+            model.Beam("HEB", "HEB300", "S355", new[] { 0.0, 0, -3000 }, new[] { 0.0, 0, 3000 });
+            model.Beam("L", "L100x100x10", "S235", new[] { 2000.0, 0, 2000 }, new[] { 150.0, 0, 150 });
+            model.Beam("L", "L100x100x10", "S235", new[] { 2800.0, 0, 0 }, new[] { 150.0, 0, 0 });
+            model.Beam("L", "L100x100x10", "S235", new[] { 2000.0, 0, -2000 }, new[] { 150.0, 0, -150 });
+            model.Load(module, "Beam 1 #@#@#-", 0, 60, 0);
+            model.Load(module, "Beam 2 #@#@#-", 0, 40, 0);
+            model.Load(module, "Beam 3 #@#@#-", 0, -40, 0);
+            string report;
+            model.Check(module, out report);
+            MatchCollection e2 = Regex.Matches(report.Replace("\r", ""), "Bolts conditions2\n *Bolts conditions2\n *(.*)\n");
+            Assert.Equal(3, e2.Count);
+            Assert.DoesNotContain("-", e2[0].Groups[1].Value);
+            Assert.Equal(e2[0].Groups[1].Value, e2[1].Groups[1].Value);
+            Assert.Equal(e2[0].Groups[1].Value, e2[2].Groups[1].Value);
         }
     }
 }

@@ -39,6 +39,28 @@ Public Class LatticeBeamTests
     End Sub
 
     <Fact>
+    Public Sub OnBentChordsTheNodeLinesAreTrimmedToArcsAboutTheChordsCentre()
+        ' Chords bent about one centre, radii 20000 and 21000, ends at x = 0 and 6000.
+        Dim Center As Point3d = ASBaseLibrary.ConstructionHelpers.ConstructPoint3d(3000, 0, -20000)
+        Dim Members As List(Of StraightBeamClass) = Model.Lattice(0, 1500, 3000, 4500, 6000)
+        For Chord As Integer = 0 To 1
+            Dim z As Double = Math.Sqrt((20000.0 + 1000 * Chord) ^ 2 - 3000.0 ^ 2) - 20000.0
+            Members(Chord) = New BentBeamClass("SHS", "SHS100x100x6.3", ASBaseLibrary.ConstructionHelpers.ConstructPoint3d(0, 0, z), _
+                                               ASBaseLibrary.ConstructionHelpers.ConstructPoint3d(6000, 0, z), Center, Nothing)
+        Next
+        Dim Joint As JointClass = Place(New TalvedexLatticeBeam, Members, Members(4), Members(2), Members(6), Members(3), Members(5))
+
+        Assert.Equal(4, Joint.Construction.OfType(Of StraightBeamClass).Count(Function(b) b.SectionName = "SHS60x60x4"))
+        ' Each end of every node line lies on one circle about the centre, so the lines end lower
+        ' at the chords' ends than in their middle.
+        For Each Line As StraightBeamClass In Members.Skip(3)
+            Assert.Equal(Math.Round(Members(2).StartPoint.DistanceTo(Center), 3), Math.Round(Line.StartPoint.DistanceTo(Center), 3))
+            Assert.Equal(Math.Round(Members(2).EndPoint.DistanceTo(Center), 3), Math.Round(Line.EndPoint.DistanceTo(Center), 3))
+        Next
+        Assert.True(Members(2).EndPoint.z < Members(4).EndPoint.z - 200)
+    End Sub
+
+    <Fact>
     Public Sub ALacingInsertedAtANodeIsSavedWithTheJointAndBuiltAgainOnReload()
         Dim Members As List(Of StraightBeamClass) = Model.Lattice(0, 1500, 3000, 4500)
         Dim Rule As New TalvedexLatticeBeam

@@ -143,7 +143,18 @@ namespace AstSTEELAUTOMATIONLib
             set { m_end = M.Of(value); }
         }
 
-        public double SysLength { get { return M.Length(M.Sub(m_end, m_start)); } }
+        public virtual double SysLength { get { return M.Length(M.Sub(m_end, m_start)); } }
+
+        /// <summary>The point of the system line at distance s from its start.</summary>
+        internal virtual double[] PointAt(double s) { return M.Add(m_start, M.Mul(Axes[0], s)); }
+
+        /// <summary>The beam's axes at distance s from the start of its system line.</summary>
+        internal virtual double[][] AxesAt(double s) { return Axes; }
+
+        /// <summary>The distance from the start of the system line to its point nearest p.</summary>
+        internal virtual double Nearest(double[] p) { return M.Dot(M.Sub(p, m_start), Axes[0]); }
+
+        internal double[] ZHint { get { return m_zHint; } }
 
         /// <summary>The beam's name as the host lists it: its section.</summary>
         public string Name { get { return SectionName; } }
@@ -167,8 +178,9 @@ namespace AstSTEELAUTOMATIONLib
 
         CS3d SysCS(double t)
         {
-            double[][] a = Axes;
-            return M.CS(M.Add(m_start, M.Mul(M.Sub(m_end, m_start), t)), a[0], a[1], a[2]);
+            double s = t * SysLength;
+            double[][] a = AxesAt(s);
+            return M.CS(PointAt(s), a[0], a[1], a[2]);
         }
 
         public CS3d getSysCSStart() { return SysCS(0.0); }
@@ -199,9 +211,11 @@ namespace AstSTEELAUTOMATIONLib
         }
 
         /// <summary>From the system line to the section centre, in world coordinates.</summary>
-        double[] Sys2Phys()
+        double[] Sys2Phys() { return Sys2Phys(Axes); }
+
+        /// <summary>From the system line to the section centre, for the beam's axes at a point.</summary>
+        internal double[] Sys2Phys(double[][] a)
         {
-            double[][] a = Axes;
             double[] r = RefPoint(refAxis);
             double mirror = CrossSectionMirrored ? -1.0 : 1.0;
             return M.Add(M.Mul(a[1], mirror * -r[0] + BeamOffsetX), M.Mul(a[2], -r[1] + BeamOffsetY));
@@ -209,8 +223,8 @@ namespace AstSTEELAUTOMATIONLib
 
         CS3d PhysCS(double s)
         {
-            double[][] a = Axes;
-            double[] o = M.Add(M.Add(m_start, M.Mul(a[0], s)), Sys2Phys());
+            double[][] a = AxesAt(s);
+            double[] o = M.Add(PointAt(s), Sys2Phys(a));
             return M.CS(o, a[0], a[1], a[2]);
         }
 
@@ -284,13 +298,18 @@ namespace AstSTEELAUTOMATIONLib
             M.ClosestParameters(m_start, u, other.m_start, v, out s, out t);
             here = M.Add(m_start, M.Mul(u, s));
             there = M.Add(other.m_start, M.Mul(v, t));
+            // A bent system line: from the chord's point on to the arc, in turns.
+            for (int i = 0; i < 8 && other is BentBeamClass; i++)
+            {
+                there = other.PointAt(other.Nearest(here));
+                here = M.Add(m_start, M.Mul(Axes[0], M.Dot(M.Sub(there, m_start), Axes[0])));
+            }
         }
 
-        // Unit outward normal of this beam's face that looks towards a direction, and the face's
-        // distance from the section centre.
-        void FaceTowards(double[] direction, out double[] normal, out double distance)
+        // Unit outward normal of this beam's face that looks towards a direction (for the beam's
+        // axes a there), and the face's distance from the section centre.
+        void FaceTowards(double[] direction, double[][] a, out double[] normal, out double distance)
         {
-            double[][] a = Axes;
             double dy = M.Dot(direction, a[1]), dz = M.Dot(direction, a[2]);
             if (Math.Abs(dz) >= Math.Abs(dy))
             {
@@ -341,8 +360,9 @@ namespace AstSTEELAUTOMATIONLib
             double[] side = M.Sub(endPoint, there);
             if (M.Length(side) <= Math.Max(other.Height, other.Width) / 2.0)
                 side = M.Sub(M.Add(endPoint, M.Mul(into, SysLength)), there);
-            other.FaceTowards(side, out n, out d);
-            double[] facePoint = M.Add(M.Add(there, other.Sys2Phys()), M.Mul(n, outerFace ? d : 0.0));
+            double[][] otherAxes = other.AxesAt(other.Nearest(there));
+            other.FaceTowards(side, otherAxes, out n, out d);
+            double[] facePoint = M.Add(M.Add(there, other.Sys2Phys(otherAxes)), M.Mul(n, outerFace ? d : 0.0));
             if (atPhysicalEnd)
                 endPoint = M.Add(endPoint, Sys2Phys());
             double t = M.LinePlane(endPoint, into, facePoint, n);
@@ -353,7 +373,7 @@ namespace AstSTEELAUTOMATIONLib
                 y = M.Sub(a[1], M.Mul(z, M.Dot(a[1], z)));
             y = M.Unit(y);
             cutCS = M.CS(cut, M.Cross(y, z), y, z);
-            double[][] g = M.Frame(other.Axes[0], n);
+            double[][] g = M.Frame(otherAxes[0], n);
             otherFaceCS = M.CS(cut, g[0], g[1], g[2]);
         }
 

@@ -128,7 +128,7 @@ namespace AstSTEELAUTOMATIONLib
         eProfLegA = 1,
         eProfLegB = 2,
         eProfLength = 102,
-        eProfMaxFlange = 4,
+        eProfMaxFlange = 1,
         eProfMinFlange = 2,
         eProfRadius = 5,
         eProfTf = 4,

@@ -2,8 +2,8 @@ Imports d = DSCGEOMCOMLib
 Imports a = AstSTEELAUTOMATIONLib
 
 ''' <summary>
-''' Shared geometry of beams and lines. A beam's body is taken as the box of its section (width
-''' across, height up) along its physical length.
+''' Shared geometry of beams and lines. A straight beam's body is taken as the box of its section
+''' (width across, height up) along its physical length; a bent beam's body is the host modeler's.
 ''' </summary>
 Public Class GeometryHelpers
 
@@ -96,7 +96,8 @@ Public Class Axis
 
     ''' <summary>
     ''' Where the axis meets the body of the beam. The body is the section box along the physical
-    ''' length, or along the whole infinite axis of the beam for eInfiniteBody. Points ahead of the
+    ''' length, or along the whole infinite axis of the beam for eInfiniteBody; a bent beam's body is
+    ''' the host's, where the line enters it first and leaves it last. Points ahead of the
     ''' origin count first unless BothDirections is set; a body wholly behind the origin is met there
     ''' (the rules probe a member from a point far out on either side of it). Of the entry and exit
     ''' points the one nearest the origin is taken when FirstHit is set, otherwise the farthest.
@@ -104,33 +105,19 @@ Public Class Axis
     ''' </summary>
     Public Function IntersectWithBeam(ByVal Beam As a.IBeam, ByRef Hit As d.Point3d, Optional ByVal Context As a.eBodyContext = a.eBodyContext.kNormal, _
                                       Optional ByVal FirstHit As Boolean = True, Optional ByVal BothDirections As Boolean = False) As Boolean
-        Dim StartCS As d.CS3d = Beam.PhysicalCSStart
-        Dim EndCS As d.CS3d = Beam.PhysicalCSEnd
-        Dim Axes() As a.IVector3d = {StartCS.XAxis, StartCS.YAxis, StartCS.ZAxis}
-        Dim HalfWidth As Double = Beam.getProfType().getGeometricalData(a.eProfCommonData.kWidth) / 2.0
-        Dim HalfHeight As Double = Beam.getProfType().getGeometricalData(a.eProfCommonData.kProfHeight) / 2.0
-        Dim Low() As Double = {0.0, -HalfWidth, -HalfHeight}
-        Dim High() As Double = {StartCS.Origin.DistanceTo(EndCS.Origin), HalfWidth, HalfHeight}
-        Dim Infinite As Boolean = (Context = a.eBodyContext.eInfiniteBody)
-
-        ' The line in the beam's section coordinates, then the parameter range inside every slab.
-        Dim FromStart As d.Vector3d = m_Origin.Subtract(StartCS.Origin)
         Dim Near As Double = Double.NegativeInfinity
         Dim Far As Double = Double.PositiveInfinity
-        For Index As Integer = 0 To 2
-            If Index = 0 AndAlso Infinite Then Continue For
-            Dim Position As Double = FromStart.DotProduct(Axes(Index))
-            Dim Speed As Double = m_Direction.DotProduct(Axes(Index))
-            If Math.Abs(Speed) < 0.000000001 Then
-                If Position < Low(Index) OrElse Position > High(Index) Then Return False
-            Else
-                Dim T1 As Double = (Low(Index) - Position) / Speed
-                Dim T2 As Double = (High(Index) - Position) / Speed
-                Near = Math.Max(Near, Math.Min(T1, T2))
-                Far = Math.Min(Far, Math.Max(T1, T2))
-            End If
-        Next
-        If Near > Far OrElse Double.IsInfinity(Near) Then Return False
+        If TypeOf Beam Is a.IBentBeam Then
+            Dim Line As d.Line3d = New d.Line3dClass
+            Line.CreateFromVectorAndPoint(m_Origin, m_Direction)
+            Dim Points As d.Point3dArray = Beam.getAstModeler(Context).intersectWithLine(Line)
+            If Points.Count = 0 Then Return False
+            Dim Speed As Double = m_Direction.DotProduct(m_Direction)
+            Near = Points(0).Subtract(m_Origin).DotProduct(m_Direction) / Speed
+            Far = Points(Points.Count - 1).Subtract(m_Origin).DotProduct(m_Direction) / Speed
+        ElseIf Not IntersectWithBox(Beam, Context, Near, Far) Then
+            Return False
+        End If
 
         Dim Found As Double
         If BothDirections OrElse Far < 0 Then
@@ -145,5 +132,36 @@ Public Class Axis
         Hit = ConstructionHelpers.ConstructPoint3d(m_Origin)
         Hit.Add(Along)
         Return True
+    End Function
+
+    ''' <summary>
+    ''' The range of the axis's parameter inside the section box of a straight beam (see IntersectWithBeam).
+    ''' </summary>
+    Private Function IntersectWithBox(ByVal Beam As a.IBeam, ByVal Context As a.eBodyContext, ByRef Near As Double, ByRef Far As Double) As Boolean
+        Dim StartCS As d.CS3d = Beam.PhysicalCSStart
+        Dim EndCS As d.CS3d = Beam.PhysicalCSEnd
+        Dim Axes() As a.IVector3d = {StartCS.XAxis, StartCS.YAxis, StartCS.ZAxis}
+        Dim HalfWidth As Double = Beam.getProfType().getGeometricalData(a.eProfCommonData.kWidth) / 2.0
+        Dim HalfHeight As Double = Beam.getProfType().getGeometricalData(a.eProfCommonData.kProfHeight) / 2.0
+        Dim Low() As Double = {0.0, -HalfWidth, -HalfHeight}
+        Dim High() As Double = {StartCS.Origin.DistanceTo(EndCS.Origin), HalfWidth, HalfHeight}
+        Dim Infinite As Boolean = (Context = a.eBodyContext.eInfiniteBody)
+
+        ' The line in the beam's section coordinates, then the parameter range inside every slab.
+        Dim FromStart As d.Vector3d = m_Origin.Subtract(StartCS.Origin)
+        For Index As Integer = 0 To 2
+            If Index = 0 AndAlso Infinite Then Continue For
+            Dim Position As Double = FromStart.DotProduct(Axes(Index))
+            Dim Speed As Double = m_Direction.DotProduct(Axes(Index))
+            If Math.Abs(Speed) < 0.000000001 Then
+                If Position < Low(Index) OrElse Position > High(Index) Then Return False
+            Else
+                Dim T1 As Double = (Low(Index) - Position) / Speed
+                Dim T2 As Double = (High(Index) - Position) / Speed
+                Near = Math.Max(Near, Math.Min(T1, T2))
+                Far = Math.Min(Far, Math.Max(T1, T2))
+            End If
+        Next
+        Return Not (Near > Far OrElse Double.IsInfinity(Near))
     End Function
 End Class

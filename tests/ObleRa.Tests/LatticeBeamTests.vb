@@ -51,8 +51,9 @@ Public Class LatticeBeamTests
         Dim Joint As JointClass = Place(New TalvedexLatticeBeam, Members, Members(4), Members(2), Members(6), Members(3), Members(5))
 
         Assert.Equal(4, Joint.Construction.OfType(Of StraightBeamClass).Count(Function(b) b.SectionName = "SHS60x60x4"))
-        ' Each end of every node line lies on one circle about the centre, so the lines end lower
-        ' at the chords' ends than in their middle.
+        ' Each end of every node line lies on the circle of its chord's inner face about the centre
+        ' (20000 + 50 and 21000 - 50), so the lines end lower at the chords' ends than in their middle.
+        Assert.Equal({20050.0, 20950.0}, {Math.Round(Members(2).StartPoint.DistanceTo(Center), 3), Math.Round(Members(2).EndPoint.DistanceTo(Center), 3)})
         For Each Line As StraightBeamClass In Members.Skip(3)
             Assert.Equal(Math.Round(Members(2).StartPoint.DistanceTo(Center), 3), Math.Round(Line.StartPoint.DistanceTo(Center), 3))
             Assert.Equal(Math.Round(Members(2).EndPoint.DistanceTo(Center), 3), Math.Round(Line.EndPoint.DistanceTo(Center), 3))

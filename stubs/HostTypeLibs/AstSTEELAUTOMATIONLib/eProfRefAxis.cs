@@ -3,7 +3,7 @@
 // share a value.
 namespace AstSTEELAUTOMATIONLib
 {
-    /// <summary>Reference axis of a profile: the point of the cross section that lies on the system line. 0 centre, 1 top left, 2 top centre, 3 top right, 4 middle left (+y), 5 middle right (-y), 6 bottom left, 7 bottom centre, 8 bottom right (z is the height direction, y the width); the rest as named. The gusset modules read an angle's points by these names: its heel (lower left: eKLowLeft, ipRA_MxyzR, eRef_FaceTop), the section centre (ipRA_MxyzL, eRef_FaceBottom), the end of the upright leg (upper left: ipRA_M_RxyzR, eRef_TopLeft) and of the flat leg (lower right: ipRA_M_RxyzL, eRef_BottomRight).</summary>
+    /// <summary>Reference axis of a profile: the point of the cross section that lies on the system line. 0 centre, 1 top left, 2 top centre, 3 top right, 4 middle left (+y), 5 middle right (-y), 6 bottom left, 7 bottom centre, 8 bottom right (z is the height direction, y the width); the rest as named. The gusset modules read an angle's points by these names: its heel (lower left: eKLowLeft, ipRA_MxyzR, eRef_FaceTop), the section centre (ipRA_MxyzL, eRef_FaceBottom), the end of the upright leg (upper left: ipRA_M_RxyzR, eRef_TopLeft) and of the flat leg (lower right: ipRA_M_RxyzL, eRef_BottomRight); eProfRefIndex_1/5/7/9 read like a keypad: upper left, centre, lower left, lower right.</summary>
     public enum eProfRefAxis
     {
         kRefAxisCenter = 0,
@@ -68,10 +68,10 @@ namespace AstSTEELAUTOMATIONLib
         eProfRefAxisMiddle_CenterOfGravity = 0,
         eProfRefAxisTopFlange = 2,
         eProfRefAxisWCS = 117,
-        eProfRefIndex_1 = 118,
-        eProfRefIndex_5 = 119,
-        eProfRefIndex_7 = 120,
-        eProfRefIndex_9 = 121,
+        eProfRefIndex_1 = 1,
+        eProfRefIndex_5 = 0,
+        eProfRefIndex_7 = 6,
+        eProfRefIndex_9 = 8,
         eProfRefY = 122,
         eProfWEBAXIS = 123,
         eProfWebRefAxis = 124,

@@ -84,8 +84,8 @@ namespace EC3JointDesign
 		/// <summary>
 		/// Compute the weld and gusset data of an outer diagonal (1 or 3) and the corners of the gusset
 		/// it makes: the two sides of the diagonal in the gusset plane, at the end of the diagonal
-		/// (ptExteriorGussetShort, ptInteriorGussetShort) and carried along the diagonal to the column
-		/// face (ptExteriorGusset, ptInteriorGusset). Exterior is the side away from the middle diagonal.
+		/// (ptExteriorGussetShort, ptInteriorGussetShort) and at the far end of the connection, dGussetLength
+		/// from the column face (ptExteriorGusset, ptInteriorGusset). Exterior is the side away from the middle diagonal.
 		/// </summary>
 		/// <param name="dWeldLength">[O] Weld length of the diagonal on the gusset</param>
 		/// <param name="dWeldThickness">[O] Weld thickness of the diagonal on the gusset</param>
@@ -177,6 +177,8 @@ namespace EC3JointDesign
 			else
 				dConnectionLength = dWeldLength;
 			dGussetLength = Math.Abs(dDist2Diag) + dConnectionLength;
+			vToEnd.setFrom(vAlong); vToEnd.Multiply(dGussetLength);
+			ptExteriorGusset.Add(vToEnd); ptInteriorGusset.Add(vToEnd);
 		}
 	}
 }

@@ -162,8 +162,7 @@ namespace EC3JointDesign.Tests
         /// <summary>The default edge distance of an angle diagonal is taken from its gauge line, whatever its slope:
         /// the rising, the level and the falling angle get the same distance (e2), never one across the diagonal's
         /// length.</summary>
-        [Fact]
-        public void TripleGussetEdgeDistanceOfAnglesIsSlopeFree()
+        static string TripleGussetOfAngles()
         {
             TripleGussetDesign module = new TripleGussetDesign();
             JointModel model = new JointModel("TripleGusset");
@@ -176,11 +175,28 @@ namespace EC3JointDesign.Tests
             model.Load(module, "Beam 3 #@#@#-", 0, -40, 0);
             string report;
             model.Check(module, out report);
+            return report;
+        }
+
+        [Fact]
+        public void TripleGussetEdgeDistanceOfAnglesIsSlopeFree()
+        {
+            string report = TripleGussetOfAngles();
             MatchCollection e2 = Regex.Matches(report.Replace("\r", ""), "Bolts conditions2\n *Bolts conditions2\n *(.*)\n");
             Assert.Equal(3, e2.Count);
             Assert.DoesNotContain("-", e2[0].Groups[1].Value);
             Assert.Equal(e2[0].Groups[1].Value, e2[1].Groups[1].Value);
             Assert.Equal(e2[0].Groups[1].Value, e2[2].Groups[1].Value);
+        }
+
+        /// <summary>The gusset reaches along each outer diagonal over its connection (20 mm gap and 120 mm of
+        /// bolt rows), so its edge on the column runs between those far corners: 2 x (150 + (50 + 140) / sqrt 2)
+        /// = 568.7 mm, less 2 x 6 mm of weld ends.</summary>
+        [Fact]
+        public void TripleGussetReachesOverTheOuterConnections()
+        {
+            string report = TripleGussetOfAngles().Replace("\r", "");
+            Assert.Contains("Weld min weld length\n      36mm ≤ 556.7mm\n", report);
         }
     }
 }

@@ -1805,9 +1805,9 @@ namespace EC3JointDesign
 			ptExtrusion = colCSAtIntersect.ZAxis;
 			ptOrigin = colCSAtIntersect.Origin;
 
-			// When the brace meets the column with its start end, the axis is flipped so the
+			// When the brace meets the column with its end, the axis is flipped so the
 			// direction points from the column out along the brace.
-			if (eBeamEnd.eBeamEndIDStart == eb1) // flip the vector
+			if (eBeamEnd.eBeamEndIDEnd == eb1) // flip the vector
 				boltDirection.Multiply(-1.0);
 
 			IPlane plPlane = (IPlane)new DSCGEOMCOMLib.planeClass();

@@ -904,7 +904,7 @@ namespace EC3JointDesign
                                       ref eMainBeamEndStart, ref eMainBeamEndEnd, true);
             IVector3d vecNormalOfMainBeam = csMainBeamCutStart.ZAxis;
             IPoint3d ptInterOfWeb = csMainBeamCutStart.Origin;
-            if (eMainBeamEndStart == eBeamEnd.eEndStart)
+            if (eMainBeamEndStart == eBeamEnd.eEndEnd)
                 vecDirOfOtherBeam.Multiply(-1.0);
 
             IPlane plMainBeamFace = (IPlane)new DSCGEOMCOMLib.planeClass();
@@ -1082,7 +1082,7 @@ namespace EC3JointDesign
                                       ref eMainBeamEndStart, ref eMainBeamEndEnd, true);
             IVector3d vecNormalOfMainBeam = csMainBeamCutStart.ZAxis;
             IPoint3d ptInterOfWeb = csMainBeamCutStart.Origin;
-            if (eMainBeamEndStart == eBeamEnd.eEndStart)
+            if (eMainBeamEndStart == eBeamEnd.eEndEnd)
                 vecDirOfOtherBeam.Multiply(-1.0);
 
             IPlane plMainBeamFace = (IPlane)new DSCGEOMCOMLib.planeClass();
@@ -1417,7 +1417,7 @@ namespace EC3JointDesign
             otherBeam.getCutOuterCS(true, (IBeam)mainBeam, ref csMainBeamCutStart, ref csMainBeamCutEnd,
                                       ref eMainBeamEndStart, ref eMainBeamEndEnd, true);
             IVector3d vecNormalOfMainBeam = csMainBeamCutStart.ZAxis;
-            if (eMainBeamEndStart == eBeamEnd.eEndStart)
+            if (eMainBeamEndStart == eBeamEnd.eEndEnd)
                 vecDirOfOtherBeam.Multiply(-1.0);
 
             IPlane plMainBeamFace = (IPlane)new DSCGEOMCOMLib.planeClass();
@@ -1771,7 +1771,7 @@ namespace EC3JointDesign
                                       ref eMainBeamEndStart, ref eMainBeamEndEnd, true);
             IVector3d vecNormalOfMainBeam = csMainBeamCutStart.ZAxis;
             IPoint3d ptInterOfWeb = csMainBeamCutStart.Origin;
-            if (eMainBeamEndStart == eBeamEnd.eEndStart)
+            if (eMainBeamEndStart == eBeamEnd.eEndEnd)
                 vecDirOfOtherBeam.Multiply(-1.0);
 
             IPlane plMainBeamFace = (IPlane)new DSCGEOMCOMLib.planeClass();
@@ -2357,7 +2357,7 @@ namespace EC3JointDesign
                                       ref eMainBeamEndStart, ref eMainBeamEndEnd, true);
             IVector3d vecNormalOfMainBeam = csMainBeamCutStart.ZAxis;
             IPoint3d ptInterOfWeb = csMainBeamCutStart.Origin;
-            if (eMainBeamEndStart == eBeamEnd.eEndStart)
+            if (eMainBeamEndStart == eBeamEnd.eEndEnd)
                 vecDirOfOtherBeam.Multiply(-1.0);
 
             IPlane plMainBeamFace = (IPlane)new DSCGEOMCOMLib.planeClass();
@@ -2658,7 +2658,7 @@ namespace EC3JointDesign
                                       ref eMainBeamEndStart, ref eMainBeamEndEnd, true);
             IVector3d vecNormalOfMainBeam = csMainBeamCutStart.ZAxis;
             IPoint3d ptInterOfWeb = csMainBeamCutStart.Origin;
-            if (eMainBeamEndStart == eBeamEnd.eEndStart)
+            if (eMainBeamEndStart == eBeamEnd.eEndEnd)
                 vecDirOfOtherBeam.Multiply(-1.0);
 
             IPlane plMainBeamFace = (IPlane)new DSCGEOMCOMLib.planeClass();

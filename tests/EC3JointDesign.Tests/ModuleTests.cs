@@ -71,6 +71,14 @@ namespace EC3JointDesign.Tests
             return report;
         }
 
+        /// <summary>The effective length of the gusset's weld on the column, as the report gives it.</summary>
+        static double GussetWeldLength(string report)
+        {
+            Match length = Regex.Match(report.Replace("\r", ""), "Weld min weld length\n *36mm ≤ (-?[0-9.]+)mm\n");
+            Assert.True(length.Success);
+            return double.Parse(length.Groups[1].Value, System.Globalization.CultureInfo.InvariantCulture);
+        }
+
         [Fact]
         public void ShearPlate()
         {
@@ -135,7 +143,9 @@ namespace EC3JointDesign.Tests
             SingleGussetDesign module = new SingleGussetDesign();
             JointModel model = Bracing("SingleGusset", 1);
             model.Load(module, "SimpleMaxTorsor", 0, 80, 0);
-            Run(model, module, "Single gusset joint - EN 1993-1-8 verification", "Bracing");
+            string report = Run(model, module, "Single gusset joint - EN 1993-1-8 verification", "Bracing");
+            // The gusset reaches along the diagonal over its bolt rows (30 + 60 + 30 mm at 45 degrees).
+            Assert.True(GussetWeldLength(report) > 120 / Math.Sqrt(2));
         }
 
         [Fact]
@@ -145,7 +155,9 @@ namespace EC3JointDesign.Tests
             JointModel model = Bracing("DoubleGusset", 2);
             model.Load(module, "SimpleMaxTorsor", 0, 80, 0);
             model.Load(module, "SimpleMaxTorsor2", 0, -60, 0);
-            Run(model, module, "Double gusset joint - EN 1993-1-8 verification", "Bracing");
+            string report = Run(model, module, "Double gusset joint - EN 1993-1-8 verification", "Bracing");
+            // The diagonals meet the column 300 mm apart, and the gusset reaches along each over its bolt rows.
+            Assert.True(GussetWeldLength(report) > 2 * (150 + 120 / Math.Sqrt(2)) - 12);
         }
 
         [Fact]

@@ -265,9 +265,9 @@ namespace EC3JointDesign
                 }
 
 
-                // Shear length from the top edge distance, less nv - 0.5 holes. It is doubled
+                // Shear area from the top edge distance, less nv - 0.5 holes. It is doubled
                 // below for two shear planes.
-                double dfAvt = m_dObjectHeight - m_BoltPattern.evT - (m_BoltPattern.nv - 0.5) * m_BoltPattern.Hole.VertLength[0];
+                double dfAvt = (m_dObjectHeight - m_BoltPattern.evT - (m_BoltPattern.nv - 0.5) * m_BoltPattern.Hole.VertLength[0]) * m_dObjectThickness;
 
                 if ( m_EC3Joint == EC3Joints.MomentEndPlate || m_EC3Joint == EC3Joints.SingleSideEndPlate || m_EC3Joint == EC3Joints.FlangeHaunch || 
                      m_EC3Joint == EC3Joints.SingleGusset ||  m_EC3Joint == EC3Joints.DoubleGusset ||  m_EC3Joint == EC3Joints.TripleGusset)
@@ -368,7 +368,7 @@ namespace EC3JointDesign
                 }
 
 
-                double dfAvt = m_dObjectHeight - m_BoltPattern.evT - (m_BoltPattern.nv - 0.5) * m_BoltPattern.Hole.VertLength[0];
+                double dfAvt = (m_dObjectHeight - m_BoltPattern.evT - (m_BoltPattern.nv - 0.5) * m_BoltPattern.Hole.VertLength[0]) * m_dObjectThickness;
 
                 if ( m_EC3Joint == EC3Joints.MomentEndPlate || m_EC3Joint == EC3Joints.SingleSideEndPlate || m_EC3Joint == EC3Joints.FlangeHaunch || 
                      m_EC3Joint == EC3Joints.SingleGusset ||  m_EC3Joint == EC3Joints.DoubleGusset ||  m_EC3Joint == EC3Joints.TripleGusset)

@@ -32,10 +32,11 @@ CREATE TABLE IF NOT EXISTS EC3_ImperfectionFactorsBucklingCurves (BucklingCurve 
 INSERT INTO EC3_ImperfectionFactorsBucklingCurves VALUES
     ('a0', 0.13), ('a', 0.21), ('b', 0.34), ('c', 0.49), ('d', 0.76);
 
--- Oversized round holes (EN 1090-2 Table 11): clearance by bolt diameter.
+-- Oversized round holes (EN 1090-2 Table 11): the hole diameter by bolt diameter (clearance 3 for M12-M14,
+-- 4 for M16-M22, 6 for M24, 8 from M27).
 CREATE TABLE IF NOT EXISTS EC3_OversizedHoles (BoltDiameter REAL PRIMARY KEY, OversizedHoleDiameter REAL);
 INSERT INTO EC3_OversizedHoles VALUES
-    (12, 3), (14, 4), (16, 4), (20, 4), (22, 4), (24, 6), (27, 8), (30, 8);
+    (12, 15), (14, 17), (16, 20), (20, 24), (22, 26), (24, 30), (27, 35), (30, 38);
 
 -- Correlation factor beta_w of fillet welds by steel grade.
 CREATE TABLE IF NOT EXISTS EC3_FilletWeldCorrelationFactorBeta (Material TEXT PRIMARY KEY, Beta REAL);

@@ -124,8 +124,9 @@ namespace EC3JointDesign.Tests
         {
             MomentEndPlateDesign module = new MomentEndPlateDesign();
             JointModel model = BeamToColumn("MomentEndPlate");
+            model.Param("OutsideBolts", 1);
             model.Load(module, "SimpleMaxTorsor", 30, 0, 60);
-            Run(model, module, "Moment end plate joint - EN 1993-1-8 verification", "Bolt shear checking");
+            Run(model, module, "Moment end plate joint - EN 1993-1-8 verification", "Rotational stiffness");
         }
 
         [Fact]

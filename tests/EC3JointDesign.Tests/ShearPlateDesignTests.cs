@@ -60,6 +60,45 @@ namespace EC3JointDesign.Tests
             Assert.Contains("Av = 314.2mm²", report);
         }
 
+        /// <summary>The lines of the report's section, up to the next line as little indented as its title.</summary>
+        static string Section(string report, string section)
+        {
+            string[] lines = report.Replace("\r", "").Split('\n');
+            int start = Array.FindIndex(lines, l => l.Trim() == section);
+            Assert.True(start >= 0, section + " not in the report");
+            int indent = lines[start].Length - lines[start].TrimStart().Length;
+            return string.Join("\n", lines.Skip(start).TakeWhile((l, i) => i == 0 || l.Length - l.TrimStart().Length > indent));
+        }
+
+        /// <summary>The plate of two bolt rows, 50 + 90 + 50 = 190 high and 10 thick (holes of 22), with 40 kN.</summary>
+        static string PlateOfTwoRows()
+        {
+            ShearPlateDesign module = new ShearPlateDesign();
+            JointModel model = Model(module, 40);
+            model.Param("PlateHeight", 190.0);
+            model.Param("Gr1VertStartDist", 50.0);
+            model.Param("Gr1VertIntermedDist", 90.0);
+            model.Param("VertEndDist", 50.0);
+            string report;
+            model.Check(module, out report);
+            return report;
+        }
+
+        [Fact]
+        public void BlockTearingOfThePlateShearsItsNetArea()
+        {
+            // A_nv = t (e1 + p1 - 1.5 d0) = 10 (50 + 90 - 33) = 1070 mm², less than the plate's net section.
+            string plate = Section(Section(PlateOfTwoRows(), "Plate shear checking"), "Block tearing (EN 1993-1-8 3.10.2)");
+            Assert.Contains("A_nv = 1070mm²", plate);
+        }
+
+        [Fact]
+        public void WeldOnTheMainWebResistsFuOverRootThreeBetaGammaAnArea()
+        {
+            // One seam of a = 6 over the plate height less 2a: 360 / (sqrt 3 x 0.8 x 1.25) x 6 x 178 = 221.98 kN.
+            Assert.Contains("40kN ≤ 221.98kN", Section(PlateOfTwoRows(), "Weld main"));
+        }
+
         [Fact]
         public void FailedChecksAreCountedForTheHostAndListed()
         {

@@ -1,5 +1,7 @@
 using System;
+using System.Globalization;
 using System.IO;
+using System.Text.RegularExpressions;
 using AstSTEELAUTOMATIONLib;
 using DSCGEOMCOMLib;
 
@@ -80,6 +82,14 @@ namespace EC3JointDesign.Tests
             loadingCase.JointEfforts = efforts;
             cases.Add(loadingCase);
             Joint.SetJointNSAModuleLoadingCases(module, cases);
+        }
+
+        /// <summary>The number the pattern's first group captures in a report.</summary>
+        public static double Value(string report, string pattern)
+        {
+            Match match = Regex.Match(report, pattern);
+            Xunit.Assert.True(match.Success, pattern + " not in the report");
+            return double.Parse(match.Groups[1].Value, CultureInfo.InvariantCulture);
         }
 
         /// <summary>Gives the module the joint, runs CheckJoint and returns the status with the short report's text.</summary>

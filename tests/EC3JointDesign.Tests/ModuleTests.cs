@@ -74,9 +74,7 @@ namespace EC3JointDesign.Tests
         /// <summary>The effective length of the gusset's weld on the column, as the report gives it.</summary>
         static double GussetWeldLength(string report)
         {
-            Match length = Regex.Match(report.Replace("\r", ""), "Weld min weld length\n *36mm ≤ (-?[0-9.]+)mm\n");
-            Assert.True(length.Success);
-            return double.Parse(length.Groups[1].Value, System.Globalization.CultureInfo.InvariantCulture);
+            return JointModel.Value(report.Replace("\r", ""), "Weld min weld length\n *36mm ≤ (-?[0-9.]+)mm\n");
         }
 
         [Fact]

@@ -12,7 +12,14 @@ namespace EC3JointDesign.Tests
     /// </summary>
     public class MomentJointChecksTests
     {
+        static readonly Lazy<string> s_report = new Lazy<string>(RunJoint);
+
         static string Report()
+        {
+            return s_report.Value;
+        }
+
+        static string RunJoint()
         {
             FlangeHaunchDesign module = new FlangeHaunchDesign();
             JointModel model = new JointModel("FlangeHaunch");
@@ -30,13 +37,6 @@ namespace EC3JointDesign.Tests
             return report.Replace("\r", "");
         }
 
-        static double Value(string report, string pattern)
-        {
-            Match match = Regex.Match(report, pattern);
-            Assert.True(match.Success, pattern + " not in the report");
-            return double.Parse(match.Groups[1].Value, CultureInfo.InvariantCulture);
-        }
-
         [Fact]
         public void BoltBearingInNormalHolesIsNotReduced()
         {
@@ -49,7 +49,7 @@ namespace EC3JointDesign.Tests
         {
             // V_wp,Ed = M / z + N / 2 against V_wp,Rd = 0.9 fy A_vc / (sqrt 3 gamma_M0) = 0.9 x 355 x 300 x 11 / sqrt 3.
             string report = Report();
-            double z = Value(report, "Column shear: M = 60kNm, dh = ([0-9.]+)mm, N = 20kN");
+            double z = JointModel.Value(report, "Column shear: M = 60kNm, dh = ([0-9.]+)mm, N = 20kN");
             Match check = Regex.Match(report, "Column shear: .*\n *([0-9.]+)kN ≤ ([0-9.]+)kN\n");
             Assert.Equal(60000 / z + 10, double.Parse(check.Groups[1].Value, CultureInfo.InvariantCulture), 1);
             Assert.Equal("608.73", check.Groups[2].Value);
@@ -68,7 +68,7 @@ namespace EC3JointDesign.Tests
                 v[i] = double.Parse(terms.Groups[i].Value, CultureInfo.InvariantCulture);
             double expected = 210 * v[1] / (1 / v[2] + 1 / v[3] + 1 / v[4]) / 1000;
             // k_eq is printed to 0.1 mm, so the sum is 2 % exact at best.
-            Assert.InRange(Value(report, "Sj_ini = ([0-9.]+)kNm/rad") / expected, 0.98, 1.02);
+            Assert.InRange(JointModel.Value(report, "Sj_ini = ([0-9.]+)kNm/rad") / expected, 0.98, 1.02);
             Assert.Contains("Stiff clasification zi: 1\n", report);
             Assert.Contains("values2: 36462.5", report);
         }

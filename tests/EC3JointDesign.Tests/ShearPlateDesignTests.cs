@@ -27,10 +27,7 @@ namespace EC3JointDesign.Tests
         /// <summary>The result line ([OK] or [FAILED]) of the first verification under the section.</summary>
         static string Result(string report, string section)
         {
-            string[] lines = report.Split('\n').Select(l => l.Trim()).ToArray();
-            int start = Array.IndexOf(lines, section);
-            Assert.True(start >= 0, section + " not in the report");
-            return lines.Skip(start).First(l => l.StartsWith("[OK]") || l.StartsWith("[FAILED]"));
+            return Section(report, section).Split('\n').Select(l => l.Trim()).First(l => l.StartsWith("[OK]") || l.StartsWith("[FAILED]"));
         }
 
         // A bolt takes V/4 plus its share of the moment V * e (e = 81 mm from the main web to the bolt
@@ -71,7 +68,14 @@ namespace EC3JointDesign.Tests
         }
 
         /// <summary>The plate of two bolt rows, 50 + 90 + 50 = 190 high and 10 thick (holes of 22), with 40 kN.</summary>
+        static readonly Lazy<string> s_plateOfTwoRows = new Lazy<string>(CheckPlateOfTwoRows);
+
         static string PlateOfTwoRows()
+        {
+            return s_plateOfTwoRows.Value;
+        }
+
+        static string CheckPlateOfTwoRows()
         {
             ShearPlateDesign module = new ShearPlateDesign();
             JointModel model = Model(module, 40);

@@ -236,6 +236,8 @@ namespace AutoConnectionConfig
             return;
          }
          treeView1.BeginUpdate();
+         // Mono keeps a removed node as the selection; the callers expect none after the rebuild.
+         treeView1.SelectedNode = null;
          treeView1.Nodes.Clear();
          // The single root node sits at level 0 (kGeneral). Database nodes sit at level 1,
          // profiles at 2, categories at 3 and configurations at 4, and eTreeLevel casts depend on

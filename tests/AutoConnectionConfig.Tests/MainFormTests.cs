@@ -226,6 +226,10 @@ namespace AutoConnectionConfig.Tests
             Apply();
             Assert.Equal("My building", Scalar(eDSN.kAddinDatabase, "SELECT RunName FROM AutoConnectionProfiles"));
             Assert.Equal(2L, Convert.ToInt64(Scalar(eDSN.kAddinDatabase, "SELECT COUNT(*) FROM AutoConnectionCategories")));
+
+            // The import rebuilds the tree; the view still switches and shows the imported profile.
+            ((ToolStripButton)Find<ToolStrip>(m_form, "toolStrip2").Items["toolStripButton2"]).PerformClick();
+            Assert.NotNull(Select("User data", "My building", "Purlin trimmers"));
         }
 
         [Fact]

@@ -1,8 +1,9 @@
 // Stand-in for the host program: the COM classes it starts by class id, the .NET dialogs (through their
 // start interfaces, owned by the host's main window, with the host's kernel object) and the CAD platform's
 // menu and ribbon handlers (the platform, stubs/CadPlatform, set up from the model file: system variables,
-// the main customization file and its partial menus, the ribbon's buttons). Members are called by name
-// on the interface that declares them, else on the class (as through IDispatch).
+// the main customization file and its partial menus, the ribbon's buttons), and the classes it creates by
+// name (ProgId). Members are called by name on the interface that declares them, else on the class (as
+// through IDispatch).
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -18,27 +19,31 @@ namespace AstHost
 {
     internal static class ComRun
     {
-        /// <summary>Creates the class of the DLL whose GUID is the class id.</summary>
-        static object Create(string dll, Guid clsid)
+        /// <summary>Creates the class of the DLL whose GUID is the class id, or whose full name is the
+        /// ProgId (a class without a class id of its own, which the host creates by name).</summary>
+        static object Create(string dll, string id)
         {
+            Guid clsid;
+            bool byId = Guid.TryParse(id, out clsid);
             foreach (Type type in Assembly.LoadFrom(dll).GetTypes())
-                if (type.IsClass && type.GUID == clsid)
+                if (type.IsClass && (byId ? type.GUID == clsid : type.FullName == id))
                 {
                     Console.WriteLine("class " + type.FullName);
                     return Activator.CreateInstance(type);
                 }
-            throw new ArgumentException("No class " + clsid + " in " + dll + ".");
+            throw new ArgumentException("No class " + id + " in " + dll + ".");
         }
 
-        static MethodInfo Method(object target, string name)
+        /// <summary>The member of that name (and number of arguments, where given).</summary>
+        static MethodInfo Method(object target, string name, int count = -1)
         {
-            foreach (Type face in target.GetType().GetInterfaces())
-            {
-                MethodInfo method = face.GetMethod(name);
-                if (method != null)
-                    return method;
-            }
-            return target.GetType().GetMethod(name);
+            List<Type> types = new List<Type>(target.GetType().GetInterfaces());
+            types.Add(target.GetType());
+            foreach (Type type in types)
+                foreach (MethodInfo method in type.GetMethods())
+                    if (method.Name == name && (count < 0 || method.GetParameters().Length == count))
+                        return method;
+            return null;
         }
 
         static PropertyInfo Property(object target, string name)
@@ -75,7 +80,7 @@ namespace AstHost
 
         /// <summary>Starts a dialog as the host does: the kernel object and the drawing handed over,
         /// then RunDialog / RunConnectionManagerDialog with the main window's handle.</summary>
-        public static int Dialog(string dll, Guid clsid, Model model, Options options)
+        public static int Dialog(string dll, string clsid, Model model, Options options)
         {
             object start = Create(dll, clsid);
             AstDotNetExchangeUtilitiesClass kernel = new AstDotNetExchangeUtilitiesClass();
@@ -125,7 +130,7 @@ namespace AstHost
         /// <summary>Runs a menu or ribbon handler in the CAD platform set up by the model file's
         /// statements, in order ("class" creates another class of the DLL); then lists the platform's
         /// state.</summary>
-        public static int Handler(string dll, Guid clsid, Model model)
+        public static int Handler(string dll, string clsid, Model model)
         {
             object handler = Create(dll, clsid);
             List<string> partials = new List<string>();
@@ -149,7 +154,7 @@ namespace AstHost
                 switch (s[0].Text.ToLowerInvariant())
                 {
                     case "class":
-                        handler = Create(dll, new Guid(s[1].Text));
+                        handler = Create(dll, s[1].Text);
                         break;
                     case "sysvar":
                         Platform.SetSystemVariable(s[1].Text, s[2].Text);
@@ -176,11 +181,14 @@ namespace AstHost
                         object[] args = new object[s.Length - 2];
                         for (int i = 0; i < args.Length; i++)
                             args[i] = s[i + 2].Text;
-                        MethodInfo method = Method(handler, s[1].Text);
+                        // A property is set with a value, else read.
+                        PropertyInfo property = Property(handler, s[1].Text);
+                        MethodInfo method = property == null ? Method(handler, s[1].Text, args.Length)
+                            : args.Length > 0 ? property.GetSetMethod() : property.GetGetMethod();
                         if (method == null)
                             throw new ArgumentException("No member " + s[1].Text + ".");
-                        Call(handler, method, args);
-                        Console.WriteLine("called " + s[1].Text);
+                        object result = Call(handler, method, args);
+                        Console.WriteLine("called " + s[1].Text + (method.ReturnType == typeof(void) ? "" : ": " + result));
                         break;
                 }
             }

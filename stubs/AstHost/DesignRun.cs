@@ -2,10 +2,12 @@
 // the host's .NET loader (AstNetRuleLoader10.GetNSAModule), given a StressModuleJoint filled from the
 // model file (input and created objects, joint parameters and override values, the module's data and
 // load cases, analysis efforts of the input members' nodes, beam design efforts) and driven in the
-// host's order: processing modes, pages, CheckJoint, PresizeJoint where offered, the report files.
+// host's order: processing modes, pages, the situation dialog where asked (as the auto-connection window
+// asks the host for it), CheckJoint, PresizeJoint where offered, the report files.
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Windows.Forms;
 using AstSTEELAUTOMATIONLib;
 
 namespace AstHost
@@ -21,7 +23,7 @@ namespace AstHost
             INodeStressAppModule module = (INodeStressAppModule)new DotNetHelper.AstNetRuleLoader10().GetNSAModule(dll, guid);
             Console.WriteLine("module " + module.GetType().FullName);
 
-            StressModuleJointClass joint = new StressModuleJointClass();
+            HostJoint joint = new HostJoint();
             joint.JointName = model.First("joint") ?? "";
             joint.UseDetailedTorsors = model.First("detailed") == "1";
             if (options.OutputFolder != null)
@@ -76,6 +78,8 @@ namespace AstHost
             Console.WriteLine("modes: check " + check + ", presize " + presize + ", import " + import + ", export " + export + ", load cases " + loadCases);
 
             Pages(module, joint, options);
+            if (options.Situation)
+                Situation(module as INodeStressAppAutoConnection, joint, options);
 
             if (check)
                 Report("CheckJoint", module.CheckJoint(), module, joint);
@@ -119,6 +123,45 @@ namespace AstHost
                 HostWindow.ShowPages(module.ModuleName, shown, null, options.Picture);
             module.FreeUserTorsorsPage();
             module.FreeUserPages();
+        }
+
+        /// <summary>The module's situation dialog (with a picture file: saved once shown, then closed);
+        /// then the override parameters it wrote to the joint.</summary>
+        static void Situation(INodeStressAppAutoConnection module, HostJoint joint, Options options)
+        {
+            if (module == null)
+            {
+                Console.WriteLine("no situation pages");
+                return;
+            }
+            Timer timer = new Timer { Interval = 1500 };
+            timer.Tick += delegate
+            {
+                timer.Stop();
+                Form dialog = Application.OpenForms[0];
+                HostWindow.Save(dialog, options.SituationPicture);
+                dialog.Close();
+            };
+            if (options.SituationPicture != null)
+                timer.Start();
+            joint.Written.Clear();
+            module.ShowAutoConnectionSituationPages(false);
+            Console.WriteLine("situation dialog wrote" + (joint.Written.Count == 0 ? " nothing" : ":"));
+            foreach (string key in joint.Written)
+                Console.WriteLine("  override " + key + " = " + joint.GetOvrdJointParam(key) + " (attribute " + joint.GetOvrdJointParamAttr(key) + ")");
+        }
+
+        /// <summary>The joint, noting the override parameters the module writes.</summary>
+        sealed class HostJoint : StressModuleJointClass, IStressModuleJoint
+        {
+            public readonly List<string> Written = new List<string>();
+
+            void IStressModuleJoint.SetOvrdJointParam(object value, string key)
+            {
+                SetOvrdJointParam(value, key);
+                if (!Written.Contains(key))
+                    Written.Add(key);
+            }
         }
 
         static void Report(string call, eJointStatus status, INodeStressAppModule module, StressModuleJoint joint)

@@ -10,7 +10,7 @@
 //            effort <beam> <case> <Fx> <Fz> <My>   beamefforts <beam> <name> <value> [lrfd|asd]
 //   dialog:  drawing <path>
 //   handler: partial <file>   sysvar <name> <value>   button <id> <caption> [<tooltip>] [<macro>]
-//            ribbon   class <guid>   call <member> <arguments>
+//            ribbon   class <guid or full name>   call <member> <arguments>   call <property> [<value>]
 using System;
 using System.Collections.Generic;
 using System.Globalization;

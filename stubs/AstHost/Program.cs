@@ -4,8 +4,9 @@
 //
 //   AstHost rule    <rule.dll> <class guid> <model file> [--filer] [--export] [--pages[=picture.png]]
 //   AstHost design  <module.dll> <class guid> <model file> [--out=<report folder>] [--pages[=picture.png]]
-//   AstHost dialog  <dialog.dll> <class guid> [<model file>] [--picture=picture.png]
-//   AstHost handler <handler.dll> <class guid> <model file>
+//                   [--situation[=picture.png]]
+//   AstHost dialog  <dialog.dll> <class guid or full name> [<model file>] [--picture=picture.png]
+//   AstHost handler <handler.dll> <class guid or full name> <model file>
 using System;
 using System.Reflection;
 
@@ -13,8 +14,8 @@ namespace AstHost
 {
     internal sealed class Options
     {
-        public bool Filer, Export, Pages;
-        public string Picture, OutputFolder;
+        public bool Filer, Export, Pages, Situation;
+        public string Picture, OutputFolder, SituationPicture;
     }
 
     internal static class Program
@@ -30,16 +31,18 @@ namespace AstHost
                 if (arg == "--filer") options.Filer = true;
                 else if (arg == "--export") options.Export = true;
                 else if (arg.StartsWith("--pages")) { options.Pages = true; options.Picture = value; }
+                else if (arg.StartsWith("--situation")) { options.Situation = true; options.SituationPicture = value; }
                 else if (arg.StartsWith("--picture=")) options.Picture = value;
                 else if (arg.StartsWith("--out=")) options.OutputFolder = value;
                 else positional.Add(arg);
             }
             string mode = positional.Count > 0 ? positional[0] : "";
+            // The COM classes may be named as CreateObject names them (ProgId: the class's full name).
             Guid guid;
-            if (positional.Count < (mode == "dialog" ? 3 : 4) || !Guid.TryParse(positional[2], out guid)
+            if (positional.Count < (mode == "dialog" ? 3 : 4) || (!Guid.TryParse(positional[2], out guid) && mode != "dialog" && mode != "handler")
                 || Array.IndexOf(new[] { "rule", "design", "dialog", "handler" }, mode) < 0)
             {
-                Console.Error.WriteLine("usage: AstHost rule|design|dialog|handler <dll> <class guid> <model file> [options]");
+                Console.Error.WriteLine("usage: AstHost rule|design|dialog|handler <dll> <class guid or name> <model file> [options]");
                 return 2;
             }
             try
@@ -54,8 +57,8 @@ namespace AstHost
                 {
                     case "rule": return RuleRun.Run(dll, guid, model, options);
                     case "design": return DesignRun.Run(dll, guid, model, options);
-                    case "dialog": return ComRun.Dialog(dll, guid, model, options);
-                    default: return ComRun.Handler(dll, guid, model);
+                    case "dialog": return ComRun.Dialog(dll, positional[2], model, options);
+                    default: return ComRun.Handler(dll, positional[2], model);
                 }
             }
             catch (Exception ex)

@@ -5,7 +5,7 @@ Public Class CancelRuleException
     Inherits Exception
 
     Public Sub New()
-        MyBase.New("The rule was cancelled.")
+        MyBase.New("")
     End Sub
 
     Public Sub New(ByVal Message As String)

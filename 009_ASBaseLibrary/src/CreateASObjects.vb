@@ -34,10 +34,10 @@ Public Class CreateASObjects
     End Function
 
     ''' <summary>
-    ''' A rectangular plate Width by Length and Thickness thick, placed by CS.
+    ''' A rectangular plate Width by Length and Thickness thick, placed by CS (its length along x).
     ''' </summary>
     Public Shared Function CreateRectangularPlate(ByVal PlateRole As a.Role, ByVal Width As Double, ByVal Length As Double, ByVal Thickness As Double, ByVal CS As d.CS3d) As a.Plate
-        Return ConstructionHelpers.Joint.CreatePlateRectangular(PlateRole, Width, Length, Thickness, CS)
+        Return ConstructionHelpers.Joint.CreatePlateRectangular(PlateRole, Length, Width, Thickness, CS)
     End Function
 
     ''' <summary>

@@ -10,6 +10,7 @@ Public Class DiagonalBraceLevelList
 
     Private WithEvents m_List As New System.Windows.Forms.CheckedListBox
     Private m_Updating As Boolean = False
+    Private m_ListVisible As Boolean = False
 
     Public Sub New()
         MyBase.New()
@@ -23,14 +24,14 @@ Public Class DiagonalBraceLevelList
     End Sub
 
     ''' <summary>
-    ''' Whether the list of levels is shown.
+    ''' Whether the drop-down is open; the levels stay listed in the control either way.
     ''' </summary>
     Public Property ListVisible() As Boolean
         Get
-            Return m_List.Visible
+            Return m_ListVisible
         End Get
         Set(ByVal Value As Boolean)
-            m_List.Visible = Value
+            m_ListVisible = Value
         End Set
     End Property
 

@@ -2,8 +2,8 @@ Imports d = DSCGEOMCOMLib
 Imports a = AstSTEELAUTOMATIONLib
 
 ''' <summary>
-''' Shared geometry of beams and lines. A straight beam's body is taken as the box of its section
-''' (width across, height up) along its physical length; a bent beam's body is the host modeler's.
+''' Shared geometry of beams and lines. A straight beam's body is its section's material (the
+''' section's outline) along its physical length; a bent beam's body is the host modeler's.
 ''' </summary>
 Public Class GeometryHelpers
 
@@ -95,7 +95,7 @@ Public Class Axis
     End Property
 
     ''' <summary>
-    ''' Where the axis meets the body of the beam. The body is the section box along the physical
+    ''' Where the axis meets the body of the beam. The body is the section's outline along the physical
     ''' length, or along the whole infinite axis of the beam for eInfiniteBody; a bent beam's body is
     ''' the host's, where the line enters it first and leaves it last. Points ahead of the
     ''' origin count first unless BothDirections is set; a body wholly behind the origin is met there
@@ -135,7 +135,7 @@ Public Class Axis
     End Function
 
     ''' <summary>
-    ''' The range of the axis's parameter inside the section box of a straight beam (see IntersectWithBeam).
+    ''' The range of the axis's parameter inside the body of a straight beam (see IntersectWithBeam).
     ''' </summary>
     Private Function IntersectWithBox(ByVal Beam As a.IBeam, ByVal Context As a.eBodyContext, ByRef Near As Double, ByRef Far As Double) As Boolean
         Dim StartCS As d.CS3d = Beam.PhysicalCSStart
@@ -162,6 +162,26 @@ Public Class Axis
                 Far = Math.Min(Far, Math.Max(T1, T2))
             End If
         Next
+        ' Inside the box, the body is the section's material: the line's trace in the section plane
+        ' enters it at its first crossing of the outline and leaves it at its last (a line along the
+        ' beam keeps the box).
+        Dim Trace As d.Vector3d = ConstructionHelpers.ConstructVector3d(0.0, m_Direction.DotProduct(Axes(1)), m_Direction.DotProduct(Axes(2)))
+        If Trace.Length > 0.000000001 Then
+            Dim TraceOrigin As d.Point3d = ConstructionHelpers.ConstructPoint3d(0.0, FromStart.DotProduct(Axes(1)), FromStart.DotProduct(Axes(2)))
+            Dim Line As d.Line3d = New d.Line3dClass
+            Line.CreateFromVectorAndPoint(TraceOrigin, Trace)
+            Dim Outline As a.IAugPolygon3d = Beam.getProfType().getOuterAugPolygon()
+            Outline.TransformBy(Beam.getMatSysAsXY2Sys())
+            Dim First As Double = Double.PositiveInfinity
+            Dim Last As Double = Double.NegativeInfinity
+            For Each Crossing As d.Point3d In Outline.IntersectWithCurve(Line)
+                Dim T As Double = Crossing.Subtract(TraceOrigin).DotProduct(Trace) / Trace.DotProduct(Trace)
+                First = Math.Min(First, T)
+                Last = Math.Max(Last, T)
+            Next
+            Near = Math.Max(Near, First)
+            Far = Math.Min(Far, Last)
+        End If
         Return Not (Near > Far OrElse Double.IsInfinity(Near))
     End Function
 End Class

@@ -7,8 +7,8 @@ Imports a = AstSTEELAUTOMATIONLib
 ''' and the optional eaves beam on top; CreateObjects sorts the rails from the bottom up, builds the
 ''' wall system and reads the accessories data of the rail standard and of the eaves beam. The wall
 ''' system: x along the rails from the first column to the second, y up, z = x × y normal to the
-''' wall; its origin lies on the first column at the lowest rail's height, on the rails' face on
-''' the -z side.
+''' wall from the columns to the rails, whichever column was picked first; its origin lies on the
+''' first column at the lowest rail's height, on the rails' face on the -z side.
 ''' </summary>
 Public MustInherit Class SideAntiSagBase2
     Inherits ColdRolledRuleBase
@@ -204,12 +204,17 @@ Public MustInherit Class SideAntiSagBase2
             m_EavesBraceData.SetBeamData(ColdRolledSectionData.Read(m_EavesBeam, ManufacturerName, 12))
         End If
 
-        ' x from the first column to the second along the rails, y up, z normal to the wall.
+        ' x along the rails, y up, z = x × y from the columns to the rails (the outside of the
+        ' wall); the first column is the one at the lower x, whichever was picked first.
         Dim FirstCentre As d.Point3d = GeometryHelpers.CrossSectionCentre(m_Support1, a.eBeamEnd.kStart)
         Dim XAxis As d.Vector3d = ConstructionHelpers.ConstructVector3d(Selected(0).getSysCSStart().XAxis)
         XAxis.Normalize()
+        If XAxis.CrossProduct(ConstructionHelpers.ConstructVector3d(0, 0, 1)).DotProduct(ConstructionHelpers.ConstructPoint3d(Selected(0).PhysicalCSMid.Origin).Subtract(FirstCentre)) < 0 Then XAxis.Multiply(-1.0)
         Dim Span As Double = GeometryHelpers.CrossSectionCentre(m_Support2, a.eBeamEnd.kStart).Subtract(FirstCentre).DotProduct(XAxis)
-        If Span < 0 Then XAxis.Multiply(-1.0)
+        If Span < 0 Then
+            m_Support1 = m_Support2 : m_Support2 = Inputs(0)
+            FirstCentre = GeometryHelpers.CrossSectionCentre(m_Support1, a.eBeamEnd.kStart)
+        End If
         m_BaySpan = Math.Abs(Span)
         m_SystemCS = WallSystem(XAxis, Selected, FirstCentre)
         ' Depths across the wall count from the rails' face on the -z side: the rail lies between

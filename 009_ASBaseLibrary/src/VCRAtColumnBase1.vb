@@ -6,8 +6,9 @@ Imports a = AstSTEELAUTOMATIONLib
 ''' side of one column, fixed to it). Query selects the column, the rails on its left, the rails on
 ''' its right and the eaves beam on each side (Escape: none). CreateObjects sorts the rails from the
 ''' bottom up, reads the accessories data of the rail standard and of the eaves beam, and builds the
-''' wall system: x along the left rails away from the column, y up, z = x × y, the origin
-''' on the column at the lowest left rail's centre line.
+''' wall system: x along the rails, y up, z = x × y away from the column to the rails (the
+''' outside of the wall), whichever side was picked as left; the origin on the column at the
+''' lowest left rail's centre line.
 ''' </summary>
 Public MustInherit Class VCRAtColumnBase1
     Inherits ASRuleBase
@@ -153,7 +154,7 @@ Public MustInherit Class VCRAtColumnBase1
         Dim ColumnCentre As d.Point3d = GeometryHelpers.CrossSectionCentre(m_SupportingColumn, a.eBeamEnd.kStart)
         Dim XAxis As d.Vector3d = ConstructionHelpers.ConstructVector3d(Left(0).getSysCSStart().XAxis)
         XAxis.Normalize()
-        If ConstructionHelpers.ConstructPoint3d(Left(0).PhysicalCSMid.Origin).Subtract(ColumnCentre).DotProduct(XAxis) < 0 Then XAxis.Multiply(-1.0)
+        If XAxis.CrossProduct(ConstructionHelpers.ConstructVector3d(0, 0, 1)).DotProduct(ConstructionHelpers.ConstructPoint3d(Left(0).PhysicalCSMid.Origin).Subtract(ColumnCentre)) < 0 Then XAxis.Multiply(-1.0)
         m_SystemCS = SideAntiSagBase2.WallSystem(XAxis, Left, ColumnCentre)
         m_LeftSideRails = SideAntiSagBase2.SortedBy(Left, m_SystemCS, 1)
         m_RightSideRails = SideAntiSagBase2.SortedBy(Right, m_SystemCS, 1)

@@ -132,12 +132,12 @@ Public Class ColdRolledTests
         Build(Rule, Column2, Column1, New Object() {Rails(2), Rails(0), Rails(1)}, eUIErrorCodes.InputAbort)
         Assert.Equal(3, Rule.NumberOfRails)
         Assert.Equal({Rails(0), Rails(1), Rails(2)}, {Rule.SideRails(0), Rule.SideRails(1), Rule.SideRails(2)})
-        Assert.Same(Column2, Rule.Support1)
+        Assert.Same(Column1, Rule.Support1)
         Assert.Equal(7000.0, Rule.BaySpan, 6)
-        Assert.Equal(-1.0, Rule.SystemCS.XAxis.x, 9)
+        Assert.Equal(1.0, Rule.SystemCS.XAxis.x, 9)
         Assert.Equal(1.0, Rule.SystemCS.YAxis.z, 9)
-        ' On the lowest rail's face on the -z side (z is +y here; the rails are 64 wide across the wall).
-        Assert.Equal(0.0, ConstructionHelpers.ConstructPoint3d(Rule.SystemCS.Origin).DistanceTo(ConstructionHelpers.ConstructPoint3d(7000, -232, 1000)), 6)
+        ' On the lowest rail's face on the -z side (z is -y here, from the columns to the rails; the rails are 64 wide across the wall).
+        Assert.Equal(0.0, ConstructionHelpers.ConstructPoint3d(Rule.SystemCS.Origin).DistanceTo(ConstructionHelpers.ConstructPoint3d(0, -168, 1000)), 6)
         Assert.Equal("ZenreNia_C200", Rule.RailData.StandardKEY)
         Assert.False(Rule.IsEavesBeam)
         Assert.Equal(1.6, SideAntiSagBase2.GetRailThickness(Rails(0), "ZenreNia"))

@@ -131,12 +131,12 @@ Public Class RuleTests
         Dim Rails As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Tie")
         ' One rail in each gap between the left rails and up to the eaves beam.
         Assert.Equal(3, Rails.Count)
-        Assert.Equal({70.0}, Xs(Rails))
+        Assert.Equal({-70.0}, Xs(Rails))
         Assert.Equal(6, Joint.Construction.OfType(Of PlateClass).Count)
         Assert.Equal(6, Joint.Construction.OfType(Of WeldClass).Count)
         ' Handed, they run on the right rails.
         Model.Change(Joint, Rule, "VerticalRailatColumnChangeHanding", 1)
-        Assert.Equal({-70.0}, Xs(Model.Created(Joint, "Cold_Rolled_Tie")))
+        Assert.Equal({70.0}, Xs(Model.Created(Joint, "Cold_Rolled_Tie")))
     End Sub
 
     <Fact>
@@ -170,9 +170,9 @@ Public Class RuleTests
     Public Sub RailCleatFixingTakesTheCleatBoltsIntoTheInputsOnTheFirstRunOnly()
         Dim Members As List(Of StraightBeamClass) = Model.Column(3)
         For Each Rail As StraightBeamClass In Members.Skip(1).Take(3)
-            CleatBolt(Rail, 35, -196, Rail.StartPoint.z)
+            CleatBolt(Rail, -35, -196, Rail.StartPoint.z)
         Next
-        CleatBolt(Members(7), 35, -196, Members(7).StartPoint.z)
+        CleatBolt(Members(7), -35, -196, Members(7).StartPoint.z)
         Dim Rule As New ZenreNiaVCRatColumn
         Dim Joint As New JointClass
         Joint.Rule = Rule

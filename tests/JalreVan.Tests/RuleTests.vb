@@ -103,13 +103,13 @@ Public Class RuleTests
         Dim Joint As JointClass = PlaceColumn(Rule, "C20216")
         Dim Rails As List(Of StraightBeamClass) = Model.CreatedWithSection(Joint, "C20216")
         Assert.Equal(3, Rails.Count)
-        Assert.All(Rails, Sub(Rail) Assert.True(Rail.StartPoint.x > 0))
+        Assert.All(Rails, Sub(Rail) Assert.True(Rail.StartPoint.x < 0))
         Assert.Equal(6, Joint.Construction.OfType(Of PlateClass).Count)
         ' The fixing bolts found on the first run became inputs.
         Model.Change(Joint, Rule, "VerticalRailatColumnChangeHanding", 1)
         Rails = Model.CreatedWithSection(Joint, "C20216")
         Assert.Equal(3, Rails.Count)
-        Assert.All(Rails, Sub(Rail) Assert.True(Rail.StartPoint.x < 0))
+        Assert.All(Rails, Sub(Rail) Assert.True(Rail.StartPoint.x > 0))
     End Sub
 
     <Fact>

@@ -109,6 +109,8 @@ Public Class LatticeBeamTests
         Using Answers As New MessageAnswers(2)
             Assert.Throws(Of CancelRuleException)(Sub() Place(Rule, Members, Members(2), Members(3), Members(4)))
             Assert.Contains(Rule.ApplicationTitle, Answers.Captions)
+            ' Cancel shows no further box.
+            Assert.Single(Answers.Messages)
         End Using
     End Sub
 End Class

@@ -19,8 +19,8 @@ Public Class SideRailTests
         Dim Struts As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Strut")
         Assert.Equal(3, Struts.Count)
         Assert.All(Struts, Sub(s) Assert.Equal("C20216", s.SectionName))
-        ' Rail to rail, clear of the rails' flanges, and the hanger from the top rail to the eaves beam.
-        Assert.Equal({1032.0, 2968.0, 3032.0, 4968.0, 5030.0, 6746.0}, Struts.SelectMany(Function(s) {Math.Round(s.StartPoint.z), Math.Round(s.EndPoint.z)}).OrderBy(Function(z) z))
+        ' Rail to rail from web to web, and the hanger from the top rail to the eaves beam.
+        Assert.Equal({1001.0, 2999.0, 3001.0, 4999.0, 4999.0, 6799.0}, Struts.SelectMany(Function(s) {Math.Round(s.StartPoint.z), Math.Round(s.EndPoint.z)}).OrderBy(Function(z) z))
         Assert.Contains(Joint.Construction.OfType(Of BoltClass), Function(b) b.ConnectedParts.Contains(Members(5)))
     End Sub
 
@@ -38,7 +38,7 @@ Public Class SideRailTests
         Dim Braces As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Diag_Tie")
         Assert.Equal("1,", Rule.DiagonalBraceRailLevels)
         Assert.Equal({35.0, 5965.0}, Braces.Select(Function(b) Math.Round(b.EndPoint.x)).OrderBy(Function(x) x))
-        Assert.All(Braces, Sub(b) Assert.Equal({1032.0, 2968.0}, {Math.Round(b.StartPoint.z), Math.Round(b.EndPoint.z)}))
+        Assert.All(Braces, Sub(b) Assert.Equal({1001.0, 2999.0}, {Math.Round(b.StartPoint.z), Math.Round(b.EndPoint.z)}))
         Assert.DoesNotContain(Joint.Construction.OfType(Of BoltClass), Function(b) b.ConnectedParts.Contains(Members(5)))
     End Sub
 End Class

@@ -35,11 +35,11 @@ namespace CyvaBex
             StraightBeam diagBeam = (StraightBeam)((IAstObjectsArr)m_joint.InputObjects)[nDiagIndex];
             ptStartShortening = diagBeam.PhysicalCSMid.Origin;
             
-            IVector3d colVec = colBeam.PhysicalCSMid.XAxis;
+            IVector3d colVec = diagBeam.PhysicalCSMid.XAxis;
             columnFacePl = new planeClass();
             ICS3d physCS = null, AxisCS = null;
             eBeamEnd physBE = eBeamEnd.ckBeamEndStart, axisBE = eBeamEnd.ckBeamEndStart;
-            // The cut end found here (physBE) decides below whether the column axis is flipped
+            // The cut end found here (physBE) decides below whether the diagonal's axis (colVec) is flipped
             // and, in the fallback, which end system the profile outline goes into.
             diagBeam.getCutOuterCS(true, /*Beam aligned on the diagCS's X-axis*/colBeam, ref physCS, ref AxisCS, ref physBE, ref axisBE, true /*Controle matiere assuming that AdvanceSteel considers bolts in the shortening process...*/);
             IVector3d normpl = physCS.ZAxis; // I suppose that the Z-axis of the physical end cs has same direction as the entire beam, :probleme here for exotic profiles !!!
@@ -76,7 +76,7 @@ namespace CyvaBex
             // the gusset plane and for columnFacePl.
             normpl.Multiply(-1);
             normpl.Normalize();
-            // For now diagPl is a plane through the column origin, normal to the column axis. The
+            // For now diagPl is a plane through the column origin, normal to the diagonal's axis. The
             // four flange axis points are projected onto it before it is redefined at the gusset
             // offset.
             diagPl.CreateFromPointAndNormal(colBeam.PhysicalCSMid.Origin, colVec);
@@ -93,7 +93,7 @@ namespace CyvaBex
             C.orthoProject(diagPl);
             D.orthoProject(diagPl);
             // From here diagPl is the gusset plane. Each projected flange point is pushed along
-            // the column axis onto it, so each distance below is measured along the column.
+            // the diagonal's axis onto it, so each distance below is measured along the diagonal.
             diagPl.CreateFromPointAndNormal(diagPlPt, normpl);
             IPoint3d farestP = new Point3dClass(), farestP1 = new Point3dClass(), farestP2 = new Point3dClass(), farestP3 = new Point3dClass();
             farestP.setFrom(A);
@@ -222,7 +222,7 @@ namespace CyvaBex
                 ptLow.setFrom(farestPt);
             }
             // The shortening start point, the diagonal's mid origin, is flattened onto the plane
-            // through diagPlPt normal to the column axis.
+            // through diagPlPt normal to the diagonal's axis.
             ptStartShortening.orthoProject(lastPl);
             columnFacePl.CreateFromPointAndNormal(tmpP, normpl);
             vZLowerPlane = farestPt.Subtract(diagPlPt);
@@ -230,7 +230,7 @@ namespace CyvaBex
             IVector3d Dir = diagPlPt.Subtract(farestPt);
             double dblTmp = 0;
             
-            // With bolts in both directions the upper point moves along the column axis by the sum
+            // With bolts in both directions the upper point moves along the diagonal's axis by the sum
             // of the intermediate row distances; for example rows of 75 and 75 give 150. Otherwise
             // it moves by weld length 1.
             if (BoltPattern.nv != 0 && BoltPattern.nh != 0)

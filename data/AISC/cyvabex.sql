@@ -18,15 +18,18 @@ INSERT INTO AISC_MapProfileNameToNominalDepth VALUES
     ('W#@§@#W12X26', 304.8, 310), ('W#@§@#W16X31', 406.4, 400), ('W#@§@#W14X90', 355.6, 360),
     ('IPE#@§@#IPE300', 304.8, 300), ('IPE#@§@#IPE400', 406.4, 400), ('HEB#@§@#HEB300', 304.8, 300);
 
--- Nominal tensile stress Fnt and shear stress Fnv (threads included N / excluded X) of the bolt grades.
+-- Nominal tensile stress Fnt and shear stress Fnv (threads included N / excluded X) of the bolt grades
+-- ('6914': DIN 6914 bolts, grade 10.9: 0.75, 0.45 and 0.563 Fu as for the ISO 8.8 rows).
 CREATE TABLE AISC_BoltTensileStress (Standard TEXT PRIMARY KEY, NominalTensileStress REAL);
 INSERT INTO AISC_BoltTensileStress VALUES
-    ('A307', 310.264), ('A325', 620.528), ('A490', 779.137), ('ISO 4014', 600), ('ISO 4017', 600);
+    ('A307', 310.264), ('A325', 620.528), ('A490', 779.137), ('ISO 4014', 600), ('ISO 4017', 600),
+    ('6914', 750);
 CREATE TABLE AISC_BoltsShearStress (Standard TEXT, ThreadCondition TEXT, NominalShearStress INTEGER);
 INSERT INTO AISC_BoltsShearStress VALUES
     ('A307', 'N', 188), ('A307', 'X', 188), ('A325', 'N', 372), ('A325', 'X', 469),
     ('A490', 'N', 469), ('A490', 'X', 579), ('ISO 4014', 'N', 360), ('ISO 4014', 'X', 450),
-    ('ISO 4017', 'N', 360), ('ISO 4017', 'X', 450);
+    ('ISO 4017', 'N', 360), ('ISO 4017', 'X', 450),
+    ('6914', 'N', 450), ('6914', 'X', 563);
 
 -- Presize gauge types of clip angles: angle, long leg side (0 on the main member), welded legs
 -- (0 none .. 3 both), column gauge lines used, gauges, bolt columns per angle leg, column spacing.

@@ -1,0 +1,67 @@
+using AstSTEELAUTOMATIONLib;
+using Xunit;
+
+namespace CyvaBex.Tests
+{
+    /// <summary>The values the checks are made of: the materials and bolt stresses the modules fall back
+    /// to, the triple gusset's geometry and the moment of an end plate on a column flange.</summary>
+    public class CheckValuesTests
+    {
+        [Fact]
+        public void ClipAngleWithoutCreatedAnglesTakesTheFallbackMaterial()
+        {
+            ClipAngleDesign m = new ClipAngleDesign();
+            string report;
+            Assert.Equal(0, (int)ModuleTests.Model(m, "beam", 60).Check(m, out report));
+            Assert.DoesNotContain("≤ 0kN", report);
+        }
+
+        [Fact]
+        public void MomentEndPlateBoltsOfTheDefaultTypeHaveAShearStrength()
+        {
+            MomentEndPlateDesign m = new MomentEndPlateDesign();
+            string report;
+            Assert.Equal(0, (int)ModuleTests.Model(m, "beam", 60).Check(m, out report));
+            Assert.DoesNotContain("≤ 0kN", report);
+        }
+
+        [Fact]
+        public void TripleGussetHasALengthAtTheColumn()
+        {
+            TripleGussetDesign m = new TripleGussetDesign();
+            JointModel model = new JointModel("TripleGusset");
+            model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, -3000 }, new[] { 0.0, 0, 3000 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 2000.0, 0, 2000 }, new[] { 200.0, 0, 200 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 2800.0, 0, 0 }, new[] { 200.0, 0, 0 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 2000.0, 0, -2000 }, new[] { 200.0, 0, -200 });
+            for (int i = 1; i <= 3; i++)
+            {
+                model.Load(m, i, 0, 10 * i, 60);
+                if (i > 1)
+                    model.Joint.SetJointNSAModuleSpecificData(m, 0, "AutomaticValues" + i);
+            }
+            string report;
+            model.Check(m, out report);
+            // Along the column from brace 1's end to brace 3's; the mid-section shear V1 - (V1 + V2 + V3) / 2.
+            Assert.Contains("GussetLength = 367.32,", report);
+            Assert.Contains("7.07kN ≤ 517.92kN", report);
+            Assert.DoesNotContain("Infinity", report);
+        }
+
+        [Fact]
+        public void ExtendedEndPlateOnAColumnFlangeTakesTheMoment()
+        {
+            MomentEndPlateDesign m = new MomentEndPlateDesign();
+            JointModel model = new JointModel("MomentEndPlate");
+            model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, -3000 }, new[] { 0.0, 0, 3000 });
+            model.Beam("W", "W12X26", "A992", new[] { 4000.0, 0, 0 }, new[] { 0.0, 0, 0 });
+            model.Param("OutsideBolts", 1);
+            model.Load(m, 1, 30, 10, 60);
+            string report;
+            model.Check(m, out report);
+            // The flange force M / (d - tf) + N / 2 of 30 kN·m on a W12X26: 30000 / 300.75 + 5.
+            Assert.Contains("104.75kN ≤", report);
+            Assert.Contains("3.54kNm ≤", report);
+        }
+    }
+}

@@ -18,5 +18,5 @@ INSERT INTO ErrorMessages VALUES
     (83600, 'The eaves brace cleat has no web bolt.', 'GUI', 'PRP'),
     (83569, 'The bay is too wide for a standard system: two rows are used.', 'GUI', 'PRP'),
     (83597, 'No diagonal brace fits above purlin {0}:', 'GUI', 'PRP'),
-    (83599, 'its angle must lie between {1} and {2} degrees.', 'GUI', 'PRP'),
+    (83599, 'its angle must not be under {1} degrees.', 'GUI', 'PRP'),
     (83596, 'Change the setting-outs or the levels.', 'GUI', 'PRP');

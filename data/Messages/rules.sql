@@ -35,7 +35,7 @@ INSERT INTO ErrorMessages VALUES
     (83564, 'Invalid side rails', 'GUI', 'PRP'),
     (83566, 'The selected members do not match:', 'GUI', 'PRP'),
     (83594, 'No diagonal brace fits above rail {0}:', 'GUI', 'PRP'),
-    (83595, 'no diagonal brace is drawn there.', 'GUI', 'PRP'),
+    (83595, 'No diagonal brace is drawn there.', 'GUI', 'PRP'),
     (83598, 'No diagonal brace fits above purlin {0}:', 'GUI', 'PRP'),
     (83938, 'Diagonal bar along purlin pair', 'GUI', 'PRP'),
     (83602, 'Clip fixing needs rails at least 1.8 mm thick: screw fixing is used.', 'GUI', 'PRP'),

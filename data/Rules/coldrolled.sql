@@ -17,7 +17,7 @@ INSERT INTO UK_SPT_CR_Accessories VALUES
     ('1', 'Cold rolled Z', 'Z20216', 'ZenreNia', 202, 1.6, 2, 66, 70, 30, 1, 1, 0, 'ZenreNia_Z200', 2, 'SRS', ''),
     ('2', 'Cold rolled Z', 'Z23220', 'ZenreNia', 232, 2.0, 2, 81, 70, 32, 1, 1, 0, 'ZenreNia_Z230', 2, 'SRS', ''),
     ('3', 'Cold rolled C', 'C20216', 'ZenreNia', 202, 1.6, 2, 66, 70, 30, 1, 1, 0, 'ZenreNia_C200', 2, 'SRS', ''),
-    ('4', 'Cold rolled eaves beam', 'EB20220', 'ZenreNia', 202, 2.0, 2, 66, 70, 40, 0, 0, 1, 'ZenreNia_EB200', 2, 'SRS', ''),
+    ('4', 'Cold rolled eaves beam', 'EB20220', 'ZenreNia', 202, 2.0, 2, 66, 70, 60, 0, 0, 1, 'ZenreNia_EB200', 2, 'SRS', ''),
     ('5', 'Cold rolled Z', 'Z20216', 'Talvedex', 202, 1.6, 2, 66, 70, 30, 1, 1, 0, 'Talvedex_Z200', 2, 'RCR', ''),
     ('6', 'Cold rolled C', 'C20216', 'Talvedex', 202, 1.6, 2, 66, 70, 30, 1, 1, 0, 'Talvedex_C200', 2, 'RCR', ''),
     ('7', 'Cold rolled eaves beam', 'EB20220', 'Talvedex', 202, 2.0, 2, 66, 70, 40, 0, 0, 1, 'Talvedex_EB200', 2, 'RCR', ''),

@@ -3,7 +3,8 @@
 -- coldrolled.sql, and the inputs their template rows give. Lengths in mm.
 
 -- Standards (see coldrolled.sql for the columns): the side-rail systems of the C rail standard, the
--- vertical rail at a column, and the apex ties of the Z purlin standard.
+-- vertical rail at a column, the apex ties of the Z purlin standard, and its roof systems by roof
+-- condition, cladding and sag bar code (1 Springfix, 2 threaded; the first is in coldrolled.sql).
 INSERT INTO UK_SPT_CR_Accessories_Stds VALUES
     ('101', 'ZenreNia_C200', 'Side_Sagbar', '', '', 'ZenreNia_C200_SS', 'ZenreNia_C200_SR', '', '', 'SS', 'SR', 0, '', ''),
     ('102', 'ZenreNia_C200', 'Side_Strut', '', '', 'ZenreNia_C200_SR', 'ZenreNia_C200_SR', '', '', 'SR', 'SR', 0, '', ''),
@@ -14,7 +15,14 @@ INSERT INTO UK_SPT_CR_Accessories_Stds VALUES
     ('107', 'ZenreNia_C200', 'Side_Tophat', '', '1', 'ZenreNia_C200_TH1', '', '', '', 'ST', '', 0, '', ''),
     ('108', 'ZenreNia_C200', 'Side_Tophat', '', '2', 'ZenreNia_C200_TH2', '', '', '', 'ST', '', 0, '', ''),
     ('109', 'ZenreNia_Z200', 'Roof_Apex_Tie', 'Restrained', '', 'ZenreNia_Apex200', '', '', '', 'AR', '', 0, '', ''),
-    ('110', 'ZenreNia_Z200', 'Roof_Apex_Tie', 'NonRestrained', '', 'ZenreNia_Apex200', '', '', '', 'AN', '', 0, '', '');
+    ('110', 'ZenreNia_Z200', 'Roof_Apex_Tie', 'NonRestrained', '', 'ZenreNia_Apex200', '', '', '', 'AN', '', 0, '', ''),
+    ('111', 'ZenreNia_Z200', 'Roof_Standard', 'Restrained', '2', 'ZenreNia_Z200_RS', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'RS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
+    ('112', 'ZenreNia_Z200', 'Roof_Standard', 'NonRestrained', '1', 'ZenreNia_Z200_NR', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'NS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
+    ('113', 'ZenreNia_Z200', 'Roof_Standard', 'NonRestrained', '2', 'ZenreNia_Z200_NR', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'NS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
+    ('114', 'ZenreNia_Z200', 'Roof_MonoPitch', 'Restrained', '2', 'ZenreNia_Z200_RS', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'RS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
+    ('115', 'ZenreNia_Z200', 'Roof_MonoPitch', 'NonRestrained', '2', 'ZenreNia_Z200_NR', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'NS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
+    ('116', 'ZenreNia_Z200', 'Roof_Tiled', 'NonRestrained', '2', 'ZenreNia_Z200_NR', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'NS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
+    ('117', 'ZenreNia_Z200', 'Roof_Cantilever', 'Restrained', '2', 'ZenreNia_Z200_RS', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'RS', 'NR', 0, 'ZenreNia_Z200_NR', '');
 
 -- Struts of the side-rail systems: sag bar tube, angle strut, vertical cold-rolled rail (VCR),
 -- wide-face channel post (WCP), C section post, rigid-fix strut, top hats (wide and narrow face)
@@ -22,7 +30,7 @@ INSERT INTO UK_SPT_CR_Accessories_Stds VALUES
 INSERT INTO UK_SPT_CR_Accessories_Struts VALUES
     ('ZenreNia_C200_SS', 'SRS_C200', 'CLEAT_L80', 90, 10, 0, 'Round', 1, 1, 0, 120, 0, 0, 0, 0.5, 35, '', 1, 1, '', 12, 0, 0.5),
     ('ZenreNia_C200_SR', 'CLEAT_L80', 'CLEAT_L80', 0, 10, 0, 'Round', 1, 2, 70, 120, 0, 0, 0, 0.5, 35, '', 1, 2, '', 12, 0, 0),
-    ('ZenreNia_C200_SV', 'SRS_C200', 'CLEAT_L100', 90, 10, 0, 'Round', 2, 2, 100, 150, 0, 0, 0, 0.5, 40, 'CLEAT_L100', 2, 2, '', 12, 0, 0),
+    ('ZenreNia_C200_SV', 'SRS_C200', 'CLEAT_L100', 90, 10, 0, 'Round', 2, 2, 100, 150, 0, 0, 0, 0.5, 40, 'CLEAT_L100', 2, 2, 'CLEAT_L100', 12, 0, 0),
     ('ZenreNia_C200_SW', 'SRS_C200', 'CLEAT_L100', 0, 10, 0, 'Round', 2, 2, 100, 150, 0, 0, 0, 0.5, 40, 'CLEAT_L100', 2, 2, '', 12, 0, 0),
     ('ZenreNia_C200_SC', 'SRS_C200', 'CLEAT_L100', 0, 10, 0, 'Round', 1, 2, 70, 150, 0, 0, 0, 0.5, 40, 'CLEAT_L100', 1, 2, '', 12, 0, 0),
     ('ZenreNia_C200_RF', 'SRS_C200', 'CLEAT_L80', 90, 10, 0, 'Round', 1, 2, 70, 150, 0, 0, 0, 0.5, 40, '', 1, 2, '', 12, 0, 0),

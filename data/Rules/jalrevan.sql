@@ -28,8 +28,8 @@ INSERT INTO UK_SPT_CR_Accessories VALUES
 
 -- Standards of the Ultra systems (UK_SPT_CR_Accessories_Stds): the roof's strut types, the apex ties by
 -- cladding for slopes of 3 to 20 degrees, the side rails' lightest strut family for a screw-fixed wall
--- (rails up to 1.8 m apart, light cladding, bays up to 6.1 m) and then one row per family, and the
--- vertical rails by fixing face or PCR section.
+-- (rails up to 1.8 m apart, light cladding) by row limit (1: bays up to 6.1 m, 2: up to 7.5 m, 3: over)
+-- and then one row per family, and the vertical rails by fixing face or PCR section.
 INSERT INTO UK_SPT_CR_Accessories_Stds VALUES
     ('JV1', 'Ultra_BM200', 'ROOF_SRS', '', '', 'Ultra_BM200_SRS', 'Ultra_BM200_SRS', '', '', '', '', 0, 'Ultra_BM200_TS', ''),
     ('JV2', 'Ultra_BM200', 'ROOF_HDSRS', '', '', 'Ultra_BM200_HDS', 'Ultra_BM200_HDS', '', '', '', '', 0, 'Ultra_BM200_TS', ''),
@@ -39,6 +39,8 @@ INSERT INTO UK_SPT_CR_Accessories_Stds VALUES
     ('JV6', 'Ultra_BM200', 'Roof_Apex_Tie', 'Restraining', '2', 'Ultra_APEX_TS', '', '', '', 'APEX_TS', '', 0, '', ''),
     ('JV7', 'Ultra_BM200', 'Roof_Apex_Tie', 'NonRestraining', '2', 'Ultra_APEX_AS', '', '', '', 'APEX_AS', '', 0, '', ''),
     ('JV8', 'Ultra_BM200C', 'Side_ScrewFix', 'CEN_1.8', '1', 'Ultra_BM200C_TS', 'Ultra_BM200C_TS', '1', '', 'Side_Tubular', 'Side_Tubular', 0, '', ''),
+    ('JV14', 'Ultra_BM200C', 'Side_ScrewFix', 'CEN_1.8', '1', 'Ultra_BM200C_TS', 'Ultra_BM200C_TS', '2', '', 'Side_Tubular', 'Side_Tubular', 0, '', ''),
+    ('JV15', 'Ultra_BM200C', 'Side_ScrewFix', 'CEN_1.8', '1', 'Ultra_BM200C_HDS', 'Ultra_BM200C_HDS', '3', '', 'Side_HDS', 'Side_HDS', 0, '', ''),
     ('JV9', 'Ultra_BM200C', 'Side_ScrewFix', 'Side_Tubular', '1', 'Ultra_BM200C_TS', 'Ultra_BM200C_TS', '1', '', 'Side_Tubular', 'Side_Tubular', 0, '', ''),
     ('JV10', 'Ultra_BM200C', 'Side_ScrewFix', 'Side_HDS', '1', 'Ultra_BM200C_HDS', 'Ultra_BM200C_HDS', '1', '', 'Side_HDS', 'Side_HDS', 0, '', ''),
     ('JV11', 'Ultra_BM200C', 'Side_VR', 'None', '1', 'Ultra_BM200C_VR', '', '', '', 'Side_VR', '', 0, '', ''),

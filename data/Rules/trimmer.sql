@@ -62,17 +62,23 @@ INSERT INTO UK_SPT_TrimmerConn_Standard VALUES
     ('Z202', 1, 1, 'none', 3, 60, 0, 30, 30, 30),
     ('WCP', 0, 0, 'none', 3, 60, 0, 30, 30, 30);
 
--- Template rows of the cold-rolled members used here (the tables are in asbase.sql).
+-- Template rows of the cold-rolled members used here, one per size pair of the tables above (the
+-- tables are in asbase.sql).
 INSERT INTO UK2_TPT_TrimmerConnection_Single (Name, MainMember, SecondaryMember, SecEndSetout, Clearance, EndDist,
     UseCSKBoltMain, UseCSKBoltSec, UseRCR, AutoFormDirection, BoltArrangement, StandardCleat, TrimmerCleatClass,
     TrimmerCleatSize, SwapCleatSide, SwapCleatOrient, FixingBoltCentres, BackMarkMain, BackMarkSecondary,
     EdgeDistanceTop, EdgeDistanceBottom, OffsetCleat)
     VALUES ('Z20216_C20216', 'CR_Z#Z20216', 'CR_C#C20216', 'Enddiststd', 10, 30, 0, 0, 0, 'AutoformOut', 'TypeP',
-    1, 'Angle equal', 'L80x80x8', 0, 0, 50, 45, 45, 30, 30, 0);
+    1, 'Angle equal', 'L80x80x8', 0, 0, 50, 45, 45, 30, 30, 0),
+    ('Z23220_C23220', 'CR_Z#Z23220', 'CR_C#C23220', 'Enddiststd', 10, 35, 0, 0, 0, 'AutoformOut', 'TypeP',
+    1, 'Angle equal', 'L100x100x10', 0, 0, 50, 55, 55, 35, 35, 0);
 INSERT INTO UK2_TPT_TrimmerConnection_Double (Name, MainMember, SecondaryMember1, SecondaryMember2, SecEndSetout,
     Clearance, EndDist, SecEndSetout2, Clearance2, EndDist2, StandardCleat, TrimmerCleatClass, TrimmerCleatSize)
     VALUES ('Z20216_C20216_C20216', 'Z20216', 'C20216', 'C20216', 'Enddiststd', 10, 30,
-    'Enddiststd', 10, 30, 1, 'Angle equal', 'L80x80x8');
+    'Enddiststd', 10, 30, 1, 'Angle equal', 'L80x80x8'),
+    ('Z23220_C23220_C23220', 'Z23220', 'C23220', 'C23220', 'Enddiststd', 10, 35,
+    'Enddiststd', 10, 35, 1, 'Angle equal', 'L100x100x10');
 INSERT INTO UK2_TPT_TrimmerConnection_BaseCleat (Name, MainMember, SecEndSetout, Clearance, EndDist_Base, StandardCleat,
     TrimmerBaseCleatClass, TrimmerBaseCleatSize, FixingBoltType, FixingBoltGrade, FixingBoltDiameter, FixingBoltLength, AutoFormDirection)
-    VALUES ('C20216', 'CR_C#C20216', 'Enddiststd', 10, 30, 1, 'Angle equal', 'L80x80x8', 'Standard', '8.8', 12, 30, 'AutoformOut');
+    VALUES ('C20216', 'CR_C#C20216', 'Enddiststd', 10, 30, 1, 'Angle equal', 'L80x80x8', 'Standard', '8.8', 12, 30, 'AutoformOut'),
+    ('C23220', 'CR_C#C23220', 'Enddiststd', 10, 35, 1, 'Angle equal', 'L100x100x10', 'Standard', '8.8', 16, 40, 'AutoformOut');

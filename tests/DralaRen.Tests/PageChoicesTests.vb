@@ -1,0 +1,46 @@
+Imports DralaRen
+
+''' <summary>
+''' The choices the ZenreNia pages offer beyond the first build: the roof's sag bars, cladding and
+''' roof conditions and a cantilever, and the side rails' vertical rails and top hats up to an eaves
+''' beam flush with the rails' outer face.
+''' </summary>
+Public Class PageChoicesTests
+
+    <Fact>
+    Public Sub RoofRestraintBuildsForEachSystemThePageOffers()
+        Dim Members As List(Of StraightBeamClass) = Model.Roof(6000, 4)
+        Using Box As New MessageAnswers
+            For Each Choice As String() In {New String() {"SagBarType", "Threaded"}, New String() {"RoofCladdingType", "NonRestrained"}, _
+                                           New String() {"RoofCondition", "MonoPitch"}, New String() {"RoofCondition", "Tiled"}}
+                Dim Rule As New ZenreNiaRoofAntiSag
+                Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2), eUIErrorCodes.InputAbort, eUIErrorCodes.InputAbort)
+                Model.Change(Joint, Rule, Choice(0), Choice(1))
+                ' A sag bar or strut in each of the three purlin gaps, and the eaves brace.
+                Assert.Equal(4, Model.Created(Joint, "Cold_Rolled_Strut").Count + Model.Created(Joint, "Cold_Rolled_Tie").Count)
+            Next
+            ' Over a single rafter the purlins cantilever: threaded sag bars at half their reach.
+            Dim Cantilever As JointClass = Model.Place(New ZenreNiaRoofAntiSag, Members(0), eUIErrorCodes.SelectionCancel, Model.Picks(Members.Skip(3)), Members(2), eUIErrorCodes.InputAbort, eUIErrorCodes.InputAbort)
+            Assert.Equal({3000.0}, Model.Created(Cantilever, "Cold_Rolled_Tie").Select(Function(t) t.StartPoint.x).Distinct())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SideRailCleatsAndTopHatsReachTheEavesBeam()
+        Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
+        ' The eaves beam's outer face flush with the rails' (y = -297), where the top hats' probe runs.
+        Members(2) = Model.Beam("CR_EB", "EB20220", {0, -243, 6501}, {6000, -243, 6501})
+        Dim Rule As New ZenreNiaSideRailAntiSagNew
+        Using Box As New MessageAnswers
+            Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2))
+            For Each Choice As String() In {New String() {"SideRailRestraintType", "Verticalrail"}, New String() {"UseTopHat", "1"}}
+                ' The eaves hanger's and the eaves strut's dropped cleats have a section and a length.
+                Assert.All(Joint.Construction.OfType(Of StraightBeamClass), Sub(b) Assert.True(b.SectionName <> "" AndAlso b.SysLength > 1))
+                Model.Change(Joint, Rule, Choice(0), Choice(1))
+            Next
+            ' Top hats from below the first rail up to the eaves beam.
+            Assert.Equal(6602.0, Model.Created(Joint, "Cold_Rolled_Tie").Max(Function(t) t.EndPoint.z))
+        End Using
+    End Sub
+
+End Class

@@ -472,6 +472,7 @@ Public MustInherit Class ApexTieLanriLor
                 Case eManufacturerAndType.kJalvitix
                     ApplicationPrompt = 83255
             End Select
+            Dialogs.MainTitle = ApplicationPrompt
 
             ' The first page picture follows whether existing ties or rafters were chosen.
             If Me(JS_DESIGN_SYSTEM_EXIST).Value = eDesignSystemExist.kDSNotExist Then

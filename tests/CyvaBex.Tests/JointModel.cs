@@ -8,7 +8,7 @@ namespace CyvaBex.Tests
     /// <summary>
     /// What the host hands a design module: a joint with its input members (sections and grades of the
     /// profile and material databases), the objects its rule created, the joint parameters and the loads
-    /// of the simple torsor page (M in kN mm, N and V in kN).
+    /// of the simple torsor page (M in kN m, N and V in kN).
     /// </summary>
     class JointModel
     {

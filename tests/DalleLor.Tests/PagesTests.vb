@@ -35,5 +35,12 @@ Public Class PagesTests
         Dim SidePages As List(Of RulePage) = Pages(SideRule, Sheet)
         Assert.Equal({83771, 83901, 83915}, SidePages.Select(Function(p) p.title))
         Assert.Equal(3000.0, CType(Shown(SidePages(0), "SettingOut1Edit"), AxASTCONTROLSLib.AxAstUnitControl).DoubleValue)
+
+        ' The apex tie's sheet is titled with the maker's prompt.
+        Dim Apex As List(Of StraightBeamClass) = Model.Apex("Mivira", 6000, "MINELIA TIE12")
+        Dim ApexRule As New ApexTieMinelia
+        Model.Place(ApexRule, Apex(0), Apex(1), eUIErrorCodes.SelectionCancel, Apex(2), Apex(3))
+        Pages(ApexRule, Sheet)
+        Assert.Equal(83250, Sheet.SheetPrompt)
     End Sub
 End Class

@@ -83,10 +83,11 @@ Public Class TrimmerTests
         Dim AtStart As JointClass = Place(Rule, 2, New Object() {New AstUIPick(Member, Pt(3000, 100, 2899))})
         Assert.Equal(1, Rule("m_BeamEnd").Value)
         Dim Cleat As StraightBeamClass = Assert.Single(Parts(AtStart, "L80x80x8"))
-        ' The cleat stands below the member's end, over the depth of the section.
+        ' The cleat stands at the member's end, within the depth of the section (202 about 2899).
         Assert.InRange(Cleat.StartPoint.y, 0, 100)
         Assert.Equal(170.0, Cleat.SysLength, 6)
-        Assert.True(Cleat.StartPoint.z < 2899 AndAlso Cleat.EndPoint.z < 2899)
+        Assert.InRange(Cleat.StartPoint.z, 2798, 3000)
+        Assert.InRange(Cleat.EndPoint.z, 2798, 3000)
         Assert.Equal(1, CInt(Assert.Single(AtStart.Construction.OfType(Of BeamShorteningClass)()).BeamEnd))
         Dim Fixing As BoltClass = Bolts(AtStart).Single(Function(B) B.Holes.ContainsKey(Cleat))
         Assert.Equal(eHoleType.CounterSunk, Fixing.Holes(Cleat).HoleType)

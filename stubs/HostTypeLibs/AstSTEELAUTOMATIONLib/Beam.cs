@@ -192,13 +192,14 @@ namespace AstSTEELAUTOMATIONLib
             return end == eBeamEnd.kStart ? getSysCSStart() : end == eBeamEnd.kEnd ? getSysCSEnd() : getSysCSMid();
         }
 
-        // The point of the section (local y, z) the reference axis names, from the section centre.
+        // The point of the section (local y, z) the reference axis names, from the middle of its box.
         double[] RefPoint(eProfRefAxis axis)
         {
             double h = Height / 2.0, b = Width / 2.0;
             switch ((int)axis)
             {
                 case 1: return new[] { b, h };
+                case 0:
                 case 2: return new[] { 0.0, h };
                 case 3: return new[] { -b, h };
                 case 4: return new[] { b, 0.0 };
@@ -206,6 +207,14 @@ namespace AstSTEELAUTOMATIONLib
                 case 6: return new[] { b, -h };
                 case 7: return new[] { 0.0, -h };
                 case 8: return new[] { -b, -h };
+                case 9:
+                    if (!m_section.IsAngle)
+                        goto default;
+                    // An angle's centre is its centre of gravity, off the middle of its box.
+                    double ix, iy, ixy;
+                    Point3d g;
+                    m_section.getOuterAugPolygon(false).GetMomentsOfInertia(out ix, out iy, out ixy, out g);
+                    return new[] { g.x, g.y };
                 default: return new[] { 0.0, 0.0 };
             }
         }
@@ -241,7 +250,7 @@ namespace AstSTEELAUTOMATIONLib
 
         public Vector3d GetCurrentSys2Phys3dOffset() { return M.Vector(Sys2Phys()); }
 
-        public eProfRefAxis refAxis { get; set; }
+        public eProfRefAxis refAxis { get; set; } = eProfRefAxis.kRefAxisCenter;
         public void SetBeamRefAxis(eProfRefAxis axis) { refAxis = axis; }
         public double BeamOffsetX { get; set; }
         public double BeamOffsetY { get; set; }

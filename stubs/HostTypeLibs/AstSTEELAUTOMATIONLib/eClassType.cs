@@ -108,7 +108,7 @@ namespace AstSTEELAUTOMATIONLib
         eHoleClass = 500,
         eModelObject = 1,
         ePlate = 300,
-        eProfileObject = 203,
+        eProfileObject = 300,
         eStraightBeam = 203,
         eTelescoping_Quantity = 406,
         eWeld_Quantity = 600,

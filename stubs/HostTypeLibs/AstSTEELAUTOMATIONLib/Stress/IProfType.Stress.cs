@@ -53,6 +53,8 @@ namespace AstSTEELAUTOMATIONLib
             }
         }
 
+        internal bool IsAngle { get { return SectionShape == Shape.Angle; } }
+
         /// <summary>The outer contour of the section; with countFillets the root fillets of I sections
         /// are followed by short chords.</summary>
         public AugPolygon3d getOuterAugPolygon(bool countFillets = true, double arcLength = 0.0, bool mergeColinear = false, bool countBoltHoles = false)

@@ -1007,14 +1007,14 @@ namespace CyvaBex
 		}
 
 		/// <summary>
-		/// get the beam's type: IWCambered, IWParallel etc.
+		/// get the beam's type: I, U, C, T, W (angle) etc.
 		/// </summary>
 		/// <param name="beam">the current beam</param>
 		public static string getBeamType(IBeam beam)
 		{
 			string sSectionClass = null, sSectionDescriptionKeyword = null, sBeamType = null;
 			IProfType profType = beam.getProfType();
-			profType.getSectionClass(ref sSectionClass, ref sSectionDescriptionKeyword, ref sBeamType);
+			profType.getSectionClass(ref sBeamType, ref sSectionDescriptionKeyword, ref sSectionClass);
 			return sBeamType;
 		}
 		#endregion beam infos getters

@@ -14,7 +14,7 @@ namespace AstSTEELAUTOMATIONLib
     {
         void createProfType(string sectionClass, string sectionName);
         string getSectionName();
-        void getSectionClass(ref string sectionClass, ref string sectionName, ref string typeNameText);
+        void getSectionClass(ref string sectionType, ref string sectionName, ref string typeNameText);
         string getSectionClass();
         string getRunname();
         string getKey();
@@ -136,10 +136,11 @@ namespace AstSTEELAUTOMATIONLib
         public string getRunname() { return m_data.SectionName; }
         public string getKey() { return m_data.ClassName + "#" + m_data.SectionName; }
 
-        /// <summary>The section's class (internal name), the section name and the class's type name text.</summary>
-        public void getSectionClass(ref string sectionClass, ref string sectionName, ref string typeNameText)
+        /// <summary>The section's type code (I, U channel, W angle; R and O tubes), the section name and
+        /// the class's type name text.</summary>
+        public void getSectionClass(ref string sectionType, ref string sectionName, ref string typeNameText)
         {
-            sectionClass = m_data.ClassName;
+            sectionType = "IUWRO".Substring((int)SectionShape, 1);
             sectionName = m_data.SectionName;
             typeNameText = m_data.TypeName;
         }

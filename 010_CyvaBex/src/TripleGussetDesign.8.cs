@@ -193,7 +193,7 @@ namespace CyvaBex
         {
             // If the diagonal's gauge direction runs along the computed offset, the result is that
             // offset length. Otherwise it is half the distance between two reference axis points
-            // of the beam.
+            // of the diagonal.
             double dDist2Lines = 0.0;
 
             //Beam is the main profile - inputObjects(0) - of this joint.
@@ -270,21 +270,21 @@ namespace CyvaBex
             bool bParallel = vBeamZAxis.IsParallelWith(Z);
             vBeamZAxis = csBeamPhysical.ZAxis; //Restore to its original form
 
-            IProfType iProfType = iBeam.getProfType();
+            IProfType iProfType = iBeamDiag.getProfType();
             IPoint3dArray ptsGuageIPoint = iProfType.getDraftLines();
             IPoint3dArray ptsGauge = (IPoint3dArray)new Point3dArrayClass();
 
             //Go thorugh all the points 
             int iPtCount = (int)ptsGuageIPoint.Count;
-            // Each point is moved to world coordinates through the beam's system matrix and its
-            // mid physical CS. The points are used below as the gauge points of the beam.
+            // Each point is moved to world coordinates through the diagonal's system matrix and its
+            // mid physical CS. The points are used below as the gauge points of the diagonal.
             for (int i = 0; i < iPtCount; i++)
             {
                 IPoint3d pt = (IPoint3d)new Point3dClass();
                 pt = ptsGuageIPoint[i];
-                IMatrix3d matSysTrans = iBeam.getMatSysAsXY2Sys();
+                IMatrix3d matSysTrans = iBeamDiag.getMatSysAsXY2Sys();
                 pt.TransformBy(matSysTrans);
-                IMatrix3d matCSPhysMid = iBeam.PhysicalCSMid.Matrix3d;
+                IMatrix3d matCSPhysMid = iBeamDiag.PhysicalCSMid.Matrix3d;
                 pt.TransformBy(matCSPhysMid);
             }
 
@@ -296,23 +296,23 @@ namespace CyvaBex
             // hbl is the start reference point. Each branch below takes hbr from a second
             // reference axis and builds a splitting plane and a projection plane; the last hbr
             // gives the default offset.
-            iBeam.getRefAxisWCS(eProfRefAxis.eProfRefAxis_Beg, ref hbl, ref iVect);
+            iBeamDiag.getRefAxisWCS(eProfRefAxis.eProfRefAxis_Beg, ref hbl, ref iVect);
 
             //Is diagonal parallel with the Beam's Z?
             if (bParallel)
             {
-                iBeam.getRefAxisWCS(eProfRefAxis.eProfRefAxis_ResAxRight, ref hbr, ref iVect);
-                plCutCSPlane.CreateFromPointAndNormal(hbr, vBeamZAxis);
+                iBeamDiag.getRefAxisWCS(eProfRefAxis.eProfRefAxis_ResAxRight, ref hbr, ref iVect);
+                plCutCSPlane.CreateFromPointAndNormal(hbr, vProfZAxis);
 
-                iBeam.getRefAxisWCS(eProfRefAxis.eProfRefAxis_End, ref hbr, ref iVect);
+                iBeamDiag.getRefAxisWCS(eProfRefAxis.eProfRefAxis_End, ref hbr, ref iVect);
                 plBeamCSPlane.CreateFromPointAndNormal(hbl, vProfYAxis);
             }
             else
             {
-                iBeam.getRefAxisWCS(eProfRefAxis.eProfRefAxis_ResAxRight, ref hbr, ref iVect);
+                iBeamDiag.getRefAxisWCS(eProfRefAxis.eProfRefAxis_ResAxRight, ref hbr, ref iVect);
                 plCutCSPlane.CreateFromPointAndNormal(hbr, vProfYAxis);
 
-                iBeam.getRefAxisWCS(eProfRefAxis.eProfRefAxis_Around, ref hbr, ref iVect);
+                iBeamDiag.getRefAxisWCS(eProfRefAxis.eProfRefAxis_Around, ref hbr, ref iVect);
                 plBeamCSPlane.CreateFromPointAndNormal(hbl, vBeamZAxis);
             }
 
@@ -327,10 +327,10 @@ namespace CyvaBex
                 IPoint3d ptFrur2;
                 getHighestPt(ptsGauge, iVect, out ptFrur2);
 
-                iPlaneNew.CreateFromPointAndNormal(hbl, vProfX);
-                // The chosen gauge point is projected along vProfX onto the plane through hbl, so
-                // the offset has no component along the diagonal's projected X axis.
-                ptFrur2.Project(iPlaneNew, vProfX);
+                iPlaneNew.CreateFromPointAndNormal(hbl, vProfXAxis);
+                // The chosen gauge point is projected along the diagonal onto the plane through hbl, so
+                // the offset has no component along the diagonal's X axis.
+                ptFrur2.Project(iPlaneNew, vProfXAxis);
                 iVect = hbl.Subtract(ptFrur2);
             }
 
@@ -357,11 +357,11 @@ namespace CyvaBex
             {
                 if (bParallel)
                 {
-                    iBeam.getRefAxisWCS(eProfRefAxis.eProfRefAxis_ResAxRight, ref hbr, ref iVect);
+                    iBeamDiag.getRefAxisWCS(eProfRefAxis.eProfRefAxis_ResAxRight, ref hbr, ref iVect);
                 }
                 else
                 {
-                    iBeam.getRefAxisWCS(eProfRefAxis.eProfRefAxis_Beg, ref hbr, ref iVect);
+                    iBeamDiag.getRefAxisWCS(eProfRefAxis.eProfRefAxis_Beg, ref hbr, ref iVect);
                 }
 
                 iVect = hbr.Subtract(hbl);

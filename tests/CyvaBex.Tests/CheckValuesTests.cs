@@ -46,6 +46,9 @@ namespace CyvaBex.Tests
             Assert.Contains("GussetLength = 367.32,", report);
             Assert.Contains("7.07kN ≤ 517.92kN", report);
             Assert.DoesNotContain("Infinity", report);
+            // Each brace's edge distance is the L100's gauge, 55 from the heel, 45 from the toe.
+            Assert.Equal(3, System.Text.RegularExpressions.Regex.Matches(report, " 55mm ≤ 120mm").Count);
+            Assert.DoesNotContain("≤ -", report);
         }
 
         [Fact]

@@ -3,7 +3,7 @@
 // share a value.
 namespace AstSTEELAUTOMATIONLib
 {
-    /// <summary>Geometric data of a profile: 1 height (depth, long leg), 2 width (flange width, short leg), 3 web thickness, 4 flange thickness (thickness of single-thickness sections) (the numbering 008's DATAITEM_3/DATAITEM_4 and 007's literal 4 read), 5 root radius, 6 area, 7 toe radius, 8 weight per length; the rest as named (0 when the section has no such value).</summary>
+    /// <summary>Geometric data of a profile: 1 height (depth, long leg), 2 width (flange width, short leg), 3 web thickness, 4 flange thickness (thickness of single-thickness sections) (the numbering 008's DATAITEM_3/DATAITEM_4 and 007's literal 4 read), 5 root radius, 6 area, 7 toe radius, 8 weight per length; tcw and bcw the leg a brace's bolt columns cross (height or width, as 010's triple gusset reads them); the rest as named (0 when the section has no such value).</summary>
     public enum eProfCommonData
     {
         kProfHeight = 1,
@@ -25,7 +25,7 @@ namespace AstSTEELAUTOMATIONLib
         AST_PROF_HEIGHT = 1,
         AST_PROF_WIDTH = 2,
         BASE_HEIGHT = 1,
-        bcw = 3,
+        bcw = 2,
         cBflange = 2,
         cDnominalDepth = 1,
         cDnominalWidth = 2,
@@ -236,7 +236,7 @@ namespace AstSTEELAUTOMATIONLib
         PT_geo_Area = 6,
         ROOT_RADIUS = 5,
         STANDARD_HEIGHT = 1,
-        tcw = 3,
+        tcw = 1,
         TypeThickness = 4,
         TypeTopFlangeThickness = 4,
         WEB_THICK = 3,

@@ -248,7 +248,6 @@ namespace CyvaBex
                 dMainBeamWidth = BranchBeam.getProfType().getGeometricalData(AstSTEELAUTOMATIONLib.eProfCommonData.PROF_B);
 
             double dGaugeLineDimensionOnMemberNearToColumn = fillerData.dEdgeDistance2;
-            BoltPattern.IntermedDistCols[0] = dGaugeLineDimensionOnMemberNearToColumn;
 
             string sType = Utils.getBeamType(BranchBeam);
             // The section gauge lines are only used for W sections when gauge-line bolting is
@@ -272,6 +271,7 @@ namespace CyvaBex
                         dGaugeLineDimensionOnMemberNearToColumn = DSTVValues.W1;
                 }
             }
+            BoltPattern.IntermedDistCols[0] = dGaugeLineDimensionOnMemberNearToColumn;
             for (int i = 1; i < fillerData.nNumberOfBoltsOblong; i++)
                 BoltPattern.IntermedDistCols[i] = fillerData.dIntermediateDistance2;
             // The last column entry closes the pattern to the branch beam width. For example, a

@@ -22,10 +22,17 @@ namespace CyvaBex.Tests
             model.Joint.InputObjects.Add(plate);
             model.Beam("L", "L100x100x10", "A36", new[] { 3000.0, 0, 0 }, new[] { 200.0, 0, 2800 });
             model.Beam("L", "L100x100x10", "A36", new[] { -3000.0, 0, 0 }, new[] { -200.0, 0, 2800 });
+            // One bolt line on the angle's gauge line, the rows 40 from the ends.
+            model.Param("NumberOfBoltsOblong", 1);
+            model.Param("BoltsOnGaugeLine", 1);
+            model.Param("EdgeDistance1", 40.0);
+            model.Param("EdgeDistanceGusset", 40.0);
             model.Load(module, 1, 0, 10, 60);
             string report;
             model.Check(module, out report);
             Assert.Matches(@"Base plate: \d+ \(ASTM A36\)", report);
+            // The largest edge distance is the L100's gauge, 55 from the heel (45 from the toe).
+            Assert.Contains(" 55mm ≤ 120mm", report);
         }
     }
 }

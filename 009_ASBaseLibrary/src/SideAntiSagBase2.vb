@@ -207,9 +207,7 @@ Public MustInherit Class SideAntiSagBase2
         ' x along the rails, y up, z = x × y from the columns to the rails (the outside of the
         ' wall); the first column is the one at the lower x, whichever was picked first.
         Dim FirstCentre As d.Point3d = GeometryHelpers.CrossSectionCentre(m_Support1, a.eBeamEnd.kStart)
-        Dim XAxis As d.Vector3d = ConstructionHelpers.ConstructVector3d(Selected(0).getSysCSStart().XAxis)
-        XAxis.Normalize()
-        If XAxis.CrossProduct(ConstructionHelpers.ConstructVector3d(0, 0, 1)).DotProduct(ConstructionHelpers.ConstructPoint3d(Selected(0).PhysicalCSMid.Origin).Subtract(FirstCentre)) < 0 Then XAxis.Multiply(-1.0)
+        Dim XAxis As d.Vector3d = WallXAxis(Selected(0), FirstCentre)
         Dim Span As Double = GeometryHelpers.CrossSectionCentre(m_Support2, a.eBeamEnd.kStart).Subtract(FirstCentre).DotProduct(XAxis)
         If Span < 0 Then
             m_Support1 = m_Support2 : m_Support2 = Inputs(0)
@@ -226,6 +224,17 @@ Public MustInherit Class SideAntiSagBase2
         m_SideRails = SortedBy(Selected, m_SystemCS, 1)
     End Sub
 #End Region
+
+    ''' <summary>
+    ''' The direction along the rail for which z = x × up points from the support's centre to the
+    ''' rail (the outside of the wall).
+    ''' </summary>
+    Friend Shared Function WallXAxis(ByVal Rail As a.StraightBeam, ByVal SupportCentre As d.Point3d) As d.Vector3d
+        Dim XAxis As d.Vector3d = ConstructionHelpers.ConstructVector3d(Rail.getSysCSStart().XAxis)
+        XAxis.Normalize()
+        If XAxis.CrossProduct(ConstructionHelpers.ConstructVector3d(0, 0, 1)).DotProduct(ConstructionHelpers.ConstructPoint3d(Rail.PhysicalCSMid.Origin).Subtract(SupportCentre)) < 0 Then XAxis.Multiply(-1.0)
+        Return XAxis
+    End Function
 
     ''' <summary>
     ''' The coordinate system with x along the rails, y up and z = x × y, at the lowest

@@ -152,9 +152,7 @@ Public MustInherit Class VCRAtColumnBase1
         End If
 
         Dim ColumnCentre As d.Point3d = GeometryHelpers.CrossSectionCentre(m_SupportingColumn, a.eBeamEnd.kStart)
-        Dim XAxis As d.Vector3d = ConstructionHelpers.ConstructVector3d(Left(0).getSysCSStart().XAxis)
-        XAxis.Normalize()
-        If XAxis.CrossProduct(ConstructionHelpers.ConstructVector3d(0, 0, 1)).DotProduct(ConstructionHelpers.ConstructPoint3d(Left(0).PhysicalCSMid.Origin).Subtract(ColumnCentre)) < 0 Then XAxis.Multiply(-1.0)
+        Dim XAxis As d.Vector3d = SideAntiSagBase2.WallXAxis(Left(0), ColumnCentre)
         m_SystemCS = SideAntiSagBase2.WallSystem(XAxis, Left, ColumnCentre)
         m_LeftSideRails = SideAntiSagBase2.SortedBy(Left, m_SystemCS, 1)
         m_RightSideRails = SideAntiSagBase2.SortedBy(Right, m_SystemCS, 1)

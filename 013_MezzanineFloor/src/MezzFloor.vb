@@ -718,11 +718,13 @@ Public MustInherit Class MezzFloor
         v_LCSZ_from_Origin.y = 0
         v_LCSZ_from_Origin.z = m_MoveCSaboutZ
 
-        ' With two or more hole rows, the pattern origin is offset by half the row spacing on Z.
+        ' With two or more hole rows, the pattern origin is offset by half the row spacing on Z,
+        ' from the tie line to the middle of the rows: up from a Bottom tie line, down from a Top one.
         m_HoleOrgZOffset = New DSCGEOMCOMLib.Vector3dClass
         If (m_NoOfHoles > 1) Then
             m_HoleOrgZOffset.setFrom(m_StructCs.ZAxis)
             m_HoleOrgZOffset.Multiply(m_CenterToCenter * 0.5)
+            If m_TiePosition <> "Bottom" Then m_HoleOrgZOffset.Multiply(-1.0)
         End If
 
         ' Raises the CS by m_MoveCSaboutZ on its local Z.

@@ -70,6 +70,22 @@ Public Class FloorTests
     End Sub
 
     <Fact>
+    Public Sub BothTieHoleRowsOfATwoRowStandardLieInTheBeam()
+        Dim Joint As JointClass = Place(New Mezzanine_Floor.MezzFloorOverSail, 3000, "TiePositions", "MidSpan")
+        ' C16032 ties in the top of its two hole rows 80 apart: 40 below the beam top at 3180, the
+        ' second row 80 lower, both in the 160 deep beam.
+        Assert.All(Beams(Joint, "Cold_Rolled_Tie"), Sub(T) Assert.Equal(3140.0, T.StartPoint.z, 6))
+        Dim Holes As List(Of HoleClass) = Joint.Construction.OfType(Of HoleClass)().ToList()
+        Assert.NotEmpty(Holes)
+        For Each H As HoleClass In Holes
+            Dim Rows() As Double = {H.HoleCenters(0).z, H.HoleCenters(1).z}
+            Array.Sort(Rows)
+            Assert.Equal(3060.0, Rows(0), 6)
+            Assert.Equal(3140.0, Rows(1), 6)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub APageChangeRebuildsTheWholeFloorWithTheSameRule()
         Dim Rule As New Mezzanine_Floor.MezzFloorOverSail
         Dim Joint As JointClass = Place(Rule, 3000, "TiePositions", "MidSpan")

@@ -15,14 +15,14 @@ INSERT INTO UK_SPT_MezzanineFloor VALUES
 
 -- Tie standard of a beam section: 1 key, 2 tie position on the web (Top/Bottom row), 3 tie section
 -- class, 4 tie section, 5 manufacturer ("None": holes only, no ties), 6 rod projection beyond the
--- webs, 7 hole size, 8 hole shape (Round/Square), 9 odd tie may use the top holes, 10 standard rod
--- lengths, ascending.
+-- webs, 7 hole size, 8 hole shape (Round/Square), 9 odd tie may use the top holes (free only where
+-- the ties take the bottom row), 10 standard rod lengths, ascending.
 CREATE TABLE UK_SPT_MezzFloorStandards_New (
     ID INTEGER PRIMARY KEY, Standard TEXT, TiePosition TEXT, TieTypeNameText TEXT, TieSection TEXT,
     Manufacturer TEXT, Projection REAL, HoleDia REAL, HoleShape TEXT, OddTieTopHoles INTEGER, StdRodLengths TEXT
 );
 INSERT INTO UK_SPT_MezzFloorStandards_New VALUES
-    (1, 'MIN_C160', 'Top', 'Threaded rod', 'M12', 'MINELIA', 25, 14, 'Round', 1, '600,700,900,1200'),
+    (1, 'MIN_C160', 'Top', 'Threaded rod', 'M12', 'MINELIA', 25, 14, 'Round', 0, '600,700,900,1200'),
     (2, 'MIN_C200', 'Bottom', 'Threaded rod', 'M12', 'None', 25, 14, 'Square', 0, '');
 
 -- Tie types offered on the TieType page: the 'Standard' row plus the manufacturer's rows.

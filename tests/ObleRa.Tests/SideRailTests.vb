@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Imports ObleRa
 
 ''' <summary>
@@ -40,5 +41,52 @@ Public Class SideRailTests
         Assert.Equal({35.0, 5965.0}, Braces.Select(Function(b) Math.Round(b.EndPoint.x)).OrderBy(Function(x) x))
         Assert.All(Braces, Sub(b) Assert.Equal({1001.0, 2999.0}, {Math.Round(b.StartPoint.z), Math.Round(b.EndPoint.z)}))
         Assert.DoesNotContain(Joint.Construction.OfType(Of BoltClass), Function(b) b.ConnectedParts.Contains(Members(5)))
+    End Sub
+
+    <Fact>
+    Public Sub ALevelTickedInTheOpenedLevelListOfTheDiagonalBracesPageGetsItsBraces()
+        Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
+        Dim Rule As New TalvedexSideRailAntiSag
+        Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members(2), Members(3), Members(4)), Members(5))
+        Rule.EavesHangerStrut = False
+        Rule.DiagonalBraceUseDesingRule = False
+        Joint.SaveData(Rule)
+        Joint.UpdateDrivenConstruction()
+
+        ' The page as the host shows it: by its window, in a property sheet.
+        Dim Pages As New RulePageArrayClass
+        Rule.GetUserPages(Pages, New PropertySheetDataClass)
+        Dim Page As Control = Pages.Cast(Of RulePage).Select(Function(p) Control.FromHandle(New IntPtr(p.hWnd))).OfType(Of TalvedexSideDiagonalBracesPage).Single()
+        Using Sheet As New Form
+            Sheet.Controls.Add(Page)
+            Page.Show()
+            Sheet.Show()
+            Dim Levels As DiagonalBraceLevelList = Page.Controls("DbRailLevelsList")
+            Dim Others As List(Of Control) = Page.Controls.Cast(Of Control).Where(Function(c) c IsNot Levels).ToList()
+            ' Closed, the list is one row between the controls around it.
+            Assert.DoesNotContain(Others, Function(c) c.Bounds.IntersectsWith(Levels.Bounds))
+
+            ' Opened, every level is listed in front, where a click ticks it.
+            Levels.ListVisible = True
+            Dim List As CheckedListBox = Levels.Controls.OfType(Of CheckedListBox).Single()
+            For Index As Integer = 0 To List.Items.Count - 1
+                Dim Item As Drawing.Rectangle = List.GetItemRectangle(Index)
+                Assert.InRange(Item.Bottom, 0, List.ClientSize.Height)
+                Assert.Same(Levels, Page.GetChildAtPoint(Page.PointToClient(List.PointToScreen(New Drawing.Point(Item.X + 5, Item.Bottom - 2)))))
+            Next
+            List.SetItemChecked(1, True)
+            Application.DoEvents()
+
+            ' The rule rebuilt with its braces from the second rail up to the third.
+            Assert.Equal("2,", Rule.DiagonalBraceRailLevels)
+            Dim Braces As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Diag_Tie")
+            Assert.Equal(2, Braces.Count)
+            Assert.All(Braces, Sub(b) Assert.Equal({3001.0, 4999.0}, {Math.Round(b.StartPoint.z), Math.Round(b.EndPoint.z)}))
+
+            ' Focus elsewhere on the page closes it again.
+            Page.Controls("TopFixingLeftList").Focus()
+            Assert.False(Levels.ListVisible)
+            Assert.DoesNotContain(Others, Function(c) c.Bounds.IntersectsWith(Levels.Bounds))
+        End Using
     End Sub
 End Class

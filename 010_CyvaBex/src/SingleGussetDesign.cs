@@ -2215,7 +2215,8 @@ namespace CyvaBex
             IPoint3d ptConnection = (IPoint3d)new DSCGEOMCOMLib.Point3dClass();
             ptConnection.setFrom(Brace.PhysicalCSMid.Origin);
 
-            ptConnection.orthoProject(plZCutPlane);
+            // Along the brace: the lever runs to where the brace's axis meets the column face.
+            ptConnection.Project(plZCutPlane, Brace.PhysicalCSMid.XAxis);
 
             IPlane plOrthoProj = (IPlane)new DSCGEOMCOMLib.planeClass();
 

@@ -4,7 +4,7 @@ using Xunit;
 namespace CyvaBex.Tests
 {
     /// <summary>The values the checks are made of: the materials and bolt stresses the modules fall back
-    /// to, the triple gusset's geometry and the moment of an end plate on a column flange.</summary>
+    /// to, the gussets' geometry, the moment of an end plate on a column flange and a splice's shear.</summary>
     public class CheckValuesTests
     {
         [Fact]
@@ -49,6 +49,22 @@ namespace CyvaBex.Tests
             // Each brace's edge distance is the L100's gauge, 55 from the heel, 45 from the toe.
             Assert.Equal(3, System.Text.RegularExpressions.Regex.Matches(report, " 55mm ≤ 120mm").Count);
             Assert.DoesNotContain("≤ -", report);
+        }
+
+        [Fact]
+        public void SingleGussetWeldAtTheColumnTakesTheMomentAboutTheBraceAxis()
+        {
+            SingleGussetDesign m = new SingleGussetDesign();
+            JointModel model = new JointModel("SingleGusset");
+            model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, 0 }, new[] { 0.0, 0, 4000 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 3000.0, 0, 0 }, new[] { 200.0, 0, 2800 });
+            model.Load(m, 1, 0, 10, 60);
+            string report;
+            Assert.Equal(0, (int)model.Check(m, out report));
+            // H = 7.07 kN, 302 mm from where the brace's axis meets the flange to the middle of the 84.85 mm
+            // of gusset at the column (the bolt rows' 120 mm along the brace); not 1135 mm down to the
+            // brace's middle (564 N/mm²).
+            Assert.Contains("155.6N/mm² ≤ 217.2N/mm²", report);
         }
 
         [Fact]

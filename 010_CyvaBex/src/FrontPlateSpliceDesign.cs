@@ -2503,7 +2503,7 @@ namespace CyvaBex
 
             if (bColinearBeams)
             {
-                csXAxisBeam1 = beam1.PhysicalCSMid.ZAxis;
+                csXAxisBeam1 = beam1.PhysicalCSMid.YAxis;
                 // the same orientation of plate with the other plate
                 if (!bAreParrallelBeamsInsideXAZPlane && csXAxisBeam1.IsCodirectionalWith (Vx1))
                     csXAxisBeam1.Multiply (-1);
@@ -2513,11 +2513,11 @@ namespace CyvaBex
 
 			// The case when the beams' axes are collinear
 			double d = csZAxisBeam1.Length;
-			// A zero cross product means the normal and axis are parallel. Beam 1's mid Z axis is
-			// then used to keep the frame valid.
+			// A zero cross product means the normal and axis are parallel. Beam 1's mid Y axis (its
+			// width) is then used, so that Z comes out as the plate's height.
 			if (Utils.Equals (d, 0))
 			{
-				csXAxisBeam1 = beam1.PhysicalCSMid.ZAxis;
+				csXAxisBeam1 = beam1.PhysicalCSMid.YAxis;
 				// the same orientation of plate with the other plate
 				if (!bAreParrallelBeamsInsideXAZPlane && csXAxisBeam1.IsCodirectionalWith (Vx1))
 					csXAxisBeam1.Multiply (-1);
@@ -2525,6 +2525,10 @@ namespace CyvaBex
 			}
 
 			IVector3d csYAxisBeam1 = tempVector.CrossProduct (csZAxisBeam1);
+			// Where the width stood in for X above, X is the plate's normal (the mitre's), as the
+			// second beam's axis is otherwise.
+			if (bColinearBeams || Utils.Equals (d, 0))
+				csXAxisBeam1 = tempVector;
 			IVector3d csXAxisBeam2 = csZAxisBeam1;
 			IVector3d csZAxisBeam2 = (IVector3d) csYAxisBeam1.Clone ();
 			csZAxisBeam2.Multiply (-1);

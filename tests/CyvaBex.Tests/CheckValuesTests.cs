@@ -68,6 +68,18 @@ namespace CyvaBex.Tests
         }
 
         [Fact]
+        public void FrontPlateSpliceBoltsAndPlateCarryTheShear()
+        {
+            FrontPlateSpliceDesign m = new FrontPlateSpliceDesign();
+            string report;
+            ModuleTests.Model(m, "splice", 60).Check(m, out report);
+            // V = 60 kN on the bolts' shear and the plate's shear yielding; N = 10 kN on the prying.
+            Assert.Contains("60kN ≤ 339.29kN", report);
+            Assert.Contains("60kN ≤ 1290.84kN", report);
+            Assert.Contains("10kN ≤ 325.79kN", report);
+        }
+
+        [Fact]
         public void ExtendedEndPlateOnAColumnFlangeTakesTheMoment()
         {
             MomentEndPlateDesign m = new MomentEndPlateDesign();

@@ -128,7 +128,6 @@ Partial Public Class ZenreNiaRoofAntiSag
         StrutDirection.setFrom(DTPCs3d.XAxis)
         StrutDirection.Normalize()
         If StrutSagBarType = "Springfix" Then
-            StrutDirection.Multiply(-1)
             StrutDirection.Multiply(StrutData.EndGap + (PurlinData.Thickness / 2))
             SettingOutPoint.setFrom(DTPCs3d.Origin)
             SettingOutPoint.Add(StrutDirection)

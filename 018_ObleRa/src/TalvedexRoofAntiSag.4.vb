@@ -150,7 +150,6 @@ Partial Public Class TalvedexRoofAntiSag
         Vect.setFrom(CS.XAxis)
         Vect.Normalize()
         Vect.Multiply(StrutData.EndGap)
-        Vect.Multiply(-1)
         PlaceHolder.setFrom(CS.Origin)
         PlaceHolder.Add(Vect)
         StrutPlane.CreateFromPointAndNormal(PlaceHolder, CS.XAxis)

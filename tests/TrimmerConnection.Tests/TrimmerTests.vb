@@ -54,6 +54,20 @@ Public Class TrimmerTests
         Return Joint.Construction.OfType(Of BoltClass)().ToList()
     End Function
 
+    ''' <summary>Whether every bolt of the pattern runs through the body of the part (a beam or a
+    ''' plate), across the bolts' axis.</summary>
+    Private Shared Function Through(ByVal Bolt As BoltClass, ByVal Part As Object) As Boolean
+        Dim Body As Extents = Part.getAstModeler().GeomExtens
+        Dim Low As Point3d = Body.MinPoint, High As Point3d = Body.MaxPoint
+        For Index As Integer = 0 To Bolt.MidPoints.Count - 1
+            Dim P As Point3d = Bolt.MidPoints(Index)
+            If (Math.Abs(Bolt.Normal.x) < 0.5 AndAlso (P.x < Low.x - 0.000001 OrElse P.x > High.x + 0.000001)) OrElse _
+               (Math.Abs(Bolt.Normal.y) < 0.5 AndAlso (P.y < Low.y - 0.000001 OrElse P.y > High.y + 0.000001)) OrElse _
+               (Math.Abs(Bolt.Normal.z) < 0.5 AndAlso (P.z < Low.z - 0.000001 OrElse P.z > High.z + 0.000001)) Then Return False
+        Next
+        Return True
+    End Function
+
     <Fact>
     Public Sub SingleTrimmerIsCleatedAndBoltedToTheMainMember()
         Dim MainMember As StraightBeamClass = Main()
@@ -104,6 +118,25 @@ Public Class TrimmerTests
         Dim AtEnd As JointClass = Place(Other, 2, New Object() {New AstUIPick(Member, Pt(3000, 3900, 2899))})
         Assert.Equal(2, Other("m_BeamEnd").Value)
         Assert.Equal(2, CInt(Assert.Single(AtEnd.Construction.OfType(Of BeamShorteningClass)()).BeamEnd))
+    End Sub
+
+    ''' <summary>
+    ''' The rules step into the member from its end: the base cleat at the picked end bolts through
+    ''' the member, cut back to its end distance beyond the bolts, and through the cleat; a trimmer
+    ''' ends clear of the main member's web (gauge 45 less end distance 30 from its face at 0.8).
+    ''' </summary>
+    <Fact>
+    Public Sub MembersAreCutAndBoltedInsideTheirConnectedEnd()
+        Dim Member As StraightBeamClass = Beam("CR_C", "C20216", 0, 4000)
+        Dim AtEnd As JointClass = Place(New Global.TrimmerConnection.TrimmerConnectionBaseCleat, 2, New Object() {New AstUIPick(Member, Pt(3000, 3900, 2899))})
+        Dim Cleat As StraightBeamClass = Assert.Single(Parts(AtEnd, "L80x80x8"))
+        Dim Fixing As BoltClass = Bolts(AtEnd).Single(Function(B) B.ConnectedParts.Contains(Member))
+        Assert.True(Through(Fixing, Member) AndAlso Through(Fixing, Cleat))
+        Assert.Equal(3985.0, Member.PhysicalCSEnd.Origin.y, 6)
+
+        Dim Trimmer As StraightBeamClass = Beam("CR_C", "C20216", 50, 4000)
+        Place(New Global.TrimmerConnection.TrimmerConnection, 2, New Object() {Main(), Trimmer})
+        Assert.Equal(15.8, Trimmer.PhysicalCSStart.Origin.y, 6)
     End Sub
 
     <Fact>

@@ -185,7 +185,17 @@ namespace AstSTEELAUTOMATIONLib
 
         public CS3d getSysCSStart() { return SysCS(0.0); }
         public CS3d getSysCSMid() { return SysCS(0.5); }
-        public CS3d getSysCSEnd() { return SysCS(1.0); }
+
+        /// <summary>The system at the end looks back into the beam: the start's axes turned half round
+        /// about y (x from the end towards the start, z reversed, y kept), as the rules step into the
+        /// beam from either end along it (022's cleats and cuts, 017's top hat sleeve, 021's strut holes)
+        /// and turn the start's system about y to match it (007's sag bar ends).</summary>
+        public CS3d getSysCSEnd()
+        {
+            CS3d cs = SysCS(1.0);
+            cs.RotateCSAroundY(Math.PI);
+            return cs;
+        }
 
         public CS3d getSysCSAt(eBeamEnd end)
         {

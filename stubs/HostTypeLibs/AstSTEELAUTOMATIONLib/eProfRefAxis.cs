@@ -3,7 +3,7 @@
 // share a value.
 namespace AstSTEELAUTOMATIONLib
 {
-    /// <summary>Reference axis of a profile: the point of the cross section that lies on the system line. 9 centre (of an angle its centre of gravity; a beam's axis until one is set), 0 the middle of the top face (as 2: the axis 013's floor beams are set to under a coordinate system raised to their top, and the point 022 reads as a member's reference axis), 1 top left, 2 top centre, 3 top right, 4 middle left (+y), 5 middle right (-y), 6 bottom left, 7 bottom centre, 8 bottom right (z is the height direction, y the width); the rest as named. The gusset modules read an angle's points by these names: its heel (lower left: eKLowLeft, ipRA_MxyzR, eRef_FaceTop, eProfRefAxis_Beg), the centre (ipRA_MxyzL, eRef_FaceBottom, eProfRefAxis_ResAxRight), the end of the upright leg (upper left: ipRA_M_RxyzR, eRef_TopLeft) and of the flat leg (lower right: ipRA_M_RxyzL, eRef_BottomRight); eProfRefIndex_1/5/7/9 read like a keypad: upper left, centre, lower left, lower right.</summary>
+    /// <summary>Reference axis of a profile: the point of the cross section that lies on the system line. 9 centre (of an angle its centre of gravity; a beam's axis until one is set), 0 the middle of the top face (as 2: the axis 013's floor beams are set to under a coordinate system raised to their top, and the point 022 reads as a member's reference axis), 1 top left, 2 top centre, 3 top right, 4 middle left (+y), 5 middle right (-y), 6 bottom left, 7 bottom centre, 8 bottom right (z is the height direction, y the width); the rest as named. The gusset modules read an angle's points by these names: its heel (lower left: eKLowLeft, ipRA_MxyzR, eRef_FaceTop, eProfRefAxis_Beg), the centre (ipRA_MxyzL, eRef_FaceBottom, eProfRefAxis_ResAxRight), the end of the upright leg (upper left: ipRA_M_RxyzR, eRef_TopLeft) and of the flat leg (lower right: ipRA_M_RxyzL, eRef_BottomRight); eProfRefIndex_1/5/7/9 read like a keypad: upper left, centre, lower left, lower right. 022's base cleat stands its cleat on epaAttachLine, the lower right, so the cleat reaches from the member's end to the bolts into it and into the fixing.</summary>
     public enum eProfRefAxis
     {
         kRefAxisCenter = 9,
@@ -47,7 +47,7 @@ namespace AstSTEELAUTOMATIONLib
         eLeftUpper = 1,
         eMinorMinus = 108,
         END_END = 109,
-        epaAttachLine = 110,
+        epaAttachLine = 8,
         ePRA_YmPosition = 5,
         ePRA_YNeg = 5,
         ePRA_YPos = 4,

@@ -1588,14 +1588,15 @@ WeldStrategy:
                         End If
 
 
-                        ' X = -GaugeLineWeb2 + (GaugeLineWeb2 - GaugeLineWeb1) / 2 =
-                        ' -(GaugeLineWeb1 + GaugeLineWeb2) / 2, the middle of the bolt group (-70
-                        ' for 100 and 40). When the secondary also gets a countersunk pack plate
-                        ' and is not a WCP, this plate moves out by one more PackPlatePrec.
+                        ' X = GaugeLineWeb2 - (GaugeLineWeb2 - GaugeLineWeb1) / 2 =
+                        ' (GaugeLineWeb1 + GaugeLineWeb2) / 2, the middle of the bolt group (70
+                        ' for 100 and 40) up from the trimmer's bottom. When the secondary also
+                        ' gets a countersunk pack plate and is not a WCP, this plate moves out by
+                        ' one more PackPlatePrec.
                         If TempUseCSKBoltSec = True And Not WCPExist Then
-                            PlacementPlateDs.Create(-CleatMatch.GaugeLineWeb2 + (CleatMatch.GaugeLineWeb2 - CleatMatch.GaugeLineWeb1) / 2.0, -(CleatMatch.CltGuageLineFlang + CleatMatch.SecMemThick + PackPlatePrec), PlatePosiW)
+                            PlacementPlateDs.Create(CleatMatch.GaugeLineWeb2 - (CleatMatch.GaugeLineWeb2 - CleatMatch.GaugeLineWeb1) / 2.0, -(CleatMatch.CltGuageLineFlang + CleatMatch.SecMemThick + PackPlatePrec), PlatePosiW)
                         Else
-                            PlacementPlateDs.Create(-CleatMatch.GaugeLineWeb2 + (CleatMatch.GaugeLineWeb2 - CleatMatch.GaugeLineWeb1) / 2.0, -(CleatMatch.CltGuageLineFlang + CleatMatch.SecMemThick), PlatePosiW)
+                            PlacementPlateDs.Create(CleatMatch.GaugeLineWeb2 - (CleatMatch.GaugeLineWeb2 - CleatMatch.GaugeLineWeb1) / 2.0, -(CleatMatch.CltGuageLineFlang + CleatMatch.SecMemThick), PlatePosiW)
                         End If
 
 
@@ -1783,9 +1784,9 @@ WeldStrategy:
                             End If
 
                             If TempUseCSKBoltMain = True Then
-                                PlacementPlateDs.Create(-CleatMatch.GaugeLineWeb2 + (CleatMatch.GaugeLineWeb2 - CleatMatch.GaugeLineWeb1) / 2.0, CleatMatch.CltGuageLineWeb + PackPlatePrec, PlatePosiW)
+                                PlacementPlateDs.Create(CleatMatch.GaugeLineWeb2 - (CleatMatch.GaugeLineWeb2 - CleatMatch.GaugeLineWeb1) / 2.0, CleatMatch.CltGuageLineWeb + PackPlatePrec, PlatePosiW)
                             Else
-                                PlacementPlateDs.Create(-CleatMatch.GaugeLineWeb2 + (CleatMatch.GaugeLineWeb2 - CleatMatch.GaugeLineWeb1) / 2.0, CleatMatch.CltGuageLineWeb, PlatePosiW)
+                                PlacementPlateDs.Create(CleatMatch.GaugeLineWeb2 - (CleatMatch.GaugeLineWeb2 - CleatMatch.GaugeLineWeb1) / 2.0, CleatMatch.CltGuageLineWeb, PlatePosiW)
                             End If
 
 

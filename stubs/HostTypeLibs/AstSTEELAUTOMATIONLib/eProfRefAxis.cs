@@ -3,7 +3,7 @@
 // share a value.
 namespace AstSTEELAUTOMATIONLib
 {
-    /// <summary>Reference axis of a profile: the point of the cross section that lies on the system line. 9 centre (of an angle its centre of gravity; a beam's axis until one is set), 0 the middle of the top face (as 2: the axis 013's floor beams are set to under a coordinate system raised to their top, and the point 022 reads as a member's reference axis), 1 top left, 2 top centre, 3 top right, 4 middle left (+y), 5 middle right (-y), 6 bottom left, 7 bottom centre, 8 bottom right (z is the height direction, y the width); the rest as named. The gusset modules read an angle's points by these names: its heel (lower left: eKLowLeft, ipRA_MxyzR, eRef_FaceTop, eProfRefAxis_Beg), the centre (ipRA_MxyzL, eRef_FaceBottom, eProfRefAxis_ResAxRight), the end of the upright leg (upper left: ipRA_M_RxyzR, eRef_TopLeft) and of the flat leg (lower right: ipRA_M_RxyzL, eRef_BottomRight); eProfRefIndex_1/5/7/9 read like a keypad: upper left, centre, lower left, lower right. 022's base cleat stands its cleat on epaAttachLine, the lower right, so the cleat reaches from the member's end to the bolts into it and into the fixing.</summary>
+    /// <summary>Reference axis of a profile: the point of the cross section that lies on the system line. 9 centre (of an angle its centre of gravity; a beam's axis until one is set), 0 the middle of the top face (as 2: the axis 013's floor beams are set to under a coordinate system raised to their top, and the point 022 reads as a member's reference axis), 1 top left, 2 top centre, 3 top right, 4 middle left (+y), 5 middle right (-y), 6 bottom left, 7 bottom centre, 8 bottom right (z is the height direction, y the width); the rest as named. The gusset modules read an angle's points by these names: its heel (lower left: eKLowLeft, ipRA_MxyzR, eRef_FaceTop, eProfRefAxis_Beg), the centre (ipRA_MxyzL, eRef_FaceBottom, eProfRefAxis_ResAxRight), the end of the upright leg (upper left: ipRA_M_RxyzR, eRef_TopLeft) and of the flat leg (lower right: ipRA_M_RxyzL, eRef_BottomRight); eProfRefIndex_1/5/7/9 read like a keypad: upper left, centre, lower left, lower right. 022's trimmer rules stand their cleats on the point they read on the trimmer or member: the single trimmer's gpWebRollerFlange and the base cleat's epaAttachLine the lower right (a channel's web side, the cleat reaching from it to the bolts into the main member), the double's profMIDDLEfree the lower left (its angle cleats' heel).</summary>
     public enum eProfRefAxis
     {
         kRefAxisCenter = 9,
@@ -94,7 +94,7 @@ namespace AstSTEELAUTOMATIONLib
         eTopLeftCorner = 1,
         eTopOutside = 2,
         eUpperLeft = 1,
-        gpWebRollerFlange = 7,
+        gpWebRollerFlange = 8,
         HWebEnd = 128,
         ipRA_M_L = 4,
         ipRA_M_LR = 129,
@@ -124,7 +124,7 @@ namespace AstSTEELAUTOMATIONLib
         PROFILE_REF_AXIS_ALIGN_TO_DATUM_LINE = 137,
         PROFILE_REF_AXIS_ALIGN_TO_RIGHT_FLANGE_AXIS = 5,
         ProfMachineCS_OS = 138,
-        profMIDDLEfree = 7,
+        profMIDDLEfree = 6,
         PROFREF_BOT_CENTER = 7,
         PROFREF_BOTTOMLEFTFLANGE_CENTER = 6,
         PROFREF_BOTTOMRIGHTFLANGE_CENTER = 8,

@@ -9,7 +9,7 @@ Imports a = AstSTEELAUTOMATIONLib
 ''' reads the accessories data of the purlin standard; the derived rules then create the restraints.
 ''' The roof system: y up the slope, z the roof normal pointing up, x = y × z along the purlins; the
 ''' rafters are ordered so that the second lies on the positive x side of the first, on whose centre
-''' line the origin lies, under the lowest purlin.
+''' line the origin lies, under the lowest purlin (on a cantilever reaching to -x: at the reach's tip).
 ''' </summary>
 Public MustInherit Class RoofAntiSagBase1
     Inherits ColdRolledRoofRuleBase
@@ -587,13 +587,16 @@ Public MustInherit Class RoofAntiSagBase1
 
         Dim FirstCentre As d.Point3d = GeometryHelpers.CrossSectionCentre(m_Rafter1, a.eBeamEnd.kStart)
         m_RoofBaySpan = 0.0
+        Dim Reach As Double = 0.0
         If IsCantilever Then
-            ' The reach of the purlins beyond the rafter, on either side.
+            ' The farthest reach of the purlins beyond the rafter, on either side (negative on -x).
             For Each Purlin As a.StraightBeam In Selected
                 For Each PurlinEnd As d.Point3d In New d.Point3d() {Purlin.StartPoint, Purlin.EndPoint}
-                    m_RoofBaySpan = Math.Max(m_RoofBaySpan, Math.Abs(PurlinEnd.Subtract(FirstCentre).DotProduct(XAxis)))
+                    Dim Along As Double = PurlinEnd.Subtract(FirstCentre).DotProduct(XAxis)
+                    If Math.Abs(Along) > Math.Abs(Reach) Then Reach = Along
                 Next
             Next
+            m_RoofBaySpan = Math.Abs(Reach)
         Else
             Dim Span As Double = GeometryHelpers.CrossSectionCentre(m_Rafter2, a.eBeamEnd.kStart).Subtract(FirstCentre).DotProduct(XAxis)
             If Span < 0 Then
@@ -611,13 +614,14 @@ Public MustInherit Class RoofAntiSagBase1
         m_SystemCS.YAxis = YAxis
         m_SystemCS.ZAxis = ZAxis
         ' The origin: the lowest purlin's centre line where it crosses the first rafter, lowered by
-        ' half the purlin depth onto the rafter.
+        ' half the purlin depth onto the rafter. The set-outs run toward +x from it, so a cantilever
+        ' reaching to -x has it at the tip of the reach.
         Dim Lowest As a.StraightBeam = Selected(0)
         For Each Purlin As a.StraightBeam In Selected
             If Purlin.StartPoint.Subtract(Lowest.StartPoint).DotProduct(YAxis) < 0 Then Lowest = Purlin
         Next
         Dim Origin As d.Point3d = GeometryHelpers.CrossSectionCentre(Lowest, a.eBeamEnd.kStart)
-        Origin.Add(VectorAlong(XAxis, FirstCentre.Subtract(Origin).DotProduct(XAxis)))
+        Origin.Add(VectorAlong(XAxis, FirstCentre.Subtract(Origin).DotProduct(XAxis) + Math.Min(Reach, 0.0)))
         Origin.Add(VectorAlong(ZAxis, -Lowest.getProfType().getGeometricalData(a.eProfCommonData.kProfHeight) / 2.0))
         m_SystemCS.Origin = Origin
     End Sub

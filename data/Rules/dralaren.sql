@@ -22,7 +22,11 @@ INSERT INTO UK_SPT_CR_Accessories_Stds VALUES
     ('114', 'ZenreNia_Z200', 'Roof_MonoPitch', 'Restrained', '2', 'ZenreNia_Z200_RS', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'RS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
     ('115', 'ZenreNia_Z200', 'Roof_MonoPitch', 'NonRestrained', '2', 'ZenreNia_Z200_NR', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'NS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
     ('116', 'ZenreNia_Z200', 'Roof_Tiled', 'NonRestrained', '2', 'ZenreNia_Z200_NR', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'NS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
-    ('117', 'ZenreNia_Z200', 'Roof_Cantilever', 'Restrained', '2', 'ZenreNia_Z200_RS', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'RS', 'NR', 0, 'ZenreNia_Z200_NR', '');
+    ('117', 'ZenreNia_Z200', 'Roof_Cantilever', 'Restrained', '2', 'ZenreNia_Z200_RS', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'RS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
+    ('118', 'ZenreNia_Z200', 'Roof_Cantilever', 'NonRestrained', '2', 'ZenreNia_Z200_NR', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'NS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
+    ('119', 'ZenreNia_Z200', 'Roof_Standard', 'RigidFixStrut', '1', 'ZenreNia_Z200_NR', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'NS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
+    ('120', 'ZenreNia_Z200', 'Roof_Standard', 'RigidFixStrut', '2', 'ZenreNia_Z200_NR', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'NS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
+    ('121', 'ZenreNia_Z200', 'Roof_MonoPitch', 'RigidFixStrut', '2', 'ZenreNia_Z200_NR', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'NS', 'NR', 0, 'ZenreNia_Z200_NR', '');
 
 -- Struts of the side-rail systems: sag bar tube, angle strut, vertical cold-rolled rail (VCR),
 -- wide-face channel post (WCP), C section post, rigid-fix strut, top hats (wide and narrow face)

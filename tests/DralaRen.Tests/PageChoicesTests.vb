@@ -12,7 +12,8 @@ Public Class PageChoicesTests
         Dim Members As List(Of StraightBeamClass) = Model.Roof(6000, 4)
         Using Box As New MessageAnswers
             For Each Choice As String() In {New String() {"SagBarType", "Threaded"}, New String() {"RoofCladdingType", "NonRestrained"}, _
-                                           New String() {"RoofCondition", "MonoPitch"}, New String() {"RoofCondition", "Tiled"}}
+                                           New String() {"RoofCladdingType", "RigidFixStrut"}, New String() {"RoofCondition", "MonoPitch"}, _
+                                           New String() {"RoofCondition", "Tiled"}}
                 Dim Rule As New ZenreNiaRoofAntiSag
                 Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2), eUIErrorCodes.InputAbort, eUIErrorCodes.InputAbort)
                 Model.Change(Joint, Rule, Choice(0), Choice(1))
@@ -22,6 +23,21 @@ Public Class PageChoicesTests
             ' Over a single rafter the purlins cantilever: threaded sag bars at half their reach.
             Dim Cantilever As JointClass = Model.Place(New ZenreNiaRoofAntiSag, Members(0), eUIErrorCodes.SelectionCancel, Model.Picks(Members.Skip(3)), Members(2), eUIErrorCodes.InputAbort, eUIErrorCodes.InputAbort)
             Assert.Equal({3000.0}, Model.Created(Cantilever, "Cold_Rolled_Tie").Select(Function(t) t.StartPoint.x).Distinct())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RigidFixCantileverReachingToMinusXGetsItsStrutsHalfWayAlongTheReach()
+        Dim Members As List(Of StraightBeamClass) = Model.Roof(6000, 4)
+        ' Over the rafter at x = 6000 alone the purlins reach 6000 toward -x.
+        Dim Rule As New ZenreNiaRoofAntiSag
+        Rule.CladdingType = "RigidFixStrut"
+        Using Box As New MessageAnswers
+            Dim Joint As JointClass = Model.Place(Rule, Members(1), eUIErrorCodes.SelectionCancel, Model.Picks(Members.Skip(3)), eUIErrorCodes.InputAbort, eUIErrorCodes.InputAbort)
+            ' Rigid-fix cladding on a cantilever is not restrained: a strut in each of the three purlin
+            ' gaps, bolted to the purlins at half the reach.
+            Assert.Equal(3, Model.Created(Joint, "Cold_Rolled_Strut").Count)
+            Assert.Equal({3000.0}, Joint.Construction.OfType(Of BoltClass).Select(Function(b) Math.Round(b.cs.Origin.x)).Distinct())
         End Using
     End Sub
 

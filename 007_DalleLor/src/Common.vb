@@ -191,7 +191,9 @@ ExitLine:
             AcmBeamEndCS = SagBar.getSysCSStart
             AcmBeamEndCS.RotateCSAroundY(Math.PI)
         Else
+            ' The end's system looks back into the bar as the start's does, so it is turned the same way.
             AcmBeamEndCS = SagBar.getSysCSEnd
+            AcmBeamEndCS.RotateCSAroundY(Math.PI)
         End If
         GeometryHelpers.SetMirrCS(SagBar, AcmBeamEndCS)
         ' Moves the working origin 32 units back along the end X axis. The notch coordinates and

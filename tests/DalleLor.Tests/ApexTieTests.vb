@@ -49,6 +49,28 @@ Public Class ApexTieTests
         Assert.NotEmpty(Joint.Construction.OfType(Of BeamContourNotchClass))
     End Sub
 
+    ''' <summary>
+    ''' Each end tie (75 long) gets the sag bar's end detail at its purlin end, as a sag bar's start
+    ''' gets it: cut 32 back into the bar, its notch from 23.5 beyond the end to 42 into the bar.
+    ''' </summary>
+    <Fact>
+    Public Sub EndTiesAreCutAndNotchedBackIntoTheBarAtThePurlin()
+        Dim Members As List(Of StraightBeamClass) = Model.Apex("Mivira", 6000, "MINELIA TIE12")
+        Dim Joint As JointClass = Model.Place(New ApexTieMinelia, Members(0), Members(1), eUIErrorCodes.SelectionCancel, Members(2), Members(3))
+        Dim Legs As List(Of StraightBeamClass) = Joint.Construction.OfType(Of StraightBeamClass).Where(Function(b) Math.Abs(b.StartPoint.z - b.EndPoint.z) >= 1).ToList()
+        Assert.Equal(2, Legs.Count)
+        For Each Leg As StraightBeamClass In Legs
+            Dim Along As Vector3d = Leg.EndPoint.Subtract(Leg.StartPoint)
+            Along.Normalize()
+            ' How far a point lies into the bar from its end.
+            Dim Into As Func(Of Point3d, Double) = Function(P) Math.Round(Leg.EndPoint.Subtract(P).DotProduct(Along), 2)
+            Assert.Equal(32.0, Into(Leg.PhysicalCSEnd.Origin))
+            Dim Notch As BeamContourNotchClass = Joint.Construction.OfType(Of BeamContourNotchClass).Single(Function(N) N.Owner Is Leg)
+            Dim Depths As List(Of Double) = CType(Notch.Contour, AugPolygon3dClass).Vertices.Cast(Of Point3d).Select(Into).ToList()
+            Assert.Equal({-23.5, 42.0}, {Depths.Min, Depths.Max})
+        Next
+    End Sub
+
     <Fact>
     Public Sub TiePositionsFollowThePlacementChosenOnThePage()
         Dim Members As List(Of StraightBeamClass) = Model.Apex("Mivira", 6000, "MINELIA TIE12")

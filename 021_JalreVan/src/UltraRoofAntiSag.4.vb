@@ -384,8 +384,11 @@ Partial Public Class UltraRoofAntiSag
         Dim P0, P1, P2, P3, P4, P5, P6 As Point3d
         Dim plane As DSCGEOMCOMLib.plane
 
-        ' Works in the tie-end CS, moved by offset along its X axis.
+        ' Works in the tie-end CS, moved by offset along its X axis. The end's looks back into the
+        ' tie; the start's is turned to look out of it, so the mirrored contours below both reach
+        ' past their purlin hole and the tie's two ends come out alike.
         cs.setFrom(tie.getSysCSAt(bEnd))
+        If bEnd = eBeamEnd.BeamStart Then cs.RotateCSAroundY(Math.PI)
 
         Dim vector As Vector3d = New Vector3d
         vector.Create(offset, 0, 0)

@@ -548,9 +548,10 @@ Partial Public Class UltraRoofAntiSag
         ResultObjects.Add(TopSRSRight)
         '--------------------L't FCD
         CS3dForSRSBottomCleat.setFrom(SRSLeft.getSysCSStart)
-        ' Strut holes sit back from the strut start by EndGap + CSRotation + RailThickness. They
-        ' are moved along X by the same Offset minus height as the strut.
-        Vec.Create((StrutData.EndGap + StrutData.CSRotation + RailThickness) * -1, 0, 0)
+        ' Strut holes sit in from the strut start by EndGap + CSRotation + RailThickness (from the
+        ' end by EndGap + CSRotation, its system looking back into the strut). They are moved
+        ' along X by the same Offset minus height as the strut.
+        Vec.Create(StrutData.EndGap + StrutData.CSRotation + RailThickness, 0, 0)
 
         CS3dForSRSBottomCleat.TranslateCS(Vec)
 

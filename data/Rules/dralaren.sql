@@ -56,6 +56,11 @@ INSERT INTO UK_SPT_CR_Accessories_EavesBrace VALUES
     ('ZN_APEX200_N', 'ZenreNia_Apex200', 'NonRestrained', 'TIE_L120', 25, 50, 12, 30, 12, 70, 35,
      'CLEAT_L100', 10, 170, 70, 12, 35, 40, 'CLEAT_L100', 10, 170, 12, 35, 40, 'STIFF_L80', 180, 10, '', 0, 0);
 
+-- The angles a diagonal brace may make with the rails or purlins (degrees), as 018's copy has them.
+ALTER TABLE UK2_DFT_ZenreNiaCRAccessories ADD COLUMN MinAngleOfDiagonalBrace REAL;
+ALTER TABLE UK2_DFT_ZenreNiaCRAccessories ADD COLUMN MaxAngleOfDiagonalBrace REAL;
+UPDATE UK2_DFT_ZenreNiaCRAccessories SET MinAngleOfDiagonalBrace = 27.5, MaxAngleOfDiagonalBrace = 47.5 WHERE Name = 'Default';
+
 -- The inputs the template rows give the side-rail and vertical-rail rules.
 ALTER TABLE UK2_TPT_ZenreNiaSideAntiSag ADD COLUMN SideRailRestraintType TEXT;
 ALTER TABLE UK2_TPT_ZenreNiaSideAntiSag ADD COLUMN SideRailCladdingType TEXT;

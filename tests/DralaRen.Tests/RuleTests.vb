@@ -118,6 +118,22 @@ Public Class RuleTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SideRailLevelTickedOnThePageGetsAngleBracesWithinTheDefaultAngles()
+        Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
+        Dim Rule As New ZenreNiaSideRailAntiSagNew
+        Using Box As New MessageAnswers
+            Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2))
+            Model.Change(Joint, Rule, "DiagonalBraceUseDesingRule", 0)
+            Model.Change(Joint, Rule, "DiagonalBraceRailLevels", "2,")
+            ' The braces from the second rail to the third, at about 32 degrees, lie between 27.5 and 47.5.
+            Assert.Equal({27.5, 47.5}, {Rule.MinAngleOfDiagonalBrace, Rule.MaxAngleOfDiagonalBrace})
+            Assert.Empty(Box.Messages)
+            Dim Braces As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Tie").Where(Function(b) Math.Abs(b.EndPoint.x - b.StartPoint.x) > 1000).ToList()
+            Assert.Equal({"L80x80x8", "L80x80x8"}, Braces.Select(Function(b) b.SectionName))
+        End Using
+    End Sub
+
     Private Shared Function PlaceColumn(ByVal Rule As ZenreNiaVCRatColumn) As JointClass
         Dim Members As List(Of StraightBeamClass) = Model.Column(3)
         Return Model.Place(Rule, Members(0), Model.Picks(Members.Skip(1).Take(3)), Model.Picks(Members.Skip(4).Take(3)), Members(7), Members(8))

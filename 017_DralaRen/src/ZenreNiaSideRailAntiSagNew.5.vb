@@ -33,6 +33,8 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
         vec.Multiply(-1.0)
         beamCornerStart.Add(vec)
         coldFormedCS.setFrom(cs)
+        ' The end system looks back into tophat1 with its z reversed; turned back, the sleeve's section lies as the top hat's.
+        coldFormedCS.RotateCSAroundY(Math.PI)
         Dim tophatCleat As StraightBeam = Me.ThisJoint.CreateStraightBeam(tophatData.Cleat.ClassName, tophatData.Cleat.SectionName, m_TopHatSleeveRole, beamNewPosEnd, beamCornerStart, coldFormedCS)
         tophatCleat.SetBeamRefAxis(eProfRefAxis.rrUTopFlange)
         tophatCleat.Material = Me.TopHatSleeveMaterial

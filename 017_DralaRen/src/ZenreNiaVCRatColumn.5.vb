@@ -45,6 +45,8 @@ Partial Public Class ZenreNiaVCRatColumn
 
         Dim cs As Dsc.CS3d = New Dsc.CS3d
         cs.setFrom(origCS)
+        ' The end system looks back into tophat1 with its z reversed; turned back, the sleeve's section lies as the top hat's.
+        cs.RotateCSAroundY(Math.PI)
         Dim newtophat As Ast.StraightBeam = ThisJoint.CreateStraightBeam(tophatData.Cleat.ClassName, _
             tophatData.Cleat.SectionName, m_TopHatSleeveRole, pnt1, pnt2, cs)
         newtophat.SetBeamRefAxis(Ast.eProfRefAxis.eProfRefAxisMiddle_CenterOfGravity)

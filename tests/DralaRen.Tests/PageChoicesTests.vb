@@ -56,7 +56,36 @@ Public Class PageChoicesTests
             Next
             ' Top hats from below the first rail up to the eaves beam.
             Assert.Equal(6602.0, Model.Created(Joint, "Cold_Rolled_Tie").Max(Function(t) t.EndPoint.z))
+            ' The sleeve over their joint lies as they do.
+            Dim Sleeve As StraightBeamClass = Model.Created(Joint, "Cold_Rolled_Tie").Single(Function(b) b.SectionName = "C23220")
+            Assert.All(Model.Created(Joint, "Cold_Rolled_Tie").Where(Function(b) b IsNot Sleeve), Sub(t) Assert.True(t.cs.ZAxis.IsCodirectionalWith(Sleeve.cs.ZAxis)))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub TopHatsAtAColumnAreJoinedByASleeveLyingAsTheyDoWithABoltIntoEach()
+        Dim Members As List(Of StraightBeamClass) = Model.Column(3)
+        ' Both eaves beams' outer faces flush with the rails' (y = -297), where the top hats' probe runs.
+        Members(7) = Model.Beam("CR_EB", "EB20220", {150, -243, 6501}, {-6000, -243, 6501})
+        Members(8) = Model.Beam("CR_EB", "EB20220", {-150, -243, 6501}, {6000, -243, 6501})
+        Dim Rule As New ZenreNiaVCRatColumn
+        Dim Joint As JointClass = Model.Place(Rule, Members(0), Model.Picks(Members.Skip(1).Take(3)), Model.Picks(Members.Skip(4).Take(3)), Members(7), Members(8))
+        Using Box As New MessageAnswers
+            Model.Change(Joint, Rule, "UseTopHat", 1)
+            Assert.Empty(Box.Messages)
+        End Using
+        ' Two top hats up to the eaves beam, and the sleeve over their joint with its section as theirs.
+        Dim Parts As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Tie")
+        Dim Sleeve As StraightBeamClass = Parts.Single(Function(b) b.SectionName = "C23220")
+        Dim TopHats As List(Of StraightBeamClass) = Parts.Where(Function(b) b IsNot Sleeve).ToList()
+        Assert.Equal(2, TopHats.Count)
+        Assert.All(TopHats, Sub(t) Assert.True(t.cs.ZAxis.IsCodirectionalWith(Sleeve.cs.ZAxis) AndAlso t.cs.YAxis.IsCodirectionalWith(Sleeve.cs.YAxis)))
+        ' Each joint bolt lies in its top hat, clear of the gap between them.
+        For Each TopHat As StraightBeamClass In TopHats
+            Dim Bolt As BoltClass = Joint.Construction.OfType(Of BoltClass).First(Function(b) b.ConnectedParts.Contains(TopHat) AndAlso b.ConnectedParts.Contains(Sleeve))
+            Dim Body As Extents = TopHat.getAstModeler().GeomExtens
+            Assert.InRange(Bolt.cs.Origin.z, Body.MinPoint.z + 10, Body.MaxPoint.z - 10)
+        Next
     End Sub
 
 End Class

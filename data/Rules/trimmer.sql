@@ -73,11 +73,11 @@ INSERT INTO UK2_TPT_TrimmerConnection_Single (Name, MainMember, SecondaryMember,
     ('Z23220_C23220', 'CR_Z#Z23220', 'CR_C#C23220', 'Enddiststd', 10, 35, 0, 0, 0, 'AutoformOut', 'TypeP',
     1, 'Angle equal', 'L100x100x10', 0, 0, 50, 55, 55, 35, 35, 0);
 INSERT INTO UK2_TPT_TrimmerConnection_Double (Name, MainMember, SecondaryMember1, SecondaryMember2, SecEndSetout,
-    Clearance, EndDist, SecEndSetout2, Clearance2, EndDist2, StandardCleat, TrimmerCleatClass, TrimmerCleatSize)
+    Clearance, EndDist, SecEndSetout2, Clearance2, EndDist2, StandardCleat, TrimmerCleatClass, TrimmerCleatSize, AutoFormDirection)
     VALUES ('Z20216_C20216_C20216', 'Z20216', 'C20216', 'C20216', 'Enddiststd', 10, 30,
-    'Enddiststd', 10, 30, 1, 'Angle equal', 'L80x80x8'),
+    'Enddiststd', 10, 30, 1, 'Angle equal', 'L80x80x8', 'AutoformOut'),
     ('Z23220_C23220_C23220', 'Z23220', 'C23220', 'C23220', 'Enddiststd', 10, 35,
-    'Enddiststd', 10, 35, 1, 'Angle equal', 'L100x100x10');
+    'Enddiststd', 10, 35, 1, 'Angle equal', 'L100x100x10', 'AutoformOut');
 INSERT INTO UK2_TPT_TrimmerConnection_BaseCleat (Name, MainMember, SecEndSetout, Clearance, EndDist_Base, StandardCleat,
     TrimmerBaseCleatClass, TrimmerBaseCleatSize, FixingBoltType, FixingBoltGrade, FixingBoltDiameter, FixingBoltLength, AutoFormDirection)
     VALUES ('C20216', 'CR_C#C20216', 'Enddiststd', 10, 30, 1, 'Angle equal', 'L80x80x8', 'Standard', '8.8', 12, 30, 'AutoformOut'),

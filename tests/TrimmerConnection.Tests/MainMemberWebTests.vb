@@ -30,4 +30,44 @@ Partial Public Class TrimmerTests
             Next
         Next
     End Sub
+    ''' <summary>
+    ''' The single trimmer's cleat lies inside the channel with its leg on the web: the trimmer
+    ''' bolts run through the web (1.6) straight into the leg (8).
+    ''' </summary>
+    <Fact>
+    Public Sub TheSingleTrimmersBoltsRunThroughItsWebIntoTheCleat()
+        Dim Trimmer As StraightBeamClass = Beam("CR_C", "C20216", 50, 4000)
+        Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnection, 2, New Object() {Main(), Trimmer})
+        Assert.True(Closed(Bolts(Joint).Single(Function(B) B.ConnectedParts.Contains(Trimmer)), Trimmer, Assert.Single(Parts(Joint, "L80x80x8"))))
+    End Sub
+
+    ''' <summary>
+    ''' The double's trimmer bolts run through each trimmer's web into its cleat's leg, and the
+    ''' main member's bolts through one cleat, the Z's web and the other cleat.
+    ''' </summary>
+    <Fact>
+    Public Sub TheDoublesBoltsRunThroughTheWebsIntoTheCleats()
+        Dim MainMember As StraightBeamClass = Main()
+        Dim Trimmers As StraightBeamClass() = {Beam("CR_C", "C20216", 50, 4000), Beam("CR_C", "C20216", -4000, -50)}
+        Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnectionDouble, 2, New Object() {MainMember, Trimmers(0), Trimmers(1)})
+        Dim Cleats As List(Of StraightBeamClass) = Parts(Joint, "L80x80x8")
+        For Each Trimmer As StraightBeamClass In Trimmers
+            Dim Bolt As BoltClass = Bolts(Joint).Single(Function(B) B.ConnectedParts.Contains(Trimmer))
+            Assert.True(Closed(Bolt, Trimmer, Cleats.Single(Function(C) Bolt.ConnectedParts.Contains(C))))
+        Next
+        Assert.True(Closed(Bolts(Joint).Single(Function(B) B.ConnectedParts.Contains(MainMember)), Cleats(0), MainMember, Cleats(1)))
+    End Sub
+
+    ''' <summary>
+    ''' The base cleat stands on the back of the member's web at its end: the member bolts run
+    ''' through the web into the cleat's leg, at either end and with the cleat swapped.
+    ''' </summary>
+    <Fact>
+    Public Sub TheBaseCleatsBoltsRunThroughTheMembersWebIntoTheCleat()
+        For Each Swap As Boolean In {False, True}
+            Dim Member As StraightBeamClass = Beam("CR_C", "C20216", 0, 4000)
+            Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnectionBaseCleat, 2, New Object() {New AstUIPick(Member, Pt(3000, 3900, 2899))}, "SwapCleatSide", Swap)
+            Assert.True(Closed(Bolts(Joint).Single(Function(B) B.ConnectedParts.Contains(Member)), Member, Assert.Single(Parts(Joint, "L80x80x8"))))
+        Next
+    End Sub
 End Class

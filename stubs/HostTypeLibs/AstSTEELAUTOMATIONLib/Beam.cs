@@ -217,6 +217,10 @@ namespace AstSTEELAUTOMATIONLib
                 case 6: return new[] { b, -h };
                 case 7: return new[] { 0.0, -h };
                 case 8: return new[] { -b, -h };
+                // The member's own axis, as 022's base cleat reads it: the back of a channel's web at its top.
+                case (int)eProfRefAxis.eRefAxis: return new[] { m_section.IsChannel ? -b : 0.0, h };
+                // The bottom flange: of an angle the free edge of its flat leg.
+                case (int)eProfRefAxis.eProfBottomFlange: return new[] { m_section.IsAngle ? b : 0.0, -h };
                 case 9:
                     if (!m_section.IsAngle)
                         goto default;

@@ -3,7 +3,7 @@
 // share a value.
 namespace AstSTEELAUTOMATIONLib
 {
-    /// <summary>Reference axis of a profile: the point of the cross section that lies on the system line. 9 centre (of an angle its centre of gravity; a beam's axis until one is set), 0 the middle of the top face (as 2: the axis 013's floor beams are set to under a coordinate system raised to their top, and the point 022 reads as a member's reference axis), 1 top left, 2 top centre, 3 top right, 4 middle left (+y), 5 middle right (-y), 6 bottom left, 7 bottom centre, 8 bottom right (z is the height direction, y the width); the rest as named. The gusset modules read an angle's points by these names: its heel (lower left: eKLowLeft, ipRA_MxyzR, eRef_FaceTop, eProfRefAxis_Beg), the centre (ipRA_MxyzL, eRef_FaceBottom, eProfRefAxis_ResAxRight), the end of the upright leg (upper left: ipRA_M_RxyzR, eRef_TopLeft) and of the flat leg (lower right: ipRA_M_RxyzL, eRef_BottomRight); eProfRefIndex_1/5/7/9 read like a keypad: upper left, centre, lower left, lower right. 022's trimmer rules stand their cleats on the point they read on the trimmer or member: the single trimmer's gpWebRollerFlange and the base cleat's epaAttachLine the lower right (a channel's web side, the cleat reaching from it to the bolts into the main member), the double's profMIDDLEfree the lower left (its angle cleats' heel).</summary>
+    /// <summary>Reference axis of a profile: the point of the cross section that lies on the system line. 9 centre (of an angle its centre of gravity; a beam's axis until one is set), 0 the middle of the top face (as 2: the axis 013's floor beams are set to under a coordinate system raised to their top), 1 top left, 2 top centre, 3 top right, 4 middle left (+y), 5 middle right (-y), 6 bottom left, 7 bottom centre, 8 bottom right (z is the height direction, y the width); the rest as named. An angle's heel is its lower right, on the side where a channel's web stands (Stress/IProfType.Stress.cs). 022's trimmer rules stand their angle cleats on the web's back at the bottom flange, the lower right of either section: the single trimmer reads gpWebRollerFlange and the double profMIDDLEfree on the trimmer, moves in by the web's thickness and stands the cleat's heel there, the base cleat stands its cleat on epaAttachLine; eRefAxis, the member's own axis the base cleat reads, is the back of a channel's web at its top (else the middle of the top face); eProfBottomFlange is of an angle the free edge of its flat leg, as 017's rigid-fix strut cleats stand with the strut a leg's length on, else the middle of the bottom face. The gusset modules read an angle's box corners (lower left: eKLowLeft, ipRA_MxyzR, eRef_FaceTop, eProfRefAxis_Beg; upper left: ipRA_M_RxyzR, eRef_TopLeft; lower right: ipRA_M_RxyzL, eRef_BottomRight) and its centre (ipRA_MxyzL, eRef_FaceBottom, eProfRefAxis_ResAxRight); eProfRefIndex_1/5/7/9 read like a keypad: upper left, centre, lower left, lower right.</summary>
     public enum eProfRefAxis
     {
         kRefAxisCenter = 9,
@@ -57,7 +57,7 @@ namespace AstSTEELAUTOMATIONLib
         ePRA_ZPos = 2,
         ePRA_ZPosition = 2,
         epraFlange = 111,
-        eProfBottomFlange = 7,
+        eProfBottomFlange = 145,
         eProfOPPOSITEWEBAXIS = 112,
         eProfRefAxis_6 = 113,
         eProfRefAxis_Around = 114,
@@ -83,7 +83,7 @@ namespace AstSTEELAUTOMATIONLib
         eRef_MiddleWebBottom = 7,
         eRef_MiddleWebTop = 2,
         eRef_TopLeft = 1,
-        eRefAxis = 0,
+        eRefAxis = 125,
         eRefAxis_UpperLeft = 1,
         eRefAxis_Web = 126,
         eRefAxisCenterCenter = 9,
@@ -124,7 +124,7 @@ namespace AstSTEELAUTOMATIONLib
         PROFILE_REF_AXIS_ALIGN_TO_DATUM_LINE = 137,
         PROFILE_REF_AXIS_ALIGN_TO_RIGHT_FLANGE_AXIS = 5,
         ProfMachineCS_OS = 138,
-        profMIDDLEfree = 6,
+        profMIDDLEfree = 8,
         PROFREF_BOT_CENTER = 7,
         PROFREF_BOTTOMLEFTFLANGE_CENTER = 6,
         PROFREF_BOTTOMRIGHTFLANGE_CENTER = 8,

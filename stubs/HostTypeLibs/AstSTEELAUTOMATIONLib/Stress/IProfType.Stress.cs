@@ -54,6 +54,7 @@ namespace AstSTEELAUTOMATIONLib
         }
 
         internal bool IsAngle { get { return SectionShape == Shape.Angle; } }
+        internal bool IsChannel { get { return SectionShape == Shape.Channel; } }
 
         /// <summary>The outer contour of the section; with countFillets the root fillets of I sections
         /// are followed by short chords.</summary>
@@ -93,14 +94,14 @@ namespace AstSTEELAUTOMATIONLib
                     pts.Add(new[] { -x, y });
                     break;
                 case Shape.Angle:
-                    // Heel at +x, the bottom (the beam's lower left): the leg of length h up, the
-                    // leg of length b across.
-                    pts.Add(new[] { x, -y });
-                    pts.Add(new[] { x, y });
-                    pts.Add(new[] { x - tf, y });
-                    pts.Add(new[] { x - tf, -y + tf });
-                    pts.Add(new[] { -x, -y + tf });
+                    // Heel at -x, the bottom (the beam's lower right, where a channel's web stands):
+                    // the leg of length h up, the leg of length b across.
                     pts.Add(new[] { -x, -y });
+                    pts.Add(new[] { x, -y });
+                    pts.Add(new[] { x, -y + tf });
+                    pts.Add(new[] { -x + tf, -y + tf });
+                    pts.Add(new[] { -x + tf, y });
+                    pts.Add(new[] { -x, y });
                     break;
                 case Shape.Circle:
                     for (int i = 0; i < 72; i++)
@@ -163,9 +164,9 @@ namespace AstSTEELAUTOMATIONLib
                     break;
                 case Shape.Angle:
                     if (gauges.W1 > 0)
-                        lines.Add(ModelMath.Point(new[] { x, -y + gauges.W1, 0.0 }));
+                        lines.Add(ModelMath.Point(new[] { -x, -y + gauges.W1, 0.0 }));
                     if (gauges.W3 > 0)
-                        lines.Add(ModelMath.Point(new[] { x - gauges.W3, -y, 0.0 }));
+                        lines.Add(ModelMath.Point(new[] { -x + gauges.W3, -y, 0.0 }));
                     break;
             }
             return lines;

@@ -532,9 +532,10 @@ Partial Public Class TrimmerConnectionDouble
                         End If
 
 
-                        ' The X term equals -(GaugeLineWeb1 + GaugeLineWeb2) / 2, which centres
-                        ' the plate between the two gauge lines. Example: 60 and 140 give -100.
-                        vTrans1.Create(-CleatMatch.GaugeLineWeb2 + ((CleatMatch.GaugeLineWeb2 - CleatMatch.GaugeLineWeb1) / 2), CleatMatch.CltGuageLineWeb, inversionY)
+                        ' The X term equals (GaugeLineWeb1 + GaugeLineWeb2) / 2, which centres
+                        ' the plate between the two gauge lines, up from the trimmer's bottom.
+                        ' Example: 60 and 140 give 100.
+                        vTrans1.Create(CleatMatch.GaugeLineWeb2 - ((CleatMatch.GaugeLineWeb2 - CleatMatch.GaugeLineWeb1) / 2), CleatMatch.CltGuageLineWeb, inversionY)
                         csPack.TranslateCS(vTrans1)
 
                         Dim PackerColumn As AstSTEELAUTOMATIONLib.Role

@@ -252,4 +252,19 @@ Public Class TrimmerTests
         Assert.All(Bolts(Sunk), Sub(B) Assert.Equal("CSK", B.BoltType))
         Assert.All(Bolts(Sunk), Sub(B) Assert.Single(B.ConnectedParts.OfType(Of PlateClass)()))
     End Sub
+
+    ''' <summary>
+    ''' The double's packing plates of countersunk trimmer bolts lie about their bolts, as the
+    ''' single's do.
+    ''' </summary>
+    <Fact>
+    Public Sub TheDoublesPackingPlatesLieAboutTheirBolts()
+        Dim Trimmers As StraightBeamClass() = {Beam("CR_C", "C20216", 50, 4000), Beam("CR_C", "C20216", -4000, -50)}
+        Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnectionDouble, 2, New Object() {Main(), Trimmers(0), Trimmers(1)}, _
+                                        "UseCSKBoltSec", True, "UseCSKBoltSec2", True, "HPlateThickness", 3.0, "HPlateWidth", 60.0, "HPlateEndDistance", 25.0)
+        For Each Trimmer As StraightBeamClass In Trimmers
+            Dim Bolt As BoltClass = Bolts(Joint).Single(Function(B) B.ConnectedParts.Contains(Trimmer))
+            Assert.True(Through(Bolt, Bolt.ConnectedParts.OfType(Of PlateClass)().Single()))
+        Next
+    End Sub
 End Class

@@ -43,8 +43,8 @@ INSERT INTO UK_SPT_CR_Accessories_Stds VALUES
     ('JV15', 'Ultra_BM200C', 'Side_ScrewFix', 'CEN_1.8', '1', 'Ultra_BM200C_HDS', 'Ultra_BM200C_HDS', '3', '', 'Side_HDS', 'Side_HDS', 0, '', ''),
     ('JV9', 'Ultra_BM200C', 'Side_ScrewFix', 'Side_Tubular', '1', 'Ultra_BM200C_TS', 'Ultra_BM200C_TS', '1', '', 'Side_Tubular', 'Side_Tubular', 0, '', ''),
     ('JV10', 'Ultra_BM200C', 'Side_ScrewFix', 'Side_HDS', '1', 'Ultra_BM200C_HDS', 'Ultra_BM200C_HDS', '1', '', 'Side_HDS', 'Side_HDS', 0, '', ''),
-    ('JV11', 'Ultra_BM200C', 'Side_VR', 'None', '1', 'Ultra_BM200C_VR', '', '', '', 'Side_VR', '', 0, '', ''),
-    ('JV12', 'Ultra_BM200C', 'Side_VR', 'None', '2', 'Ultra_BM200C_VR', '', '', '', 'Side_VR', '', 0, '', ''),
+    ('JV11', 'Ultra_BM200C', 'Side_VR', 'None', '1', 'Ultra_BM200C_VR', 'Ultra_BM200C_VR', '', '', 'Side_VR', '', 0, '', ''),
+    ('JV12', 'Ultra_BM200C', 'Side_VR', 'None', '2', 'Ultra_BM200C_VR', 'Ultra_BM200C_VR', '', '', 'Side_VR', '', 0, '', ''),
     ('JV13', 'Ultra_BM200C', 'Side_VR', 'PCR_C200', '', 'Ultra_BM200C_PCR', '', '', '', 'Side_VR_PCR', '', 0, '', '');
 
 -- Sections of the rod struts beside the diagonal braces: threaded rod and tube.

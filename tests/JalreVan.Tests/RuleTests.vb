@@ -98,6 +98,25 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub SideRailAntiSagWithVerticalRailsBuildsTheRailsAndPCRMembers()
+        Dim Rule As New UltraSideRailAntiSag
+        Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
+        Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2))
+        Rule.PCRModelRoleName = "PCR"
+        Rule("SideRailSystemType").Value = "UserDefined"
+        For Line As Integer = 1 To 4
+            Rule("SettingOut" & Line).Value = 1500
+        Next
+        Using Box As New MessageAnswers
+            Model.Change(Joint, Rule, "SideRailStrutType", "VerticalRail")
+        End Using
+        ' Three strut lines 1500 apart in both rail gaps: PCR members on the outer two, a vertical rail between.
+        Assert.Equal(4, Model.Created(Joint, "PCR").Count)
+        Assert.Equal(6, Model.CreatedWithSection(Joint, "C20216").Count)
+        Assert.Equal(12, Model.CreatedWithSection(Joint, "L100x100x10").Count)
+    End Sub
+
+    <Fact>
     Public Sub VerticalRailAtColumnRunsUpTheColumnOnTheHandedSide()
         Dim Rule As New UltraVRatColumn
         Dim Joint As JointClass = PlaceColumn(Rule, "C20216")

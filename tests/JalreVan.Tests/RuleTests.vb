@@ -98,6 +98,17 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub SideRailAntiSagStrutsAreCutAtTheirOwnEnds()
+        Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
+        Dim Joint As JointClass = Model.Place(New UltraSideRailAntiSag, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2))
+        ' Each strut runs down from the upper rail: its start loses the end gap (12), its end the gap
+        ' and the lower rail's flange (13.6).
+        For Each Strut As StraightBeamClass In Model.CreatedWithSection(Joint, "C20216")
+            Assert.Equal({-12.0, -13.6}, {Math.Round(Strut.StartLengthOffset, 6), Math.Round(Strut.EndLengthOffset, 6)})
+        Next
+    End Sub
+
+    <Fact>
     Public Sub SideRailAntiSagWithVerticalRailsBuildsTheRailsAndPCRMembers()
         Dim Rule As New UltraSideRailAntiSag
         Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)

@@ -81,8 +81,9 @@ namespace AstSTEELAUTOMATIONLib
         END = 2,
         END1 = 1,
         END2 = 2,
-        END_1 = 1,
-        END_2 = 2,
+        // The one shortening that names them (021's side-rail strut) cuts END_1 at its end point, END_2 at its start.
+        END_1 = 2,
+        END_2 = 1,
         END_E = 2,
         END_END = 2,
         END_null = 0,

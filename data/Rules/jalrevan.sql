@@ -59,8 +59,8 @@ INSERT INTO UK_SPT_CR_Accessories_Struts VALUES
     ('Ultra_BM200_TS', 'ULT_TUBE', 'CLEAT_L80', 0, 10, 0, 'Round', 1, 1, 0, 100, 0, 0, 0, 0, 40, '', 1, 1, '', 12, 0, 0.5),
     ('Ultra_BM200C_HDS', 'SRS_C200', 'CLEAT_L100', 90, 12, 0, 'Round', 1, 2, 70, 170, 0, 0, 0, 0, 45, '', 1, 2, '', 12, 0, 0),
     ('Ultra_BM200C_TS', 'SRS_C200', 'CLEAT_L80', 0, 10, 0, 'Round', 1, 1, 0, 100, 0, 0, 0, 0, 40, '', 1, 1, '', 12, 0, 0.5),
-    ('Ultra_BM200C_VR', 'SRS_C200', 'CLEAT_L100', 0, 10, 0, 'Round', 1, 2, 70, 170, 20, 0, 0, 0, 45, '', 1, 2, 'CLEAT_L100', 12, 0, 0),
-    ('Ultra_BM200C_PCR', 'SRS_C200', 'CLEAT_L100', 0, 10, 0, 'Round', 1, 2, 70, 170, 20, 0, 0, 0, 45, '', 1, 2, 'CLEAT_L100', 12, 0, 0),
+    ('Ultra_BM200C_VR', 'SRS_C200', 'CLEAT_L100', 0, 10, 0, 'Round', 1, 2, 70, 170, 20, 0, 20, 0, 45, '', 1, 2, 'CLEAT_L100', 12, 0, 0),
+    ('Ultra_BM200C_PCR', 'SRS_C200', 'CLEAT_L100', 0, 10, 0, 'Round', 1, 2, 70, 170, 20, 0, 20, 0, 45, '', 1, 2, 'CLEAT_L100', 12, 0, 0),
     ('Ultra_BM200_TR', 'ULT_ROD12', 'CLEAT_L80', 0, 10, 0, 'Round', 1, 1, 0, 100, 0, 0, 0, 0, 40, '', 1, 1, '', 12, 0, 0.5);
 
 -- Diagonal braces of the roof, standard and heavy (UK_SPT_CR_Accessories_DiagBrace).

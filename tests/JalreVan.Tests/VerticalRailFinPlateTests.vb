@@ -22,10 +22,10 @@ Partial Public Class RuleTests
     Public Sub VerticalRailFinPlateBoltsStandOnePitchApart()
         Dim Members As List(Of StraightBeamClass) = Model.Column(3)
         Dim Joint As JointClass = Model.Place(New UltraVRatColumn, Members(0), Model.Picks(Members.Skip(1).Take(3)), Model.Picks(Members.Skip(4).Take(3)), Members(7), Members(8))
-        ' Each plate's two bolts 20 apart out from the column face, the outer one at the rails' face.
+        ' Each plate's two bolts 20 apart out from the column face, both within the rail's 202 depth.
         For Each Bolt As BoltClass In Joint.Construction.OfType(Of BoltClass)
             Dim Points As Point3dArray = Bolt.MidPoints
-            Assert.Equal({-297.0, -277.0}, {Math.Round(Points(0).y, 6), Math.Round(Points(1).y, 6)}.OrderBy(Function(y) y))
+            Assert.Equal({-277.0, -257.0}, {Math.Round(Points(0).y, 6), Math.Round(Points(1).y, 6)}.OrderBy(Function(y) y))
         Next
     End Sub
 End Class

@@ -656,7 +656,7 @@ Public Class TalvedexRoofApexTie
         ''''   beam 1,2
 
         origin2.setFrom(origin1)
-        ' The vector held +Lenght/2, so this makes it −Lenght. The cleat then runs from centre −
+        ' The vector held +Lenght/2, so this makes it −Lenght. The cleat then spans centre −
         ' Lenght/2 to centre + Lenght/2.
         oVector.Multiply(-2.0)
         origin2.Add(oVector)
@@ -674,8 +674,8 @@ Public Class TalvedexRoofApexTie
         m_ApexTieCleatRole = ConstructionHelpers.ConstructRole(ApexTieCleatRoleName & "#3" & CStr(m_RowCount), CType(203, eClassType), False)
         RoofAntiSagBase1.EnableBeamAttributes(m_ApexTieCleatRole)
 
-        oApexTieCleat = Me.ThisJoint.CreateStraightBeam(m_StrutData.Cleat.ClassName, m_StrutData.Cleat.SectionName, m_ApexTieCleatRole, origin2, origin1, oCTmpCS)
-        oApexTieCleat.refAxis = CType(6, eProfRefAxis)
+        oApexTieCleat = Me.ThisJoint.CreateStraightBeam(m_StrutData.Cleat.ClassName, m_StrutData.Cleat.SectionName, m_ApexTieCleatRole, origin1, origin2, oCTmpCS)
+        oApexTieCleat.refAxis = CType(8, eProfRefAxis)
 
         oApexTieCleat.Material = ApexTieCleatMaterial
         oApexTieCleat.Coating = ApexTieCleatCoating
@@ -810,8 +810,8 @@ Public Class TalvedexRoofApexTie
         m_ApexTieCleatRole = ConstructionHelpers.ConstructRole(ApexTieCleatRoleName & "#3" & CStr(m_RowCount) & CStr(m_RowCount), CType(203, eClassType), False)
         RoofAntiSagBase1.EnableBeamAttributes(m_ApexTieCleatRole)
 
-        oApexTieCleat2 = Me.ThisJoint.CreateStraightBeam(m_StrutData.Cleat.ClassName, m_StrutData.Cleat.SectionName, m_ApexTieCleatRole, origin1, origin2, oCTmpCS)
-        oApexTieCleat2.refAxis = CType(6, eProfRefAxis)
+        oApexTieCleat2 = Me.ThisJoint.CreateStraightBeam(m_StrutData.Cleat.ClassName, m_StrutData.Cleat.SectionName, m_ApexTieCleatRole, origin2, origin1, oCTmpCS)
+        oApexTieCleat2.refAxis = CType(8, eProfRefAxis)
 
         oApexTieCleat2.Material = ApexTieCleatMaterial
         oApexTieCleat2.Coating = ApexTieCleatCoating

@@ -62,5 +62,26 @@ Public Class RoofTests
         Assert.Equal(2, Model.Created(Joint, "Cold_Rolled_Acc").Count)
         Assert.Equal(2, Joint.Construction.OfType(Of BoltClass).Count())
         Assert.Empty(Model.Created(Joint, "Cold_Rolled_Tie"))
+        ' Each cleat's bolts into its purlin run through the cleat's leg lying on the purlin's web:
+        ' just behind the web (4 mm back along the bolt, within the 8 mm leg) lies the leg.
+        For Each Cleat As StraightBeamClass In Model.Created(Joint, "Cold_Rolled_Acc")
+            Dim Bolt As BoltClass = Joint.Construction.OfType(Of BoltClass).Single(Function(b) b.ConnectedParts.Contains(Cleat))
+            For Each Mid As Point3d In Bolt.MidPoints
+                Assert.True(InSection(Cleat, Mid.x - Bolt.Normal.x * 4, Mid.y - Bolt.Normal.y * 4, Mid.z - Bolt.Normal.z * 4))
+            Next
+        Next
     End Sub
+
+    ''' <summary>Whether the point lies in the member's section outline.</summary>
+    Private Shared Function InSection(ByVal Member As StraightBeamClass, ByVal x As Double, ByVal y As Double, ByVal z As Double) As Boolean
+        Dim Axes As CS3d = Member.getSysCSStart(), O As Point3d = Member.PhysicalCSStart.Origin
+        Dim Across As Double = (x - O.x) * Axes.YAxis.x + (y - O.y) * Axes.YAxis.y + (z - O.z) * Axes.YAxis.z
+        Dim Up As Double = (x - O.x) * Axes.ZAxis.x + (y - O.y) * Axes.ZAxis.y + (z - O.z) * Axes.ZAxis.z
+        Dim Outline As Point3dArray = Member.getProfType().getOuterAugPolygon(False).Vertices, Inside As Boolean = False
+        For I As Integer = 0 To Outline.Count - 1
+            Dim A As Point3d = Outline(I), B As Point3d = Outline((I + 1) Mod Outline.Count)
+            If (A.y > Up) <> (B.y > Up) AndAlso Across < A.x + (Up - A.y) * (B.x - A.x) / (B.y - A.y) Then Inside = Not Inside
+        Next
+        Return Inside
+    End Function
 End Class

@@ -73,7 +73,7 @@ Public Class RoofTests
     End Sub
 
     ''' <summary>Whether the point lies in the member's section outline.</summary>
-    Private Shared Function InSection(ByVal Member As StraightBeamClass, ByVal x As Double, ByVal y As Double, ByVal z As Double) As Boolean
+    Friend Shared Function InSection(ByVal Member As StraightBeamClass, ByVal x As Double, ByVal y As Double, ByVal z As Double) As Boolean
         Dim Axes As CS3d = Member.getSysCSStart(), O As Point3d = Member.PhysicalCSStart.Origin
         Dim Across As Double = (x - O.x) * Axes.YAxis.x + (y - O.y) * Axes.YAxis.y + (z - O.z) * Axes.YAxis.z
         Dim Up As Double = (x - O.x) * Axes.ZAxis.x + (y - O.y) * Axes.ZAxis.y + (z - O.z) * Axes.ZAxis.z

@@ -23,6 +23,16 @@ Public Class SideRailTests
         ' Rail to rail from web to web, and the hanger from the top rail to the eaves beam.
         Assert.Equal({1001.0, 2999.0, 3001.0, 4999.0, 4999.0, 6799.0}, Struts.SelectMany(Function(s) {Math.Round(s.StartPoint.z), Math.Round(s.EndPoint.z)}).OrderBy(Function(z) z))
         Assert.Contains(Joint.Construction.OfType(Of BoltClass), Function(b) b.ConnectedParts.Contains(Members(5)))
+        ' The struts' end cleats lie on the rails' flanges: every bolt into a rail meets its cleat's
+        ' leg next to the flange.
+        Dim Rails As StraightBeamClass() = {Members(2), Members(3), Members(4)}
+        For Each Bolt As BoltClass In Joint.Construction.OfType(Of BoltClass).Where(Function(b) Rails.Any(Function(r) b.ConnectedParts.Contains(r)))
+            For Each Cleat As StraightBeamClass In Bolt.ConnectedParts.OfType(Of StraightBeamClass).Where(Function(c) c.SectionName = "L80x80x8")
+                For Each Mid As Point3d In Bolt.MidPoints
+                    Assert.Contains(Enumerable.Range(-10, 21), Function(t) RoofTests.InSection(Cleat, Mid.x + Bolt.Normal.x * t, Mid.y + Bolt.Normal.y * t, Mid.z + Bolt.Normal.z * t))
+                Next
+            Next
+        Next
     End Sub
 
     <Fact>

@@ -88,11 +88,13 @@ namespace AstSTEELAUTOMATIONLib
             m_start = M.Of(start);
             m_end = M.Of(end);
             // The section's height follows the z axis of the coordinate system it was placed with;
-            // when that axis runs along the beam, its y axis gives the height instead.
+            // when that axis runs along the beam, its x axis gives the height instead, so 021's and
+            // 018's rail cleats placed in a system turned a quarter round about z stand as the mirror
+            // of their partner cleats.
             double[] along = M.Unit(M.Sub(m_end, m_start));
             double[] z = cs != null ? M.Of(cs.ZAxis) : new[] { 0.0, 0.0, 1.0 };
             if (M.Length(M.Cross(M.Unit(z), along)) < 1e-6 && cs != null)
-                z = M.Of(cs.YAxis);
+                z = M.Of(cs.XAxis);
             m_zHint = z;
         }
 

@@ -3,7 +3,7 @@
 // share a value.
 namespace AstSTEELAUTOMATIONLib
 {
-    /// <summary>Reference axis of a profile: the point of the cross section that lies on the system line. 9 centre (of an angle its centre of gravity; a beam's axis until one is set), 0 the middle of the top face (as 2: the axis 013's floor beams are set to under a coordinate system raised to their top), 1 top left, 2 top centre, 3 top right, 4 middle left (+y), 5 middle right (-y), 6 bottom left, 7 bottom centre, 8 bottom right (z is the height direction, y the width); the rest as named. An angle's heel is its lower right, on the side where a channel's web stands (Stress/IProfType.Stress.cs). 022's trimmer rules stand their angle cleats on the web's back at the bottom flange, the lower right of either section: the single trimmer reads gpWebRollerFlange and the double profMIDDLEfree on the trimmer, moves in by the web's thickness and stands the cleat's heel there, the base cleat stands its cleat on epaAttachLine; eRefAxis, the member's own axis the base cleat reads, is the back of a channel's web at its top (else the middle of the top face); eProfBottomFlange is of an angle the free edge of its flat leg, as 017's rigid-fix strut cleats stand with the strut a leg's length on, else the middle of the bottom face. The gusset modules read an angle's box corners (lower left: eKLowLeft, ipRA_MxyzR, eRef_FaceTop, eProfRefAxis_Beg; upper left: ipRA_M_RxyzR, eRef_TopLeft; lower right: ipRA_M_RxyzL, eRef_BottomRight) and its centre (ipRA_MxyzL, eRef_FaceBottom, eProfRefAxis_ResAxRight); eProfRefIndex_1/5/7/9 read like a keypad: upper left, centre, lower left, lower right.</summary>
+    /// <summary>Reference axis of a profile: the point of the cross section that lies on the system line. 9 centre (of an angle its centre of gravity; a beam's axis until one is set), 0 the middle of the top face (as 2: the axis 013's floor beams are set to under a coordinate system raised to their top), 1 top left, 2 top centre, 3 top right, 4 middle left (+y), 5 middle right (-y), 6 bottom left, 7 bottom centre, 8 bottom right (z is the height direction, y the width); the rest as named. AboveTopLeft (021's strut end cleats) and eProfRefAxis_6 (018's side-rail strut end cleats) are the lower left: each cleat stands above its point, its flat leg on the rail's flange. An angle's heel is its lower right, on the side where a channel's web stands (Stress/IProfType.Stress.cs). 022's trimmer rules stand their angle cleats on the web's back at the bottom flange, the lower right of either section: the single trimmer reads gpWebRollerFlange and the double profMIDDLEfree on the trimmer, moves in by the web's thickness and stands the cleat's heel there, the base cleat stands its cleat on epaAttachLine; eRefAxis, the member's own axis the base cleat reads, is the back of a channel's web at its top (else the middle of the top face); eProfBottomFlange is of an angle the free edge of its flat leg, as 017's rigid-fix strut cleats stand with the strut a leg's length on, else the middle of the bottom face. The gusset modules read an angle's box corners (lower left: eKLowLeft, ipRA_MxyzR, eRef_FaceTop, eProfRefAxis_Beg; upper left: ipRA_M_RxyzR, eRef_TopLeft; lower right: ipRA_M_RxyzL, eRef_BottomRight) and its centre (ipRA_MxyzL, eRef_FaceBottom, eProfRefAxis_ResAxRight); eProfRefIndex_1/5/7/9 read like a keypad: upper left, centre, lower left, lower right.</summary>
     public enum eProfRefAxis
     {
         kRefAxisCenter = 9,
@@ -15,7 +15,7 @@ namespace AstSTEELAUTOMATIONLib
         kRefAxisLowerLeft = 6,
         kRefAxisLowerMiddle = 7,
         kRefAxisLowerRight = 8,
-        AboveTopLeft = 1,
+        AboveTopLeft = 6,
         AD_PROF_REF_AXIS_MIN_BENDING = 100,
         ast3DReferenceAxisBottomFlangeLeft = 6,
         ast3DReferenceAxisBottomFlangeRight = 8,
@@ -59,7 +59,7 @@ namespace AstSTEELAUTOMATIONLib
         epraFlange = 111,
         eProfBottomFlange = 145,
         eProfOPPOSITEWEBAXIS = 112,
-        eProfRefAxis_6 = 113,
+        eProfRefAxis_6 = 6,
         eProfRefAxis_Around = 114,
         eProfRefAxis_Beg = 6,
         eProfRefAxis_End = 116,

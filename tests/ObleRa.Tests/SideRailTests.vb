@@ -29,7 +29,7 @@ Public Class SideRailTests
         For Each Bolt As BoltClass In Joint.Construction.OfType(Of BoltClass).Where(Function(b) Rails.Any(Function(r) b.ConnectedParts.Contains(r)))
             For Each Cleat As StraightBeamClass In Bolt.ConnectedParts.OfType(Of StraightBeamClass).Where(Function(c) c.SectionName = "L80x80x8")
                 For Each Mid As Point3d In Bolt.MidPoints
-                    Assert.Contains(Enumerable.Range(-10, 21), Function(t) RoofTests.InSection(Cleat, Mid.x + Bolt.Normal.x * t, Mid.y + Bolt.Normal.y * t, Mid.z + Bolt.Normal.z * t))
+                    Assert.Contains(Enumerable.Range(-10, 21), Function(t) InSection(Cleat, Mid.x + Bolt.Normal.x * t, Mid.y + Bolt.Normal.y * t, Mid.z + Bolt.Normal.z * t))
                 Next
             Next
         Next

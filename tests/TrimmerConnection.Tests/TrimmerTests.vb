@@ -95,16 +95,7 @@ Public Class TrimmerTests
             Return P.x > Body.MinPoint.x AndAlso P.x < Body.MaxPoint.x AndAlso P.y > Body.MinPoint.y AndAlso P.y < Body.MaxPoint.y AndAlso _
                    P.z > Body.MinPoint.z AndAlso P.z < Body.MaxPoint.z
         End If
-        Dim Axes As CS3d = Member.getSysCSStart(), R As Vector3d = P.Subtract(Member.PhysicalCSStart.Origin)
-        Dim U As Double = R.DotProduct(Axes.XAxis), X As Double = R.DotProduct(Axes.YAxis), Y As Double = R.DotProduct(Axes.ZAxis)
-        If Member.CrossSectionMirrored Then X = -X
-        If U < 0 OrElse U > Member.SysLength + Member.StartLengthOffset + Member.EndLengthOffset Then Return False
-        Dim Outline As Point3dArray = Member.getProfType().getOuterAugPolygon(False).Vertices, Inside As Boolean = False
-        For I As Integer = 0 To Outline.Count - 1
-            Dim A As Point3d = Outline(I), B As Point3d = Outline((I + 1) Mod Outline.Count)
-            If (A.y > Y) <> (B.y > Y) AndAlso X < A.x + (Y - A.y) * (B.x - A.x) / (B.y - A.y) Then Inside = Not Inside
-        Next
-        Return Inside
+        Return InSection(Member, P.x, P.y, P.z)
     End Function
 
     <Fact>

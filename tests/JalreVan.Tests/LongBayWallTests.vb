@@ -9,9 +9,8 @@ Public Class LongBayWallTests
     <Fact>
     Public Sub SideRailAntiSagStrutsBaysOfTwoAndThreeRowLimits()
         For Each Span As Double In New Double() {7000, 8000}
-            Dim Members As List(Of StraightBeamClass) = Model.Wall(Span, 3)
             Using Box As New MessageAnswers
-                Dim Joint As JointClass = Model.Place(New UltraSideRailAntiSag, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2))
+                Dim Joint As JointClass = RuleTests.PlaceWall(New UltraSideRailAntiSag, Span)
                 ' Thirds of the bay: a strut in each of the two rail gaps on both strut lines.
                 Assert.Equal(4, Model.CreatedWithSection(Joint, "C20216").Count)
             End Using

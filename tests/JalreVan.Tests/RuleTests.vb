@@ -12,6 +12,12 @@ Public Class RuleTests
         Return Model.Place(Rule, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2), Model.Cancel, Model.Abort)
     End Function
 
+    Friend Shared Function PlaceWall(ByVal Rule As UltraSideRailAntiSag, ByVal Span As Double) As JointClass
+        ' The columns, the eaves beam, three rails.
+        Dim Members As List(Of StraightBeamClass) = Model.Wall(Span, 3)
+        Return Model.Place(Rule, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2))
+    End Function
+
     Private Shared Function PlaceApex(ByVal Rule As UltraRoofApexTie, ByVal Width As Double) As JointClass
         ' Both purlins, no existing ties, then the rafters.
         Dim Members As List(Of StraightBeamClass) = Model.Apex(Width)
@@ -88,8 +94,7 @@ Public Class RuleTests
     <Fact>
     Public Sub SideRailAntiSagStrutsEachRailGapAtMidBay()
         Dim Rule As New UltraSideRailAntiSag
-        Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
-        Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2))
+        Dim Joint As JointClass = PlaceWall(Rule, 6000)
         Dim Struts As List(Of StraightBeamClass) = Model.CreatedWithSection(Joint, "C20216")
         Assert.Equal(2, Struts.Count)
         Assert.All(Struts, Sub(Strut) Assert.InRange(Strut.StartPoint.x, 2900.0, 3100.0))
@@ -99,8 +104,7 @@ Public Class RuleTests
 
     <Fact>
     Public Sub SideRailAntiSagStrutsAreCutAtTheirOwnEnds()
-        Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
-        Dim Joint As JointClass = Model.Place(New UltraSideRailAntiSag, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2))
+        Dim Joint As JointClass = PlaceWall(New UltraSideRailAntiSag, 6000)
         ' Each strut runs down from the upper rail: its start loses the end gap (12), its end the gap
         ' and the lower rail's flange (13.6).
         For Each Strut As StraightBeamClass In Model.CreatedWithSection(Joint, "C20216")
@@ -111,8 +115,7 @@ Public Class RuleTests
     <Fact>
     Public Sub SideRailAntiSagWithVerticalRailsBuildsTheRailsAndPCRMembers()
         Dim Rule As New UltraSideRailAntiSag
-        Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
-        Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2))
+        Dim Joint As JointClass = PlaceWall(Rule, 6000)
         Rule.PCRModelRoleName = "PCR"
         Rule("SideRailSystemType").Value = "UserDefined"
         For Line As Integer = 1 To 4

@@ -36,7 +36,7 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
         ' The end system looks back into tophat1 with its z reversed; turned back, the sleeve's section lies as the top hat's.
         coldFormedCS.RotateCSAroundY(Math.PI)
         Dim tophatCleat As StraightBeam = Me.ThisJoint.CreateStraightBeam(tophatData.Cleat.ClassName, tophatData.Cleat.SectionName, m_TopHatSleeveRole, beamNewPosEnd, beamCornerStart, coldFormedCS)
-        tophatCleat.SetBeamRefAxis(eProfRefAxis.rrUTopFlange)
+        tophatCleat.SetBeamRefAxis(eProfRefAxis.eProfRefAxisMiddle_CenterOfGravity)
         tophatCleat.Material = Me.TopHatSleeveMaterial
         tophatCleat.Coating = Me.TopHatSleeveCoating
         tophatCleat.Denotation = Me.TopHatSleeveName

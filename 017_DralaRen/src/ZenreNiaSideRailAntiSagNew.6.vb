@@ -89,7 +89,7 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
             RoofAntiSagBase1.EnableBeamAttributes(m_TopHatSleeveRole)
 
             Dim tophatbeam As StraightBeam = ThisJoint.CreateStraightBeam(tophatData.ClassName, tophatData.SectionName, m_TopHatRole, topHatTopPoint, topHatBPoint, tempCS1)
-            tophatbeam.SetBeamRefAxis(3)
+            tophatbeam.SetBeamRefAxis(eProfRefAxis.eAuxYZAxis)
             tophatbeam.Material = TopHatMaterial
             tophatbeam.Coating = TopHatCoating
             tophatbeam.Denotation = TopHatName

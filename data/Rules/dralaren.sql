@@ -28,13 +28,15 @@ INSERT INTO UK_SPT_CR_Accessories_Stds VALUES
     ('120', 'ZenreNia_Z200', 'Roof_Standard', 'RigidFixStrut', '2', 'ZenreNia_Z200_NR', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'NS', 'NR', 0, 'ZenreNia_Z200_NR', ''),
     ('121', 'ZenreNia_Z200', 'Roof_MonoPitch', 'RigidFixStrut', '2', 'ZenreNia_Z200_NR', 'ZenreNia_Z200_NR', 'Top', 'Z200', 'NS', 'NR', 0, 'ZenreNia_Z200_NR', '');
 
--- The top hat sleeve: the next C size, which sits round the C20216 top hat.
-INSERT INTO UK_SPT_CR_Accessories_Sections VALUES ('SRS_C230', 'C23220', 'Cold rolled C');
+-- The top hat sleeve: a C as wide as the C20216 top hat, 1.4 thick (the rules set it 1.4 out from the
+-- top hat) and two thicknesses deeper, so that it sits round the top hat with its web on the top hat's.
+INSERT INTO UK_SPT_CR_Accessories_Sections VALUES ('SRS_C205', 'C20514', 'Cold rolled C');
 
 -- Struts of the side-rail systems: sag bar tube, angle strut, vertical cold-rolled rail (VCR),
 -- wide-face channel post (WCP), C section post, rigid-fix strut, top hats (wide and narrow face)
 -- and the eaves hanger ("SE_" and the rail standard). A top hat's rotation column is the pitch of the
--- joint bolts across its sleeve, one bolt into each top hat.
+-- joint bolts across its sleeve, one bolt into each top hat, and its offset that of the angled bolts
+-- through the sleeve's sides, one pair into each top hat.
 INSERT INTO UK_SPT_CR_Accessories_Struts VALUES
     ('ZenreNia_C200_SS', 'SRS_C200', 'CLEAT_L80', 90, 10, 0, 'Round', 1, 1, 0, 120, 0, 0, 0, 0.5, 35, '', 1, 1, '', 12, 0, 0.5),
     ('ZenreNia_C200_SR', 'CLEAT_L80', 'CLEAT_L80', 0, 10, 0, 'Round', 1, 2, 70, 120, 0, 0, 0, 0.5, 35, '', 1, 2, '', 12, 0, 0),
@@ -42,8 +44,8 @@ INSERT INTO UK_SPT_CR_Accessories_Struts VALUES
     ('ZenreNia_C200_SW', 'SRS_C200', 'CLEAT_L100', 0, 10, 0, 'Round', 2, 2, 100, 150, 0, 0, 0, 0.5, 40, 'CLEAT_L100', 2, 2, '', 12, 0, 0),
     ('ZenreNia_C200_SC', 'SRS_C200', 'CLEAT_L100', 0, 10, 0, 'Round', 1, 2, 70, 150, 0, 0, 0, 0.5, 40, 'CLEAT_L100', 1, 2, '', 12, 0, 0),
     ('ZenreNia_C200_RF', 'SRS_C200', 'CLEAT_L80', 90, 10, 0, 'Round', 1, 2, 70, 150, 0, 0, 0, 0.5, 40, '', 1, 2, '', 12, 0, 0),
-    ('ZenreNia_C200_TH1', 'SRS_C200', 'SRS_C230', 90, 5, 0, 'Round', 1, 2, 70, 300, 0, 0, 0, 0.5, 0, '', 1, 2, '', 12, 0, 0),
-    ('ZenreNia_C200_TH2', 'SRS_C200', 'SRS_C230', 90, 5, 0, 'Round', 1, 2, 70, 300, 0, 0, 0, 0.5, 0, '', 1, 2, '', 12, 0, 0),
+    ('ZenreNia_C200_TH1', 'SRS_C200', 'SRS_C205', 90, 5, 90, 'Round', 1, 2, 70, 300, 0, 0, 0, 0.5, 0, '', 1, 2, '', 12, 0, 0),
+    ('ZenreNia_C200_TH2', 'SRS_C200', 'SRS_C205', 90, 5, 90, 'Round', 1, 2, 70, 300, 0, 0, 0, 0.5, 0, '', 1, 2, '', 12, 0, 0),
     ('SE_ZenreNia_C200', 'CLEAT_L80', 'CLEAT_L100', 0, 10, 0, 'Round', 1, 2, 70, 150, 0, 0, 0, 0.5, 40, '', 1, 2, 'CLEAT_L100', 12, 0, 0);
 
 -- Diagonal braces of the side rails (wire and tube, standard and heavy).

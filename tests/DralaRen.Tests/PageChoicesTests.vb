@@ -56,9 +56,11 @@ Public Class PageChoicesTests
             Next
             ' Top hats from below the first rail up to the eaves beam.
             Assert.Equal(6602.0, Model.Created(Joint, "Cold_Rolled_Tie").Max(Function(t) t.EndPoint.z))
-            ' The sleeve over their joint lies as they do.
-            Dim Sleeve As StraightBeamClass = Model.Created(Joint, "Cold_Rolled_Tie").Single(Function(b) b.SectionName = "C23220")
+            ' The sleeve over their joint lies as they do, round both, bolted to each.
+            Dim Sleeve As StraightBeamClass = Model.Created(Joint, "Cold_Rolled_Tie").Single(Function(b) b.SectionName = "C20514")
+            Dim TopHats As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Tie").Where(Function(b) b IsNot Sleeve AndAlso b.EndPoint.z > Sleeve.StartPoint.z AndAlso b.StartPoint.z < Sleeve.EndPoint.z).ToList()
             Assert.All(Model.Created(Joint, "Cold_Rolled_Tie").Where(Function(b) b IsNot Sleeve), Sub(t) Assert.True(t.cs.ZAxis.IsCodirectionalWith(Sleeve.cs.ZAxis)))
+            AssertBoltedThroughSleeveAndEach(Joint, Sleeve, TopHats)
         End Using
     End Sub
 
@@ -76,15 +78,21 @@ Public Class PageChoicesTests
         End Using
         ' Two top hats up to the eaves beam, and the sleeve over their joint with its section as theirs.
         Dim Parts As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Tie")
-        Dim Sleeve As StraightBeamClass = Parts.Single(Function(b) b.SectionName = "C23220")
+        Dim Sleeve As StraightBeamClass = Parts.Single(Function(b) b.SectionName = "C20514")
         Dim TopHats As List(Of StraightBeamClass) = Parts.Where(Function(b) b IsNot Sleeve).ToList()
         Assert.Equal(2, TopHats.Count)
         Assert.All(TopHats, Sub(t) Assert.True(t.cs.ZAxis.IsCodirectionalWith(Sleeve.cs.ZAxis) AndAlso t.cs.YAxis.IsCodirectionalWith(Sleeve.cs.YAxis)))
-        ' Each joint bolt lies in its top hat, clear of the gap between them.
+        AssertBoltedThroughSleeveAndEach(Joint, Sleeve, TopHats)
+    End Sub
+
+    ''' <summary>Each top hat takes the sleeve's joint bolt and a pair of its angled side bolts, and each
+    ''' of the three runs from the sleeve straight into the top hat: the sleeve lies against it.</summary>
+    Private Shared Sub AssertBoltedThroughSleeveAndEach(ByVal Joint As JointClass, ByVal Sleeve As StraightBeamClass, ByVal TopHats As List(Of StraightBeamClass))
+        Assert.Equal(2, TopHats.Count)
         For Each TopHat As StraightBeamClass In TopHats
-            Dim Bolt As BoltClass = Joint.Construction.OfType(Of BoltClass).First(Function(b) b.ConnectedParts.Contains(TopHat) AndAlso b.ConnectedParts.Contains(Sleeve))
-            Dim Body As Extents = TopHat.getAstModeler().GeomExtens
-            Assert.InRange(Bolt.cs.Origin.z, Body.MinPoint.z + 10, Body.MaxPoint.z - 10)
+            Dim Bolts As List(Of BoltClass) = Joint.Construction.OfType(Of BoltClass).Where(Function(b) b.ConnectedParts.Contains(TopHat) AndAlso b.ConnectedParts.Contains(Sleeve)).ToList()
+            Assert.Equal(3, Bolts.Count)
+            Assert.All(Bolts, Sub(b) Assert.True(Closed(b, TopHat, Sleeve)))
         Next
     End Sub
 

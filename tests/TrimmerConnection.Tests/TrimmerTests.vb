@@ -68,36 +68,6 @@ Public Class TrimmerTests
         Return True
     End Function
 
-    ''' <summary>Whether every bolt of the pattern runs through the parts one after another with no
-    ''' gap: stepping 0.1 along its axis, 30 either way, each part's material (a beam's section
-    ''' outline along its length, a plate's box) is met, and every step from the first such step to
-    ''' the last lies in one of them.</summary>
-    Private Shared Function Closed(ByVal Bolt As BoltClass, ByVal ParamArray Parts() As Object) As Boolean
-        For Index As Integer = 0 To Bolt.MidPoints.Count - 1
-            Dim M As Point3d = Bolt.MidPoints(Index), N As Vector3d = Bolt.Normal, Steps As New List(Of Integer)
-            For Each Part As Object In Parts
-                Dim Before As Integer = Steps.Count
-                For T As Integer = -300 To 300
-                    Dim D As Double = (T + 0.5) / 10.0
-                    If Holds(Part, Pt(M.x + N.x * D, M.y + N.y * D, M.z + N.z * D)) Then Steps.Add(T)
-                Next
-                If Steps.Count = Before Then Return False
-            Next
-            If Enumerable.Range(Steps.Min(), Steps.Max() - Steps.Min() + 1).Except(Steps).Any() Then Return False
-        Next
-        Return True
-    End Function
-
-    Private Shared Function Holds(ByVal Part As Object, ByVal P As Point3d) As Boolean
-        Dim Member As StraightBeamClass = TryCast(Part, StraightBeamClass)
-        If Member Is Nothing Then
-            Dim Body As Extents = Part.getAstModeler().GeomExtens
-            Return P.x > Body.MinPoint.x AndAlso P.x < Body.MaxPoint.x AndAlso P.y > Body.MinPoint.y AndAlso P.y < Body.MaxPoint.y AndAlso _
-                   P.z > Body.MinPoint.z AndAlso P.z < Body.MaxPoint.z
-        End If
-        Return InSection(Member, P.x, P.y, P.z)
-    End Function
-
     <Fact>
     Public Sub SingleTrimmerIsCleatedAndBoltedToTheMainMember()
         Dim MainMember As StraightBeamClass = Main()

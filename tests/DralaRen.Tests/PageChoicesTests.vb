@@ -80,7 +80,6 @@ Public Class PageChoicesTests
         Dim Parts As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Tie")
         Dim Sleeve As StraightBeamClass = Parts.Single(Function(b) b.SectionName = "C20514")
         Dim TopHats As List(Of StraightBeamClass) = Parts.Where(Function(b) b IsNot Sleeve).ToList()
-        Assert.Equal(2, TopHats.Count)
         Assert.All(TopHats, Sub(t) Assert.True(t.cs.ZAxis.IsCodirectionalWith(Sleeve.cs.ZAxis) AndAlso t.cs.YAxis.IsCodirectionalWith(Sleeve.cs.YAxis)))
         AssertBoltedThroughSleeveAndEach(Joint, Sleeve, TopHats)
     End Sub

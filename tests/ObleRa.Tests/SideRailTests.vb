@@ -35,14 +35,24 @@ Public Class SideRailTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' The rule placed on the wall's columns, rails and eaves beam, then rebuilt without the eaves
+    ''' hanger, its diagonal braces by the design rule or by the levels ticked on the page.
+    ''' </summary>
+    Private Shared Function PlaceWithoutHanger(ByVal Rule As TalvedexSideRailAntiSag, ByVal Members As List(Of StraightBeamClass), ByVal UseDesignRule As Boolean) As JointClass
+        Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members(2), Members(3), Members(4)), Members(5))
+        Rule.EavesHangerStrut = False
+        Rule.DiagonalBraceUseDesingRule = UseDesignRule
+        Joint.SaveData(Rule)
+        Joint.UpdateDrivenConstruction()
+        Return Joint
+    End Function
+
     <Fact>
     Public Sub WithoutTheEavesHangerTheLowestGapIsBracedDiagonallyToTheColumns()
         Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
         Dim Rule As New TalvedexSideRailAntiSag
-        Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members(2), Members(3), Members(4)), Members(5))
-        Rule.EavesHangerStrut = False
-        Joint.SaveData(Rule)
-        Joint.UpdateDrivenConstruction()
+        Dim Joint As JointClass = PlaceWithoutHanger(Rule, Members, True)
         Assert.Equal(2, Model.Created(Joint, "Cold_Rolled_Strut").Count)
         ' The design rule braces the lowest gap: from the strut row on the first rail up to the
         ' columns at the second.
@@ -55,13 +65,8 @@ Public Class SideRailTests
 
     <Fact>
     Public Sub ALevelTickedInTheOpenedLevelListOfTheDiagonalBracesPageGetsItsBraces()
-        Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
         Dim Rule As New TalvedexSideRailAntiSag
-        Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members(2), Members(3), Members(4)), Members(5))
-        Rule.EavesHangerStrut = False
-        Rule.DiagonalBraceUseDesingRule = False
-        Joint.SaveData(Rule)
-        Joint.UpdateDrivenConstruction()
+        Dim Joint As JointClass = PlaceWithoutHanger(Rule, Model.Wall(6000, 3), False)
 
         ' The page as the host shows it: by its window, in a property sheet.
         Dim Pages As New RulePageArrayClass

@@ -272,8 +272,8 @@ Public MustInherit Class RoofApexTieBase1
 
     ''' <summary>
     ''' The roof system of one purlin: x as given, z the purlin's height direction turned upwards,
-    ''' y = z × x turned towards the other purlin, the origin under the purlin's centre line in the
-    ''' plane through Start normal to x.
+    ''' y = z × x turned towards the other purlin, the origin on the purlin's centre line at its
+    ''' mid-height (the section's centre), in the plane through Start normal to x.
     ''' </summary>
     Private Shared Function ApexSystem(ByVal Purlin As a.StraightBeam, ByVal Other As a.StraightBeam, ByVal XAxis As d.Vector3d, ByVal Start As d.Point3d) As d.CS3d
         Dim ZAxis As d.Vector3d = ConstructionHelpers.ConstructVector3d(Purlin.getSysCSStart().ZAxis)
@@ -293,7 +293,6 @@ Public MustInherit Class RoofApexTieBase1
         CS.YAxis = YAxis
         CS.ZAxis = ZAxis
         Centre.Add(VectorAlong(XAxis, Start.Subtract(Centre).DotProduct(XAxis)))
-        Centre.Add(VectorAlong(ZAxis, -Purlin.getProfType().getGeometricalData(a.eProfCommonData.kProfHeight) / 2.0))
         CS.Origin = Centre
         Return CS
     End Function

@@ -81,10 +81,7 @@ Public Class RuleTests
         Assert.Equal(2, Model.Created(Joint, "Cold_Rolled_Acc").Count)
         Assert.Single(Model.Created(Joint, "Cold_Rolled_Strut"))
         Assert.Equal(6, Joint.Construction.OfType(Of BoltClass).Count)
-        ' Both bolts of each purlin cleat run through the purlin's web.
-        Dim IntoPurlins As List(Of BoltClass) = Joint.Construction.OfType(Of BoltClass).Where(Function(b) b.MidPoints.Count = 2).ToList()
-        Assert.Equal(2, IntoPurlins.Count)
-        Assert.All(IntoPurlins, Sub(b) Assert.True(Closed(b, b.ConnectedParts.OfType(Of StraightBeamClass).Single(Function(p) p.SectionName = "Z20216"))))
+        AssertPurlinCleatBoltsThroughTheWebs(Joint)
     End Sub
 
     <Fact>

@@ -89,10 +89,7 @@ Public Class RuleTests
         Assert.Equal("APEX_AS", Rule.RestraintType)
         Assert.Empty(Model.CreatedWithSection(Joint, "C20216"))
         Assert.Equal(3, Model.CreatedWithSection(Joint, "L80x80x8").Count)
-        ' Both bolts of each purlin cleat run through the purlin's web.
-        Dim IntoPurlins As List(Of BoltClass) = Joint.Construction.OfType(Of BoltClass).Where(Function(b) b.MidPoints.Count = 2).ToList()
-        Assert.Equal(2, IntoPurlins.Count)
-        Assert.All(IntoPurlins, Sub(b) Assert.True(Closed(b, b.ConnectedParts.OfType(Of StraightBeamClass).Single(Function(p) p.SectionName = "Z20216"))))
+        AssertPurlinCleatBoltsThroughTheWebs(Joint)
     End Sub
 
     <Fact>

@@ -69,9 +69,7 @@ Public Class RoofTests
             For Each Mid As Point3d In Bolt.MidPoints
                 Assert.True(InSection(Cleat, Mid.x - Bolt.Normal.x * 4, Mid.y - Bolt.Normal.y * 4, Mid.z - Bolt.Normal.z * 4))
             Next
-            ' Both of them run on through the purlin's web.
-            Assert.Equal(2, Bolt.MidPoints.Count)
-            Assert.True(Closed(Bolt, Bolt.ConnectedParts.Single(Function(p) p IsNot Cleat)))
         Next
+        AssertPurlinCleatBoltsThroughTheWebs(Joint)
     End Sub
 End Class

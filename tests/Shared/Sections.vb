@@ -40,6 +40,14 @@ Friend Module Sections
         Return True
     End Function
 
+    ''' <summary>An apex tie's purlin cleats: the joint's two bolt patterns of two bolts, each of whose
+    ''' bolts runs through the web of the purlin (Z20216) the pattern joins.</summary>
+    Friend Sub AssertPurlinCleatBoltsThroughTheWebs(ByVal Joint As JointClass)
+        Dim IntoPurlins As List(Of BoltClass) = Joint.Construction.OfType(Of BoltClass).Where(Function(b) b.MidPoints.Count = 2).ToList()
+        Assert.Equal(2, IntoPurlins.Count)
+        Assert.All(IntoPurlins, Sub(b) Assert.True(Closed(b, b.ConnectedParts.OfType(Of StraightBeamClass).Single(Function(p) p.SectionName = "Z20216"))))
+    End Sub
+
     Friend Function Holds(ByVal Part As Object, ByVal x As Double, ByVal y As Double, ByVal z As Double) As Boolean
         Dim Member As StraightBeamClass = TryCast(Part, StraightBeamClass)
         If Member Is Nothing Then

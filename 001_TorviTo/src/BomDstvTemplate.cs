@@ -347,8 +347,11 @@ namespace TorviTo
                         {
                             // Writes only the first character, as its numeric code. For example,
                             // ";" is written as "59".
-                            Int64 i = m_strSeparator[0];
-                            elem.InnerText = i.ToString();
+                            if (!string.IsNullOrEmpty(m_strSeparator))
+                            {
+                                Int64 i = m_strSeparator[0];
+                                elem.InnerText = i.ToString();
+                            }
                         }
                         break;
                     case "Space":

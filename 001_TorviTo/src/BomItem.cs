@@ -470,6 +470,7 @@ namespace TorviTo
 			GlobalPaint = src.GlobalPaint;
 			GlobalQuantity = src.GlobalQuantity;
 			Price = src.Price;
+			TotalPrice = src.TotalPrice;
 			GlobalPrice = src.GlobalPrice;
 			coatingOutside = src.coatingOutside;
 			coatingInside = src.coatingInside;

@@ -95,8 +95,8 @@ namespace TorviTo
 				if (!m_bGroupByEqualPartNumber && !m_bGroupByMainPartNumber)
 					return;
 
-				// i is not reset between the two passes. When both flags are set, the main part
-				// pass starts where the part number pass stopped.
+				// i is reset before the main part pass. When both flags are set, the main part
+				// pass starts again at the beginning of the list.
 				int i = 0;
 				ArrayList groupList = new ArrayList();
 
@@ -152,6 +152,7 @@ namespace TorviTo
 				// create group for mainpart and sorting type 3000
 				if (this.m_bGroupByMainPartNumber)
 				{
+					i = 0;
 					// Matches exact compare numbers across the rest of the list without stopping
 					// early.
 					while(i < childItems.Count - 1)
@@ -574,8 +575,8 @@ namespace TorviTo
 			
 			public override void writeGroupAttributes(ref XmlTextWriter writer, ref BomUnits bomUnits, ref LogicSummaryInfo ParentInfo)
 			{	
-				// Unlike the base class, detailDrawing is not checked for null here.
-				if (this.detailDrawing.DetailObjects != null)
+				// As in the base class, detailDrawing is checked for null here.
+				if (this.detailDrawing != null && this.detailDrawing.DetailObjects != null)
 				{
 					foreach(BomDetailObject detailObject in this.detailDrawing.DetailObjects)
 					{	

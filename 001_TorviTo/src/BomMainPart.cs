@@ -826,10 +826,9 @@ namespace TorviTo
 				UnitAmount += elem.Quantity;
 				UnitTotalAmount += elem.Quantity;
 				TotalPrice += (Quantity * elem.Quantity * (elem.Price));
-				// UnitPrice accumulates the running TotalPrice, not the item price. Example: two
-				// beams priced 10 and 20 with Quantity 1 give TotalPrice 30 and UnitPrice 10 + 30
-				// = 40.
-				UnitPrice += TotalPrice;
+				// UnitPrice accumulates the item price for one assembly. Example: two beams priced
+				// 10 and 20 with Quantity 1 give TotalPrice 30 and UnitPrice 10 + 20 = 30.
+				UnitPrice += (elem.Quantity * (elem.Price));
 				// For beams the unit values add the item's TotalWeight and TotalPaint without
 				// multiplying by elem.Quantity. Plates and the classes after them multiply by
 				// elem.Quantity.
@@ -851,7 +850,7 @@ namespace TorviTo
 				UnitAmount += elem.Quantity;
 				UnitTotalAmount += elem.Quantity;
 				TotalPrice += (Quantity * elem.Quantity * (elem.Price));
-				UnitPrice += TotalPrice;
+				UnitPrice += (elem.Quantity * (elem.Price));
 				UnitWeight += elem.TotalWeight;
 				UnitPaint += elem.TotalPaint;
 				AmountBolts += elem.totalNumberOfBolts;
@@ -870,7 +869,7 @@ namespace TorviTo
 				UnitAmount += elem.Quantity;
 				UnitTotalAmount += elem.Quantity;
 				TotalPrice += (Quantity * elem.Quantity * (elem.Price));
-				UnitPrice += TotalPrice;
+				UnitPrice += (elem.Quantity * (elem.Price));
 				UnitWeight += elem.TotalWeight;
 				UnitPaint += elem.TotalPaint;
 				AmountBolts += elem.totalNumberOfBolts;

@@ -495,11 +495,11 @@ namespace TorviTo
             // Index equals string length, so return the difference.  
             if (bSortUp)
             {
-                return strLen2 - strLen1;
+                return Math.Sign(strLen2 - strLen1);
             }
             else
             {
-                return strLen1 - strLen2;
+                return Math.Sign(strLen1 - strLen2);
             }
         }
 

@@ -670,16 +670,16 @@ namespace TorviTo
 					int tagType = -1;
 					string typeName = "?";
 					int category = -1;
-					// m_TemplateXmlList and the list box share indexes only while every template
-					// has a unique name attribute, because the list skips duplicates and nameless
-					// nodes.
-					XmlAttribute xmlAtt = BomUtils.FindAttributeByName(m_TemplateXmlList[idx].Attributes, "type");
+					// The template node is looked up by name, because the list skips duplicates
+					// and nameless nodes; for a duplicate name the first node is used.
+					XmlNode templateNode = FindTemplateNode(syncFileName);
+					XmlAttribute xmlAtt = BomUtils.FindAttributeByName(templateNode.Attributes, "type");
 					if(xmlAtt != null)
 						int.TryParse(xmlAtt.InnerXml, out tagType);
-					xmlAtt = BomUtils.FindAttributeByName(m_TemplateXmlList[idx].Attributes, "typeName");
+					xmlAtt = BomUtils.FindAttributeByName(templateNode.Attributes, "typeName");
 					if(xmlAtt != null)
 						typeName = xmlAtt.InnerXml;
-					xmlAtt = BomUtils.FindAttributeByName(m_TemplateXmlList[idx].Attributes, "Category");
+					xmlAtt = BomUtils.FindAttributeByName(templateNode.Attributes, "Category");
 					if(xmlAtt != null)
 						int.TryParse(xmlAtt.InnerXml, out category);
 
@@ -755,7 +755,7 @@ namespace TorviTo
 					}
 					
 					// import template
-					string copyContents = "<?xml version=\"1.0\" encoding=\"utf-16\"?>" + m_TemplateXmlList[idx].InnerXml;
+					string copyContents = "<?xml version=\"1.0\" encoding=\"utf-16\"?>" + templateNode.InnerXml;
 					switch(currBehaviour)
 					{
 					case eBehaviour.kOverwriteOld:
@@ -776,6 +776,18 @@ namespace TorviTo
 				} //if(TemplatesList.GetItemCheckState(idx) == CheckState.Checked)
 			} // for(int idx = 0; idx < TemplatesList.Items.Count; ++idx)
 		} //void btnOk_Click(object sender, EventArgs e)
+
+		// first template node with the given name attribute
+		private XmlNode FindTemplateNode(string name)
+		{
+			foreach(XmlNode node in m_TemplateXmlList)
+			{
+				XmlAttribute nameAtt = BomUtils.FindAttributeByName(node.Attributes, "name");
+				if(nameAtt != null && nameAtt.InnerText == name)
+					return node;
+			}
+			return null;
+		}
 
 		private void frmImportTemplates_Load(object sender, EventArgs e)
 		{

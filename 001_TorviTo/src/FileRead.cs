@@ -140,18 +140,18 @@ namespace TorviTo
             attrSet.AddAttr("IClass", boltPatternItem.ItemClass);
             attrSet.AddAttr("IDStV", boltPatternItem.DStV);
             attrSet.AddAttr("IStandard", boltPatternItem.StandardKey);
-            attrSet.AddAttr("IDiameter", bomUnits.astUnitOfWeight.getDisplayString(boltPatternItem.Diameter, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("IDiameter", bomUnits.astUnitOfDistance.getDisplayString(boltPatternItem.Diameter, bomUnits.TrimLastZeros));
             attrSet.SetAttr("ILength", bomUnits.astUnitOfDistance.getDisplayString(boltPatternItem.BoltLength, bomUnits.TrimLastZeros));
             attrSet.AddAttr("IRadius", bomUnits.astUnitOfDistance.getDisplayString(boltPatternItem.Radius, bomUnits.TrimLastZeros));
             attrSet.AddAttr("IMaterial", boltPatternItem.MaterialName);
             attrSet.AddAttr("IQuantity", m_nQuantity);
-            attrSet.AddAttr("IWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfWeight, bomUnits.TrimLastZeros));
-            attrSet.AddAttr("ITotalWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfTotalWeight, bomUnits.TrimLastZeros));
-            attrSet.AddAttr("ITotalExactWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfTotalExactWeight, bomUnits.TrimLastZeros));
-            attrSet.AddAttr("IUnitWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfWeight, bomUnits.TrimLastZeros));
-            attrSet.AddAttr("IUnitExactWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfExactWeight, bomUnits.TrimLastZeros));
-            attrSet.AddAttr("IGlobalWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfGroupWeight, bomUnits.TrimLastZeros));
-            attrSet.AddAttr("IGlobalExactWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfGroupExactWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("IWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("ITotalWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfTotalWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("ITotalExactWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfTotalExactWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("IUnitWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("IUnitExactWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfExactWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("IGlobalWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfGroupWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("IGlobalExactWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfGroupExactWeight, bomUnits.TrimLastZeros));
             attrSet.AddAttr("IGlobalQuantity", m_nGroupQuantity);
         }
 
@@ -163,18 +163,18 @@ namespace TorviTo
             attrSet.AddAttr("IClass", boltPatternItem.ItemClass);
             attrSet.AddAttr("IDStV", boltPatternItem.DStV);
             attrSet.AddAttr("IStandard", boltPatternItem.StandardKey);
-            attrSet.AddAttr("IDiameter", bomUnits.astUnitOfWeight.getDisplayString(boltPatternItem.Diameter, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("IDiameter", bomUnits.astUnitOfDistance.getDisplayString(boltPatternItem.Diameter, bomUnits.TrimLastZeros));
             attrSet.SetAttr("ILength", bomUnits.astUnitOfDistance.getDisplayString(boltPatternItem.BoltLength, bomUnits.TrimLastZeros));
             attrSet.AddAttr("IRadius", bomUnits.astUnitOfDistance.getDisplayString(boltPatternItem.Radius, bomUnits.TrimLastZeros));
             attrSet.AddAttr("IMaterial", boltPatternItem.MaterialName);
             attrSet.AddAttr("IQuantity", m_nQuantity);
-            attrSet.AddAttr("IWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfWeight, bomUnits.TrimLastZeros));
-            attrSet.AddAttr("ITotalWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfTotalWeight, bomUnits.TrimLastZeros));
-            attrSet.AddAttr("ITotalExactWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfTotalExactWeight, bomUnits.TrimLastZeros));
-            attrSet.AddAttr("IUnitWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfWeight, bomUnits.TrimLastZeros));
-            attrSet.AddAttr("IUnitExactWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfExactWeight, bomUnits.TrimLastZeros));
-            attrSet.AddAttr("IGlobalWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfGroupWeight, bomUnits.TrimLastZeros));
-            attrSet.AddAttr("IGlobalExactWeight", bomUnits.astUnitOfDistance.getDisplayString(m_dfGroupExactWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("IWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("ITotalWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfTotalWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("ITotalExactWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfTotalExactWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("IUnitWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("IUnitExactWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfExactWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("IGlobalWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfGroupWeight, bomUnits.TrimLastZeros));
+            attrSet.AddAttr("IGlobalExactWeight", bomUnits.astUnitOfWeight.getDisplayString(m_dfGroupExactWeight, bomUnits.TrimLastZeros));
             attrSet.AddAttr("IGlobalQuantity", m_nGroupQuantity);
 
             attrSet.AddAttr("IExternal1", boltPatternItem.External[0]);

@@ -98,6 +98,7 @@ namespace TorviTo {
 			
 			astUnitsManager.setUnitOfDistance(astUnitOfDistanceM);
 			astUnitsManager.getUnitOfDistance(astUnitOfDistanceM);
+			astUnitsManager.setUnitOfDistance(astUnitOfDistance);
 		}
 
 		private const string TypeAttributeName = "type";

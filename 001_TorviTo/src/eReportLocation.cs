@@ -314,11 +314,11 @@ namespace TorviTo
         {
             eTokenType ttype = bForHeader ? eTokenType.kTxtHeader : eTokenType.kTxtDetail;
 
-            // m_TokensCollection is passed by ref for both kinds, so a header request overwrites
-            // the cached detail tokens with the header rows. After that, a detail load returns the
-            // header set through the cache check.
-            LoadTokensFromValvonixProject( ttype, ref m_TokensCollection );
-            foreach(DataRow row in m_TokensCollection)
+            // The rows are received in a local collection, so a header request leaves the cached
+            // detail tokens as they are.
+            DataRowCollection tokens = null;
+            LoadTokensFromValvonixProject( ttype, ref tokens );
+            foreach(DataRow row in tokens)
             {
                 // Only tokens flagged with DStV = 1 that also have a Kernel name get an empty
                 // attribute; the '%' signs are stripped from the name first.
@@ -374,7 +374,7 @@ namespace TorviTo
             int nKey = -1;
             // Single quotes are doubled because the name is placed inside a quoted SQL literal.
             reportTypeName = reportTypeName.Replace("'", "''");
-            using( OdbcConnection myConnection = new OdbcConnection( DataSources.getDBConnectionString( (DSCROOTSCOMLib.eDSN) eDSN.kUSER ) ) ) {
+            using( OdbcConnection myConnection = new OdbcConnection( DataSources.getDBConnectionString( (DSCROOTSCOMLib.eDSN) eDSN.kPROJECT ) ) ) {
                 myConnection.Open();
                 string sqlCommand = "SELECT [Key] FROM ReportTypes WHERE RunName='" + reportTypeName + "'";
                 OdbcCommand odbcCommand = new OdbcCommand(sqlCommand, myConnection );
@@ -414,7 +414,7 @@ namespace TorviTo
                         else
                             (m_userProject as IUserProjectAccess).getReportTypeByKey(ref nReports, newType);
 
-                        // The name match is exact against the user database. -1 means no match,
+                        // The name match is exact against the project database. -1 means no match,
                         // and a new project type is saved with Key -1 so the save assigns the key.
                         int nReportTypKey = getReportTypeKeyFromProject( newType.sRunName );
 
@@ -1080,6 +1080,12 @@ namespace TorviTo
                     int nData = reader.GetInt32( 5 );
                     int nXmlDataKey = reader.GetInt32( 6 );
                     reader.Close();
+                    // make sure template is not referenced at all   
+                    if( ( location == eReportLocation.kProject ) && IsTemplateReferencedByReports( templateNewKey ) ) {
+                        System.Windows.Forms.MessageBox.Show( prompt3, strTemplateName );
+                        return false;
+                    }
+
                     // The linked data template in Data is removed first. In a project it must not
                     // be used by any report, or the whole delete stops before anything is removed.
                     if( nData > 0 ) {
@@ -1097,12 +1103,6 @@ namespace TorviTo
                             Console.WriteLine( e.Message );
                             return false;
                         }
-                    }
-
-                    // make sure template is not referenced at all   
-                    if( ( location == eReportLocation.kProject ) && IsTemplateReferencedByReports( templateNewKey ) ) {
-                        System.Windows.Forms.MessageBox.Show( prompt3, strTemplateName );
-                        return false;
                     }
 
                     sqlCmnd = "DELETE FROM XmlData WHERE [Key]=" + nXmlDataKey.ToString();
@@ -1327,7 +1327,7 @@ namespace TorviTo
             using( OdbcConnection myConnection = new OdbcConnection( getConnectionStringFromReportLocation( location ) ) )
             {
                 myConnection.Open();
-    			string sqlComand = "DELETE FROM [ReportTemplates] WHERE [Type]=";
+    			string sqlComand = "DELETE FROM [ReportTemplates] WHERE ([Type]=";
 
                 int i;
                 for(i = 0; i < typeArr.Length; i++)
@@ -1336,10 +1336,9 @@ namespace TorviTo
                         sqlComand += " OR [Type]=";
                     sqlComand += typeArr[i];
                 }
-                // AND binds tighter than OR, so the header condition applies only to the last
-                // type. With types 3 and 5, rows of type 3 are deleted whatever their ReportHeader
-                // value.
-                sqlComand += " AND [ReportHeader]<>-1";
+                // The type conditions are grouped in parentheses, so the header condition applies
+                // to every type.
+                sqlComand += ") AND [ReportHeader]<>-1";
                 OdbcCommand   odbcCommand = new OdbcCommand(sqlComand, myConnection );
                 try
                 {

@@ -941,8 +941,8 @@ namespace TorviTo
             Section currSection = (Section)ardMain.Selection[0];
             frmSorting sortingDlg = new frmSorting(currSection, m_BomTemplate.ReportDefinitionXml);
             DialogResult result = sortingDlg.ShowDialog();
-            // The dirty flag follows the sorting dialog result: OK marks the template modified.
-            TemplateIsDirty = (result == DialogResult.OK);
+            // OK from the sorting dialog marks the template modified.
+            if (result == DialogResult.OK) { TemplateIsDirty = true; }
         }
 
         private void ardMain_LayoutChanged(object sender, LayoutChangedArgs e)

@@ -215,8 +215,10 @@ namespace TorviTo
                         newNodeRepDef.InnerXml = nodeRepDef.OuterXml;
                     }
                 }
-                // If the definition node was not found, FirstChild is null and AppendChild throws,
-                // so every valid template must contain the expected root.
+                // If the definition node was not found, FirstChild is null and the template is
+                // skipped like one that fails to load.
+                if (newNodeRepDef.FirstChild == null)
+                    continue;
                 nodeReport.AppendChild(newNodeRepDef.FirstChild);
                 eTemplates.AppendChild(nodeReport);
                 // Appending a node that is already a child moves it rather than duplicating it, so

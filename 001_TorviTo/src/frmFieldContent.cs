@@ -333,6 +333,9 @@ namespace TorviTo
 					// A null data field is how btnOK_Click recognises a user-text field and copies
 					// the typed text into it.
 					crtField.m_DataField = null;
+					crtField.m_SummaryFunc = 0;
+					crtField.m_SummaryRunning = 0;
+					crtField.m_SummaryType = 0;
 				}
 				else 
 				{

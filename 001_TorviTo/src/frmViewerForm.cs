@@ -224,7 +224,9 @@ namespace TorviTo
             {
                 case DialogResult.Yes:
                     SaveReport();
-                    // save report and exit
+                    // save report and exit, or stay open if the report was not saved
+                    if (m_Template != null)
+                        e.Cancel = true;
                     break;
                 case DialogResult.No:
                     // quit without saving
@@ -275,8 +277,9 @@ namespace TorviTo
                     UpdateWindowName();
 
                 }
-                catch (System.Exception)
+                catch (System.Exception ex)
                 {
+                    MessageBox.Show(ex.Message, m_ViewerName, MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
             }
         }

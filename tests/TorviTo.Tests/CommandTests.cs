@@ -66,6 +66,27 @@ namespace TorviTo.Tests
         }
 
         [Fact]
+        public void ViewerStaysOpenWhenTheSaveIsCancelled()
+        {
+            // Close, answer Yes to saving, cancel the file dialog: the report must stay; the second close answers No.
+            int prompts = 0;
+            Model.Answering(f =>
+            {
+                if (f is frmViewerForm)
+                {
+                    if (Application.OpenForms.Count > 1) return false;
+                    f.BeginInvoke((MethodInvoker)f.Close);
+                }
+                else if (f.GetType().Name == "MessageBoxForm")
+                    f.DialogResult = ++prompts == 1 ? DialogResult.Yes : DialogResult.No;
+                else
+                    f.DialogResult = DialogResult.Cancel;
+                return true;
+            }, () => Model.Viewer("/p", Model.Dir, Model.Name, "1", "0", "1"));
+            Assert.Equal(2, prompts);
+        }
+
+        [Fact]
         public void PreviewOfASavedReportShowsItsPages()
         {
             string rdf = Path.Combine(Model.Dir, "run1.rdf");

@@ -242,7 +242,7 @@ namespace AstCUIHandler
 
                     // The expression is queued rather than run at once, and it sets WSCURRENT to
                     // its current value to reload the workspace.
-                    ads_queueexpr(converter.GetBytes("(Command \"WSCURRENT\"  \"" + sEscapedWorkspace + "\")"));
+                    ads_queueexpr(converter.GetBytes("(Command \"WSCURRENT\"  \"" + sEscapedWorkspace + "\")" + "\0"));
                 }
             }
             catch (System.Exception) { }

@@ -288,7 +288,7 @@ namespace AstDocReport
                         // A sub or sup element applies only to the next non-empty text node, and
                         // then the mode resets. Elements themselves have an empty Value and are
                         // skipped.
-                        while (m_textXML.Name != "Paragraph")
+                        while (m_textXML.Name != "Paragraph" && !m_textXML.EOF)
                         {
                             if (m_textXML.NodeType == XmlNodeType.Element)
                             {
@@ -319,7 +319,7 @@ namespace AstDocReport
                     {
                         string sTemp;
                         sTemp = "";
-                        while (m_textXML.Name != "Paragraph")
+                        while (m_textXML.Name != "Paragraph" && !m_textXML.EOF)
                         {
                             // Markup elements add nothing here because their Value is empty, so
                             // sub and sup text runs straight into the surrounding text.

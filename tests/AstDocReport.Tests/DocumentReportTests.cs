@@ -87,5 +87,25 @@ namespace AstDocReport.Tests
             Assert.Contains("{\\f0\\fs22\\b\\i\\cf5 Failed}", rtf);
             Assert.False(File.Exists(Path.Combine(m_Dir, "joint.bmp")));
         }
+
+        [Fact]
+        public void DetailedRtfReportEndsWhenTheLastParagraphHasNoText()
+        {
+            // A paragraph without text is written as an empty element, so the reader runs on to
+            // the end of the document while looking for the paragraph's end.
+            foreach (bool bMathMl in new[] { true, false })
+            {
+                DocumentReport report = JointReport();
+                report.m_bSupportMathMl = bMathMl;
+                report.AddParagraph(null);
+                string path = Path.Combine(m_Dir, "empty" + bMathMl + ".rtf");
+
+                System.Threading.Tasks.Task<bool> run = System.Threading.Tasks.Task.Run(() => report.GenerateDetailedRTFReport(path));
+
+                Assert.True(run.Wait(30000));
+                Assert.True(run.Result);
+                Assert.Contains("Failed", File.ReadAllText(path));
+            }
+        }
     }
 }

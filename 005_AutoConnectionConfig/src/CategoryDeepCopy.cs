@@ -38,7 +38,7 @@ namespace AutoConnectionConfig
 
 			//Look up categories' set row
 			m_CatItemsSet = new CatItemsDeepCopySet();
-			m_CatItemsSet.loadDepends( ref source, m_MyRow.Items );
+			result &= m_CatItemsSet.loadDepends( ref source, m_MyRow.Items );
 
             // load depends for all configuration for this profile
 			dsAdvance.AutoConnectionConfigDataTable Table = source.AutoConnectionConfig;

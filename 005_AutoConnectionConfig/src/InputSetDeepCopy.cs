@@ -11,7 +11,7 @@ namespace AutoConnectionConfig
 	internal class InputSetDeepCopy
 	{
         /// <summary>
-        /// Holds up to four input objects; the order in the list matches Item1..Item4.
+        /// Holds up to seven input objects; the order in the list matches Item1..Item7.
         /// </summary>
         private dsAdvance.AutoConnectionInputSetRow m_MyRow;
         private ArrayList m_InputObjects;
@@ -22,7 +22,7 @@ namespace AutoConnectionConfig
             m_MyRow = row;
         }
         /// <summary>
-        /// Visits the first Items slots only, up to four. If Items is above 4, key stays -1 for the
+        /// Visits the first Items slots only, up to seven. If Items is above 7, key stays -1 for the
         /// later slots.
         /// </summary>
         public int loadDepends(ref dsAdvance source)
@@ -39,6 +39,12 @@ namespace AutoConnectionConfig
                     key = m_MyRow.Item3;
                 else if (3 == i)
                     key = m_MyRow.Item4;
+                else if (4 == i)
+                    key = m_MyRow.Item5;
+                else if (5 == i)
+                    key = m_MyRow.Item6;
+                else if (6 == i)
+                    key = m_MyRow.Item7;
 
                 dsAdvance.AutoConnectionInputObjectsDataTable t;
                 t = source.AutoConnectionInputObjects;

@@ -758,6 +758,24 @@ namespace AutoConnectionConfig
                 get { return (int)this["Item4"]; }
                 set { this["Item4"] = value; }
             }
+
+            public int Item5
+            {
+                get { return (int)this["Item5"]; }
+                set { this["Item5"] = value; }
+            }
+
+            public int Item6
+            {
+                get { return (int)this["Item6"]; }
+                set { this["Item6"] = value; }
+            }
+
+            public int Item7
+            {
+                get { return (int)this["Item7"]; }
+                set { this["Item7"] = value; }
+            }
         }
 
         public partial class AutoConnectionModelRolesDataTable : AutoConnectionTableBase

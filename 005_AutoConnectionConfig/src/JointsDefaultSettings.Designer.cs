@@ -318,6 +318,11 @@ namespace AutoConnectionConfig
                     m_currentDb.AutoConnectionRuleSettingsCategories.AddAutoConnectionRuleSettingsCategoriesRow(key, m_nKey, strRule, -1, RuleVendor);
                     break;
                 case eTreeLevel.kConfiguration:
+                    if (m_currentDb.AutoConnectionInputSet.Rows.Count == 0 || m_currentDb.AutoConnectionInputObjectCondSet.Rows.Count == 0)
+                    {
+                        dataGridView1.ResumeLayout();
+                        return;
+                    }
                     int inputKey = ((dsAdvance.AutoConnectionInputSetRow)m_currentDb.AutoConnectionInputSet.Rows[0]).Key;
                     strInputSetRunname = ((dsAdvance.AutoConnectionInputSetRow)m_currentDb.AutoConnectionInputSet.Rows[0]).RunName;
                     int InputCondKey = ((dsAdvance.AutoConnectionInputObjectCondSetRow)m_currentDb.AutoConnectionInputObjectCondSet.Rows[0]).Key;

@@ -40,7 +40,7 @@ namespace AutoConnectionConfig
                 {
                     dsAdvance.AutoConnectionParamSetItemsRow row;
                     row = (dsAdvance.AutoConnectionParamSetItemsRow)t.Rows[i];
-                    if (row.ConfigKey== m_nSourceConfigKey)
+                    if (row.RowState != System.Data.DataRowState.Deleted && row.ConfigKey== m_nSourceConfigKey)
                         m_ItemsChild.Add(row);
 
                 }

@@ -895,7 +895,7 @@ namespace EC3JointDesign
             // side.
             if (m_nSlottedHoles == 1 || m_nSlottedHoles == 3)
             {
-                if (m_BoltPattern.Hole.VertLength[0] >m_BoltPattern.Hole.HorizLength[0])
+                if (m_BoltPattern.Hole.VertLength[1] >m_BoltPattern.Hole.HorizLength[1])
                 {
                     dReduction *= 0.6;
                 }

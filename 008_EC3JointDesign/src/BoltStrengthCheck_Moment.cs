@@ -603,7 +603,7 @@ namespace EC3JointDesign
             double dAlphaV = getAlphaV();
             //
             double dAs2 = 0.0;
-            if (m_ThreadCondition == eBoltThreadCondition.Unthreaded)
+            if (m_ThreadCondition == eBoltThreadCondition.Threaded)
             {
                 Utils.getBoltTensileStressArea(m_sBoltStandard, m_BoltPattern.BoltDiameter, out dAs2);
             }
@@ -2197,7 +2197,7 @@ namespace EC3JointDesign
                         }
                     }
                     else if (!StiffenerInspector.Haunch.bTopHaunch && ( StiffenerIndexesOnColumn.Contains(i) || StiffenerIndexesOnColumn.Contains(i - 1) ) ||
-                        (StiffenerInspector.Haunch.bTopHaunch && StiffenerIndexesOnColumn.Contains(nNumberOfBolts - i) || StiffenerIndexesOnColumn.Contains(nNumberOfBolts - i - 1)))
+                        (StiffenerInspector.Haunch.bTopHaunch && ( StiffenerIndexesOnColumn.Contains(nNumberOfBolts - i) || StiffenerIndexesOnColumn.Contains(nNumberOfBolts - i - 1) )))
                     {
                         double diDistance = 0.0;
                         if (!StiffenerInspector.Haunch.bTopHaunch && StiffenerIndexesOnColumn.Contains(i))
@@ -2368,7 +2368,7 @@ namespace EC3JointDesign
                 }
             }
             // --
-            dW = m_BoltPattern.IntermedDistCols[dimBoltDistColsIdx - dimBoltDistColsIdx / 2];
+            dW = m_BoltPattern.IntermedDistCols[dimBoltDistColsIdx / 2];
             // Calculations below represent tables and constraints are BRANCHED OFF if necessary
             dE_min = dEx;
             dE_min_b = Math.Min(dE, Math.Min(m_BoltPattern.IntermedDistCols[0] + m_BoltHorizontalLeftOffset[1],
@@ -2454,7 +2454,7 @@ namespace EC3JointDesign
                     {
                         // An inner row's pitch is the mean of the gaps above and below it; the
                         // last row takes only the gap above it.
-                        dP[i] = (m_BoltPattern.IntermedDistRows[i - 1] + m_BoltPattern.IntermedDistRows[i + 1]) / 2.0;
+                        dP[i] = (m_BoltPattern.IntermedDistRows[i - 1] + m_BoltPattern.IntermedDistRows[i]) / 2.0;
                     }
                     else
                     {

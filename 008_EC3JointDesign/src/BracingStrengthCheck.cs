@@ -119,7 +119,7 @@ namespace EC3JointDesign
                 // Values
                 // NRd = 0.5*Anet*Fu/gammaM2 + Av*Fy/(gammaM0*sqrt(3));
                 // Anet = (p1 + (nh-1)*p2 - (nh-0.5)*d) * t
-                // Av =  (e1 + (nv-1)*p1 + (nv-0.5)*d) * t
+                // Av =  (e1 + (nv-1)*p1 - (nv-0.5)*d) * t
 
                 double dAnet = 0;
                 // IntermedDistCols is indexed from 0 to nh; index nh is the last distance and
@@ -130,8 +130,8 @@ namespace EC3JointDesign
                 double dAv = 0;
                 // IntermedDistRows[0] is the first distance and [1] the row spacing; with one row
                 // only the first distance is used.
-                if (m_BoltPattern.nv > 1) dAv = (m_BoltPattern.IntermedDistRows[0] + (m_BoltPattern.nv - 1) * m_BoltPattern.IntermedDistRows[1] + (m_BoltPattern.nv - 0.5) * dHoleDiam) * m_BracingProfData.tw;
-                else dAv = (m_BoltPattern.IntermedDistRows[0] + (m_BoltPattern.nv - 0.50) * dHoleDiam) * m_BracingProfData.tw;
+                if (m_BoltPattern.nv > 1) dAv = (m_BoltPattern.IntermedDistRows[0] + (m_BoltPattern.nv - 1) * m_BoltPattern.IntermedDistRows[1] - (m_BoltPattern.nv - 0.5) * dHoleDiam) * m_BracingProfData.tw;
+                else dAv = (m_BoltPattern.IntermedDistRows[0] - (m_BoltPattern.nv - 0.50) * dHoleDiam) * m_BracingProfData.tw;
 
                 AddReportLine(GenericString.Format(Prompts.Instance["JCheckBracing_BlockTear_Formula1_Vals"], dN, m_nNumberOfIdenticalConnObjs, m_BracingMaterial.Fu, 
                     dAnet, m_dGammaM2, m_BracingMaterial.Fy, dAv, m_dGammaM0, Math.Sqrt(3.0)));
@@ -257,7 +257,7 @@ namespace EC3JointDesign
                 else if (nBoltsCount == 2)
                 {
                     // beta3
-                    double dP2 = m_BoltPattern.IntermedDistCols[1];
+                    double dP2 = m_BoltPattern.IntermedDistRows[1];
                     double dbeta3 = 0;
                     // beta3 is interpolated linearly on p2 between 2.5*d and 5*d. Example with
                     // d=22: the limits are 55 and 110, and p2=82.5 gives 0.30*27.5/55+0.40 = 0.55.
@@ -280,7 +280,7 @@ namespace EC3JointDesign
                 else
                 {
                     // beta3
-                    double dP2 = m_BoltPattern.IntermedDistCols[1];
+                    double dP2 = m_BoltPattern.IntermedDistRows[1];
                     double dbeta3 = 0;
                     // The same interpolation runs from 0.50 to 0.70 for three or more bolts.
                     // Example with d=22 and p2=82.5: 0.20*27.5/55+0.50 = 0.60.

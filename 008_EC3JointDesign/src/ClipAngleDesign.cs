@@ -688,7 +688,7 @@ namespace EC3JointDesign
                 // and flagged as a column situation. Example: width 200, spacings 100 gives a left
                 // offset of 50.
                 dTopOff = 0.0;
-                var size = mainBeam.getProfType().getGeometricalData(eProfCommonData.PROFILE_HEIGHT);
+                var size = mainBeam.getProfType().getGeometricalData(eProfCommonData.PROFILE_WIDTH);
                 dLeftOff = (size - dHorizSum) / 2.0;
                 bColumnSituation = true;
             }
@@ -1444,8 +1444,11 @@ namespace EC3JointDesign
            // This list must match the parameter names read by this class.
            string[] astrUsedParams = new string[] {  "AlignToSlope"
                                             ,"AngleSize"
+                                            ,"AngleType"
                                             ,"BoltsDiameter"
+                                            ,"BoltsMaterial"
                                             ,"BoltsStagger"
+                                            ,"BoltsStandard"
                                             ,"BottomCope"
                                             ,"BottomCopeDepth"
                                             ,"BottomCopeLength"

@@ -715,6 +715,9 @@ namespace EC3JointDesign
 			double												dConstEdgeDistLeft, dAngleLeft, dAngleRight;
 
 			getAngles(out dAngleLeft, out dAngleRight);
+			// With a single right angle the left angle is zeroed, so the right side's angle is used.
+			if (fillerData.nNoAngles == 2)
+				dAngleLeft = dAngleRight;
 			
 			dConstEdgeDistLeft = (double)Utils.getJointParameter(m_joint, "MainHorizBackMark", Utils.getUnitDependentValue(m_joint, 100d, 101.6));
 			// With set-out option 1 the back mark is measured across both angles. The web
@@ -810,13 +813,13 @@ namespace EC3JointDesign
     		Utils.isMainBeamRotated(mainBeam, secondaryBeam, out bMainBeamRotated, true);
             // If the main beam is rotated, bolts go through its web and the bottom offset is what
             // remains of its height. If it is not, the bolts are in a flange, the pattern is
-            // centred across the height, and the joint is treated as a column case.
+            // centred across the width, and the joint is treated as a column case.
             if ( bMainBeamRotated )
                 dBottomOff = mainBeam.getProfType().getGeometricalData(eProfCommonData.eProfCommonData_Height) - dDV - dTopOff;
             else
             {
                 dTopOff = 0d;
-                dLeftOff = (mainBeam.getProfType().getGeometricalData(eProfCommonData.eProfCommonData_Height) - dDH) / 2;
+                dLeftOff = (mainBeam.getProfType().getGeometricalData(eProfCommonData.eProfCommonData_Width) - dDH) / 2;
                 bColumnSituation = true;
             }
         }

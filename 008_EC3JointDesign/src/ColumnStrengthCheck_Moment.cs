@@ -95,9 +95,9 @@ namespace EC3JointDesign
                 // The slenderness depends on BucklingMomentOfInertia, which the constructor sets
                 // to 0. The caller must set it before Check runs.
                 double l_c = l_w / (Math.Sqrt(m_dBucklingMomentOfInertia / A) * temp);
-                double phie = 0.5 * (l_c + alpha * (l_c - 2) + Math.Pow(l_c, 2));
+                double phie = 0.5 * (1 + alpha * (l_c - 0.2) + Math.Pow(l_c, 2));
                 // The reduction factor is capped at 1, so Nb_rd never exceeds A*Fy/gamma1.
-                double x = Math.Min(1 / (phie + Math.Sqrt(phie * phie + l_c * l_c)), 1);
+                double x = Math.Min(1 / (phie + Math.Sqrt(phie * phie - l_c * l_c)), 1);
                 double Nb_rd = x * A * m_ColumnMaterial.Fy / gamma1;
                 string strTo = GenericString.Format(
                                     Prompts.Instance["JCheck_ColumnBuckling_FormulaVals"],

@@ -630,7 +630,7 @@ namespace EC3JointDesign
 			
 			Material[] arrMaterial = new Material[2];
 			if (0 == fillerData.nCreateEndPlatePg9)
-				arrMaterial[0] = m_DiagonalMaterial;
+				arrMaterial[0] = m_ColumnMaterial;
 			else
 				arrMaterial[0] = m_PlateMaterial;
 			arrMaterial[1] = m_PlateMaterial;
@@ -946,10 +946,10 @@ namespace EC3JointDesign
 				nBraceIndex = m_joint.InputObjects.Count - 1;
 			Utils.isMainBeamRotated((IBeam)m_joint.InputObjects[(object)nBraceIndex], 
                     (IBeam)m_joint.InputObjects[(object)0], out bBeamRotated, true);
-			if (bBeamRotated) // as W
-				arrPlatesThickness[1] = ((IBeam)m_joint.InputObjects[(object)nBraceIndex]).getProfType().getGeometricalData(eProfCommonData.ipWEB_THICK);
-			else // as HSS or RHS perpendicular to the connecting member
+			if (bBeamRotated) // flange in the gusset plane
 				arrPlatesThickness[1] = ((IBeam)m_joint.InputObjects[(object)nBraceIndex]).getProfType().getGeometricalData(eProfCommonData.ipFLANGE_THICK);
+			else // as W, web in the gusset plane
+				arrPlatesThickness[1] = ((IBeam)m_joint.InputObjects[(object)nBraceIndex]).getProfType().getGeometricalData(eProfCommonData.ipWEB_THICK);
 
 			arrPlatesMaterialTensileStrength[0] = m_PlateMaterial.Fu;
 			arrPlatesMaterialTensileStrength[1] = m_DiagonalMaterial.Fu;
@@ -1100,10 +1100,10 @@ namespace EC3JointDesign
 					dHorizontalDist = BracingHeightAtGusset;
 				}
 				// Without stiffeners, the buckling height is the horizontal spacing plus a 30
-				// degree spread on both sides over half the distance between members plus that
-				// spacing. Example: spacing 60 and distance 100 give 60 + 2·tan30°·(50 + 60) ≈ 60
-				// + 127.0 = 187.0.
-				return dHorizontalDist + 2 * Math.Tan((30.0 * Math.PI)/180.0) * (dDistBtwBeams / 2.0 + dHorizontalDist);
+				// degree spread on both sides over half the distance between members plus the
+				// connection length. Example: spacing 60, distance 100 and connection length 60
+				// give 60 + 2·tan30°·(50 + 60) ≈ 60 + 127.0 = 187.0.
+				return dHorizontalDist + 2 * Math.Tan((30.0 * Math.PI)/180.0) * (dDistBtwBeams / 2.0 + dVerticalDist);
 			}
 			// With stiffeners, the height is 30·√(235/Fy) plus the stiffener thickness. Example:
 			// Fy 235 and thickness 10 give 40. Fy 355 gives about 24.4 + 10 = 34.4.
@@ -2616,7 +2616,7 @@ namespace EC3JointDesign
 				bShowLoadCaseName = false;
 
 			// make sure the size is the same
-			if (m_sCaseName.Length < Math.Min(m_dfN1.Length, m_dfN2.Length))
+			if (m_sCaseName.Length > Math.Min(m_dfN1.Length, m_dfN2.Length))
 			{
 				int nNewSize = Math.Min(m_dfN1.Length, m_dfN2.Length);
 				string[] sTmp = m_sCaseName;

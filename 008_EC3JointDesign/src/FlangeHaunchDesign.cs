@@ -576,8 +576,8 @@ namespace EC3JointDesign
         private double m_dDistFromPlTopToMorrisStiff = 0.0;
 
         /// <summary>
-        /// Starts true and is only ever set to false in the shown code. Once a joint's column Z
-        /// axis differs from global Z, it stays false for the rest of the instance's life.
+        /// Starts true and is set again, for the current joint, each time the stiffener inspector
+        /// is filled, from whether the column Z axis points along global Z.
         /// </summary>
         private bool m_bHaunchDirSameAsZWCS = true;
         #endregion
@@ -599,8 +599,7 @@ namespace EC3JointDesign
             LocalZ = columnCS.ZAxis;
             // The 0.01 tolerance accepts small numerical deviations when deciding whether the
             // column cut system points along global Z.
-            if (!LocalZ.IsCodirectionalWithTol(CrossAxis, 0.01))
-                m_bHaunchDirSameAsZWCS = false;
+            m_bHaunchDirSameAsZWCS = LocalZ.IsCodirectionalWithTol(CrossAxis, 0.01);
 
             // Detect haunch on top or bottom - looking from the same direction as the ZWCS
             stiffenerInspector = new StiffenersStrengthCheck(EC3Joints.FlangeHaunch, new UnitsManager(m_joint.Units), Report, m_DesignSystem, m_MainBeamMaterial);
@@ -813,9 +812,9 @@ namespace EC3JointDesign
             stiffenerInspector.Stiffeners.bRaftStiff = fillerData.nColumnStiff4Type != 0 && fillerData.nHaunchType != 0;
             if (fillerData.nColumnStiff4Type != 0 && fillerData.nHaunchType != 0)
             {
-                // The width is taken from input object 0, and it overwrites the column b and tw
-                // read earlier in this method.
-                IBeam secBeam = m_joint.InputObjects[0] as IBeam;
+                // The width is taken from the rafter (input object 1), and it overwrites the
+                // column b and tw read earlier in this method.
+                IBeam secBeam = m_joint.InputObjects[1] as IBeam;
                 b = secBeam.getProfType().getGeometricalData(eProfCommonData.PROF_B);
                 tw = secBeam.getProfType().getGeometricalData(eProfCommonData.PROF_TW);
                 double RafterStiffLength;

@@ -148,11 +148,11 @@ namespace EC3JointDesign
             // Buckling curve c is used for the plate.
             Utils.getImperfectionFactorAlpha("c", out dAlpha);
             double root2;
-            root2 = 0.5 * (p + dAlpha * (p - 2.0) + p * p);
+            root2 = 0.5 * (1.0 + dAlpha * (p - 0.2) + p * p);
             double chi;
             // chi is capped at 1.0 so that a stocky plate never gets more than its full yield
             // resistance.
-            chi = System.Math.Min(1.0, 1.0 / (root2 + System.Math.Sqrt(root2 * root2 + p * p)));
+            chi = System.Math.Min(1.0, 1.0 / (root2 + System.Math.Sqrt(root2 * root2 - p * p)));
 
             AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ComprBuck_Formula_Vals"],
                 dN,

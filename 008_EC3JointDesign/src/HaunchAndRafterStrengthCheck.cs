@@ -386,7 +386,7 @@ namespace EC3JointDesign
 											profData_SecBeam.W, m_dBottomHaunchFlange, m_dBottomHaunchWeb, m_dBottomHaunchHeight, 
 											m_dBottomHaunchWidth);
 						
-						dFcHEd = Math.Min(dWpl/(dRefHeight - m_dBottomHaunchFlange), (m_dBottomHaunchFlange + m_dAdditionalPlateThickness)*m_dBottomHaunchWidth*m_HaunchMaterial.Fy);
+						dFcHEd = Math.Min(1000*dWpl/(dRefHeight - m_dBottomHaunchFlange), (m_dBottomHaunchFlange + m_dAdditionalPlateThickness)*m_dBottomHaunchWidth*m_HaunchMaterial.Fy);
 					
 						AddReportLine(GenericString.Format(Prompts.Instance["JCheck_Haunch_Compression_FormulaExtended1_Vals"],
 										    dFfHEd, dWpl, dRefHeight, m_dBottomHaunchFlange, m_dBottomHaunchFlange, 
@@ -398,7 +398,7 @@ namespace EC3JointDesign
 										    profData_SecBeam.W, m_dTopHaunchFlange, m_dTopHaunchWeb, m_dTopHaunchHeight, 
 										    m_dTopHaunchWidth);
 
-						dFcHEd = Math.Min(dWpl/(dRefHeight - m_dTopHaunchFlange), (m_dTopHaunchFlange + m_dAdditionalPlateThickness)*m_dTopHaunchWidth*m_HaunchMaterial.Fy);
+						dFcHEd = Math.Min(1000*dWpl/(dRefHeight - m_dTopHaunchFlange), (m_dTopHaunchFlange + m_dAdditionalPlateThickness)*m_dTopHaunchWidth*m_HaunchMaterial.Fy);
 					
 						AddReportLine(GenericString.Format(Prompts.Instance["JCheck_Haunch_Compression_FormulaExtended1_Vals"],
 										    dFfHEd, dWpl, dRefHeight, m_dTopHaunchFlange, m_dTopHaunchFlange, 
@@ -417,7 +417,7 @@ namespace EC3JointDesign
 						
 						// For depths over 600 the flange squash term is divided by 0.8, while the
 						// moment term is unchanged.
-						dFcHEd = Math.Min(dWpl/(dRefHeight - m_dBottomHaunchFlange), (m_dBottomHaunchFlange + m_dAdditionalPlateThickness)*m_dBottomHaunchWidth*m_HaunchMaterial.Fy/0.8);
+						dFcHEd = Math.Min(1000*dWpl/(dRefHeight - m_dBottomHaunchFlange), (m_dBottomHaunchFlange + m_dAdditionalPlateThickness)*m_dBottomHaunchWidth*m_HaunchMaterial.Fy/0.8);
 					
 						AddReportLine(GenericString.Format(Prompts.Instance["JCheck_Haunch_Compression_FormulaExtended2_Vals"],
 										    dFfHEd, dWpl, dRefHeight, m_dBottomHaunchFlange, m_dBottomHaunchFlange, 
@@ -429,7 +429,7 @@ namespace EC3JointDesign
 										    profData_SecBeam.W, m_dTopHaunchFlange, m_dTopHaunchWeb, m_dTopHaunchHeight, 
 										    m_dTopHaunchWidth);
 
-						dFcHEd = Math.Min(dWpl/(dRefHeight - m_dTopHaunchFlange), (m_dTopHaunchFlange + m_dAdditionalPlateThickness)*m_dTopHaunchWidth*m_HaunchMaterial.Fy/0.8);
+						dFcHEd = Math.Min(1000*dWpl/(dRefHeight - m_dTopHaunchFlange), (m_dTopHaunchFlange + m_dAdditionalPlateThickness)*m_dTopHaunchWidth*m_HaunchMaterial.Fy/0.8);
 					
 						AddReportLine(GenericString.Format(Prompts.Instance["JCheck_Haunch_Compression_FormulaExtended2_Vals"],
 										    dFfHEd, dWpl, dRefHeight, m_dTopHaunchFlange, m_dTopHaunchFlange, 

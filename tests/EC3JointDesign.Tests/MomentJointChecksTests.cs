@@ -12,14 +12,14 @@ namespace EC3JointDesign.Tests
     /// </summary>
     public class MomentJointChecksTests
     {
-        static readonly Lazy<string> s_report = new Lazy<string>(RunJoint);
+        static readonly Lazy<string> s_report = new Lazy<string>(() => RunJoint(20));
 
         static string Report()
         {
             return s_report.Value;
         }
 
-        static string RunJoint()
+        static string RunJoint(double n)
         {
             FlangeHaunchDesign module = new FlangeHaunchDesign();
             JointModel model = new JointModel("FlangeHaunch");
@@ -31,7 +31,7 @@ namespace EC3JointDesign.Tests
             model.Param("CalculatedHaunchLength", 900.0);
             model.Param("EndPlateProjTop", 100.0);
             model.Param("ContinuousColumn", 1);
-            model.Load(module, "SimpleMaxTorsor", 60, 20, 80);
+            model.Load(module, "SimpleMaxTorsor", 60, n, 80);
             string report;
             model.Check(module, out report);
             return report.Replace("\r", "");
@@ -42,6 +42,14 @@ namespace EC3JointDesign.Tests
         {
             // k1 = 2.5 and alpha_b = 1: 2.5 x 360 x 16 x 20 / 1.25 = 230.4 kN a bolt (10 kN of shear on each of 8).
             Assert.Matches("Bolt bearing on plate\n(.*\n){3} *10kN ≤ 230.4kN\n", Report());
+        }
+
+        [Fact]
+        public void HaunchFlangeInCompressionResistsWithItsSquashLoad()
+        {
+            // N = -20 kN puts the haunch flange in compression: F_c = min(M_c,Rd / (h - t_f), (t_f + t_p) b f_y), where the
+            // squash load 15.8 x 150 x 235 = 557.35 kN governs over M_c,Rd (kN m) / lever arm (mm) x 1000.
+            Assert.Matches("Haunch compression extended1: .*\n *10.1kN ≤ 557.35kN\n", RunJoint(-20));
         }
 
         [Fact]

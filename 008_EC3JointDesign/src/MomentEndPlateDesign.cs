@@ -1297,8 +1297,8 @@ namespace EC3JointDesign
             rotStiffnessInspector.BoltElongation = dBoltElongation;
             rotStiffnessInspector.BoltStandard = fillerData.sBoltsStandard;
             rotStiffnessInspector.BoltMaterial = fillerData.sBoltsMaterial;
-            rotStiffnessInspector.NumberOfOuterBolts[0] = m_nNoTopBolts;
-            rotStiffnessInspector.NumberOfOuterBolts[1] = m_nNoBottomBolts;
+            rotStiffnessInspector.NumberOfOuterBolts[0] = bMirror ? m_nNoBottomBolts : m_nNoTopBolts;
+            rotStiffnessInspector.NumberOfOuterBolts[1] = bMirror ? m_nNoTopBolts : m_nNoBottomBolts;
             rotStiffnessInspector.StiffenerInspector = stiffenerInspector;
             rotStiffnessInspector.SecBeamMomentOfInertia = Utils.getMomentOfInertia(((IBeam)((IAstObjectsArr)m_joint.InputObjects)[1]).getProfType());
             rotStiffnessInspector.SecBeamLength = ((IBeam)((IAstObjectsArr)m_joint.InputObjects)[1]).SystemlineLength;

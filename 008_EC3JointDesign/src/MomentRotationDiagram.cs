@@ -272,8 +272,8 @@ namespace EC3JointDesign
                 }
                 else if (iPhiPl >= 0 && iPhiPl < 10)
                 {
-                    iPhiPl *= (int)(m_dPhiEl * 100);
-                    iPhiEl *= (int)(m_dPhiPl * 100);
+                    iPhiPl *= 10;
+                    iPhiEl *= 10;
                 }
 
                 // Points for the rotation capacities

@@ -326,21 +326,11 @@ namespace EC3JointDesign
             AddReportSubSection(Prompts.Instance["JCheck_RotationalStiff_Coefficient"]);
             AddReportLine(Prompts.Instance["JCheck_RotationalStiff_Coefficient_Formula"]);
 
-            // The terms shared by all rows are collected once: 1/k1, 1/k2 and 1/k10. Each row then
-            // copies this sum and adds its own 1/k3, 1/k4 and 1/k5.
+            // The term shared by all rows is collected once: 1/k10. Each row then copies this sum
+            // and adds its own 1/k3, 1/k4 and 1/k5. k1 and k2 enter only Sj,ini.
             double dInvKeff1 = 0.0;
-            // k1 is skipped exactly when it was set to MaxValue above. This condition is the
-            // negation of that one.
-            if (!StiffenerInspector.Stiffeners.bTopStiffeners || !StiffenerInspector.Stiffeners.bBottomStiffeners)
-            {
-                // Components at or below 1e-06 are left out of the sum rather than divided into,
-                // so a zero component never produces an infinite inverse.
-                if (Math.Abs(dK1) > 1e-06) dInvKeff1 += 1.0 / Math.Abs(dK1);
-            }
-            if (!StiffenerInspector.Stiffeners.bBottomStiffeners && Math.Abs(dK2) > 1e-06)
-            {
-                dInvKeff1 += 1.0 / Math.Abs(dK2);
-            }
+            // Components at or below 1e-06 are left out of the sum rather than divided into,
+            // so a zero component never produces an infinite inverse.
             if (Math.Abs(k10) > 1e-06) dInvKeff1 += 1.0 / Math.Abs(k10);
 
             AddReportLine("");
@@ -616,7 +606,7 @@ namespace EC3JointDesign
             {
                 // With a haunch in compression, the outer bolts in both NumberOfOuterBolts[1] and
                 // [2] are excluded. The compression centre shifts to mid-thickness of the haunch
-                // flange when dM is positive.
+                // flange on the compression side.
                 dHr = new double[m_BoltPattern.nv - NumberOfOuterBolts[1] - NumberOfOuterBolts[2] + 1];
                 double dTopFlangePos = this.BoltVerticalBottomOffset;
                 double pos = 0.0;
@@ -629,7 +619,7 @@ namespace EC3JointDesign
                 }
                 else
                 {
-                    if (dM > 0)
+                    if (dM < 0)
                         dTopFlangePos += StiffenerInspector.Haunch.dTopHaunchFlange / 2;
                     else
                         dTopFlangePos += m_dBeamFlangeThickness / 2;

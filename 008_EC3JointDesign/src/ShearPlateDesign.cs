@@ -338,6 +338,7 @@ namespace EC3JointDesign
 						m_dfPlateHeightAtMainFace += BoltPattern.IntermedDistRows[k];
 					}
 						
+					fillerData.dPlateHeight = m_dfPlateHeightAtMainFace;
 					computePlateHeightAtMainFace(fillerData);
 					// checkBolts writes fillerData.dPlateHeight through ref. checkPlate below
 					// reads that value, so the bolt check has to come first.

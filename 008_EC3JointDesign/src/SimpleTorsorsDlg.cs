@@ -850,8 +850,8 @@ namespace EC3JointDesign
                             // in the maximum.
                             int nCurRowIndex = Utils.getSecBeamIndex(jointLoadingCase.Name);
 
-                            string simpleMaxTorsorString = "SimpleMaxTorsors";
-                            string simpleMaxTorsorString2 = "SimpleMaxTorsors2";
+                            string simpleMaxTorsorString = "SimpleMaxTorsor";
+                            string simpleMaxTorsorString2 = "SimpleMaxTorsor2";
 
                             // For a triple gusset the second excluded name is this case's own row
                             // name. The per-beam case stored by this dialog therefore never feeds

@@ -466,8 +466,8 @@ namespace EC3JointDesign
                     dBucklingHeight = BracingHeightAtGusset;
                 }
 
-                // Example: base 60, distance 100 gives 60 + 2*tan30°*(50 + 60) ≈ 60 + 127 = 187.
-                return dBucklingHeight + 2.0 * Math.Tan(Math.PI / 6) * (dDistBtwBeams / 2.0 + dBucklingHeight);
+                // Example: base 60, distance 100, connection length 60 gives 60 + 2*tan30°*(50 + 60) ≈ 60 + 127 = 187.
+                return dBucklingHeight + 2.0 * Math.Tan(Math.PI / 6) * (dDistBtwBeams / 2.0 + dDistBtwEndPlEndRow);
             }
             else
             {
@@ -687,9 +687,9 @@ namespace EC3JointDesign
             bool isMainBeamRotated = false;
             Utils.isMainBeamRotated((IBeam)m_joint.InputObjects[1], (IBeam)m_joint.InputObjects[0], out isMainBeamRotated, true);
             if (isMainBeamRotated == true)
-                dThickness[1] = ((IBeam)m_joint.InputObjects[1]).getProfType().getGeometricalData(eProfCommonData.INSP_tw);
-            else
                 dThickness[1] = ((IBeam)m_joint.InputObjects[1]).getProfType().getGeometricalData(eProfCommonData.INSP_tf);
+            else
+                dThickness[1] = ((IBeam)m_joint.InputObjects[1]).getProfType().getGeometricalData(eProfCommonData.INSP_tw);
 
             dFu[0] = m_PlateMaterial.Fu;
             dFu[1] = m_DiagonalMaterial.Fu;
@@ -796,7 +796,7 @@ namespace EC3JointDesign
             int nWeldSeams = 2;
             Material[] Materials = { null, m_PlateMaterial };
             if (fillerData.nCreateEndPlatePg9 == 0)
-                Materials[0] = m_DiagonalMaterial;
+                Materials[0] = m_ColumnMaterial;
             else
                 Materials[0] = m_PlateMaterial;
 

@@ -72,6 +72,9 @@ namespace EC3JointDesign
         //Web plate for shear resistance
         private double m_dVwbPlRd = 0;
 
+        //Set only while the intermediate stiffener weld is checked
+        private bool m_bIntermWeldCheck = false;
+
         //Raft stiffeners
         private double m_dFtRaftStRd = 0;
         private double m_dFcRaftStRd = 0;
@@ -305,9 +308,8 @@ namespace EC3JointDesign
                     AddReportLine(Prompts.Instance["JCheck_NotNecessary"]);
                 }
 
-                // All-false flags route this call to the compression weld branch. When
-                // bIntermStiffener is set, it also meets the intermediate-stiffener test in
-                // CheckWeld4Stiffeners.
+                // All-false flags route this call to the compression weld branch. It is not
+                // marked as intermediate, so CheckWeld4Stiffeners keeps it out of that branch.
                 iCheckState |= CheckWeld4Stiffeners(false, false, false, false, dF_StEd, 0);
             }
             else
@@ -437,9 +439,9 @@ namespace EC3JointDesign
                 m_Report.AddChapter(Prompts.Instance["JCheck_IntermStiff"]);
                 AddReportSection(Prompts.Instance["JCheck_StiffVer"]);
 
-                // Index 0 doubles the larger excess of the two rows. Any other index uses only the
-                // second row's excess, not doubled.
-                if (Stiffeners.nIntermStiffIndex == 0)
+                // Index 0 uses only the second row's excess, not doubled. Any other index doubles
+                // the larger excess of the two rows.
+                if (Stiffeners.nIntermStiffIndex != 0)
                 {
                     dF_StEd = Math.Max(2.0 * (m_dFti1Ed_interm - m_dFti1WcRd_interm), 2.0 * (m_dFti2Ed_interm - m_dFti2WcRd_interm));
                 }
@@ -448,9 +450,9 @@ namespace EC3JointDesign
                     dF_StEd = (m_dFti2Ed_interm - m_dFti2WcRd_interm);
                 }
 
-                // The area uses dWeldThicknessInterm as the plate thickness. FtIntermStRd computes
+                // The area uses dThicknessInterm as the plate thickness. FtIntermStRd computes
                 // it the same way, so the report and the property agree.
-                dA_St = 2.0 * (Stiffeners.dWidth - Stiffeners.dCornerSize) * Stiffeners.dWeldThicknessInterm;
+                dA_St = 2.0 * (Stiffeners.dWidth - Stiffeners.dCornerSize) * Stiffeners.dThicknessInterm;
 
                 m_dFtIntermStRd = dA_St * Stiffeners.mMaterial.Fy / m_dGammaM0;
 
@@ -482,9 +484,11 @@ namespace EC3JointDesign
                     AddReportLine(Prompts.Instance["JCheck_NotNecessary"]);
                 }
 
-                // With bIntermStiffener set, this all-false call takes the intermediate branch in
+                // This all-false call is marked so that it takes the intermediate branch in
                 // the weld check.
+                m_bIntermWeldCheck = true;
                 iCheckState |= CheckWeld4Stiffeners(false, false, false, false, dF_StEd, 0);
+                m_bIntermWeldCheck = false;
             }
             else
             {
@@ -597,11 +601,11 @@ namespace EC3JointDesign
 
                     if (Stiffeners.bFullDiagStiffener)
                     {
-                        lambda_bar = 0.932 * Math.Sqrt((Stiffeners.dWidth - Stiffeners.dCornerSizeDiag) * (Stiffeners.dLengthDiag-2*Stiffeners.dCornerSizeDiag) * Stiffeners.mMaterial.Fy / (Stiffeners.mMaterial.E * Stiffeners.dThicknessDiag));
+                        lambda_bar = 0.932 * Math.Sqrt((Stiffeners.dWidth - Stiffeners.dCornerSizeDiag) * (Stiffeners.dLengthDiag-2*Stiffeners.dCornerSizeDiag) * Stiffeners.mMaterial.Fy / (Stiffeners.mMaterial.E * Stiffeners.dThicknessDiag * Stiffeners.dThicknessDiag));
                     }
                     else
                     {
-                        lambda_bar = 0.932 * Math.Sqrt((Stiffeners.dWidth - Stiffeners.dCornerSizeDiag) * (Stiffeners.dLengthDiag-Stiffeners.dCornerSizeDiag) * Stiffeners.mMaterial.Fy / (Stiffeners.mMaterial.E * Stiffeners.dThicknessDiag));
+                        lambda_bar = 0.932 * Math.Sqrt((Stiffeners.dWidth - Stiffeners.dCornerSizeDiag) * (Stiffeners.dLengthDiag-Stiffeners.dCornerSizeDiag) * Stiffeners.mMaterial.Fy / (Stiffeners.mMaterial.E * Stiffeners.dThicknessDiag * Stiffeners.dThicknessDiag));
                     }                    
 
                     xi = 1.0;
@@ -668,7 +672,7 @@ namespace EC3JointDesign
 
             // The diagonal weld check receives both the tension and compression demands. Only one
             // is non-zero, since the other branch never ran.
-            CheckWeld4Stiffeners(false, true, false, false, dF_StEdTens, dF_StEdComp);
+            iCheckState |= CheckWeld4Stiffeners(false, true, false, false, dF_StEdTens, dF_StEdComp);
 
             return iCheckState;
             
@@ -767,7 +771,7 @@ namespace EC3JointDesign
 
             // Passed as a diagonal, so the weld step uses the Morris fields whenever
             // bMorrisStiffeners is set.
-            CheckWeld4Stiffeners(false, true, false, false, dF_StEd, 0);
+            iCheckState |= CheckWeld4Stiffeners(false, true, false, false, dF_StEd, 0);
             return iCheckState;
         }
 
@@ -814,7 +818,7 @@ namespace EC3JointDesign
                 AddReportLine(Prompts.Instance["JCheck_NotNecessary"]);
             }
 
-            CheckWeld4Stiffeners(false, false, true, false, dV_WPEd, 0);
+            iCheckState |= CheckWeld4Stiffeners(false, false, true, false, dV_WPEd, 0);
             return iCheckState;
         }
 
@@ -829,12 +833,11 @@ namespace EC3JointDesign
             CheckState iCheckState = CheckState.kOK;
 
             bool bInter = false;
-            // Calls that are not tension, diagonal or web-plate calls count as intermediate
-            // whenever bIntermStiffener is set. Because the intermediate test comes before the
-            // rafter test, this includes compression and rafter calls.
-            if (!bTensionStiffeners && !bDiagonalStiffeners && !bWebPlates)
+            // Only the call made by CheckIntermediateStiffeners counts as intermediate, so
+            // compression and rafter calls keep their own weld data.
+            if (!bTensionStiffeners && !bDiagonalStiffeners && !bWebPlates && !bRafterStiffeners)
             {
-                if (Stiffeners.bIntermStiffener)
+                if (Stiffeners.bIntermStiffener && m_bIntermWeldCheck)
                     bInter = true;
             }
             if (!bWebPlates)
@@ -1175,7 +1178,7 @@ namespace EC3JointDesign
                     return m_dFtStRd = 0.0;
                 else
                 {
-                    m_dFtIntermStRd = 2.0 * (Stiffeners.dWidth - Stiffeners.dCornerSize) * Stiffeners.dWeldThicknessInterm * Stiffeners.mMaterial.Fy / m_dGammaM0;
+                    m_dFtIntermStRd = 2.0 * (Stiffeners.dWidth - Stiffeners.dCornerSize) * Stiffeners.dThicknessInterm * Stiffeners.mMaterial.Fy / m_dGammaM0;
                     return m_dFtIntermStRd;
                 }
 
@@ -1326,11 +1329,11 @@ namespace EC3JointDesign
 
                     if (Stiffeners.bFullDiagStiffener)
                     {
-                        lambda_bar = 0.932 * Math.Sqrt((Stiffeners.dWidth - Stiffeners.dCornerSizeDiag) * (Stiffeners.dLengthDiag-2*Stiffeners.dCornerSizeDiag) * Stiffeners.mMaterial.Fy / (Stiffeners.mMaterial.E * Stiffeners.dThicknessDiag));
+                        lambda_bar = 0.932 * Math.Sqrt((Stiffeners.dWidth - Stiffeners.dCornerSizeDiag) * (Stiffeners.dLengthDiag-2*Stiffeners.dCornerSizeDiag) * Stiffeners.mMaterial.Fy / (Stiffeners.mMaterial.E * Stiffeners.dThicknessDiag * Stiffeners.dThicknessDiag));
                     }
                     else
                     {
-                        lambda_bar = 0.932 * Math.Sqrt((Stiffeners.dWidth - Stiffeners.dCornerSizeDiag) * (Stiffeners.dLengthDiag-Stiffeners.dCornerSizeDiag) * Stiffeners.mMaterial.Fy / (Stiffeners.mMaterial.E * Stiffeners.dThicknessDiag));
+                        lambda_bar = 0.932 * Math.Sqrt((Stiffeners.dWidth - Stiffeners.dCornerSizeDiag) * (Stiffeners.dLengthDiag-Stiffeners.dCornerSizeDiag) * Stiffeners.mMaterial.Fy / (Stiffeners.mMaterial.E * Stiffeners.dThicknessDiag * Stiffeners.dThicknessDiag));
                     }                                        
 
 
@@ -1741,7 +1744,7 @@ namespace EC3JointDesign
             public double dLengthInterm;
             public double dThicknessInterm;
             /// <summary>
-            /// Zero-based bolt row index. Index 0 selects the doubled two-row demand.
+            /// Zero-based bolt row index. Index 0 selects the single-row demand.
             /// </summary>
             public int nIntermStiffIndex;
             public double dWeldThicknessInterm;

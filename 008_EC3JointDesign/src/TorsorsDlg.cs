@@ -29,10 +29,11 @@ namespace EC3JointDesign
         /// </summary>
         int m_nCurrentGridIndex = 0; // 1 => 1st beam, 2 => 2nd beam
         /// <summary>
-        /// Number of read-only analysis rows written at the top of the grid by the last fill that
-        /// found effort sets. Deleting rows and mapping rows to cases both subtract it.
+        /// Number of read-only analysis rows written at the top of the first grid by its last fill.
+        /// Deleting rows and mapping rows to cases both subtract it.
         /// </summary>
         int m_nGrayedRows = 0;
+        int m_nGrayedRows2 = 0; // Same count for the second grid
         bool m_bJointSupportsMoments;
         bool m_bJointSupportsShearForce;
         private System.ComponentModel.IContainer components;
@@ -457,7 +458,7 @@ namespace EC3JointDesign
             // Rows up to FixedRowCount + m_nGrayedRows - 1 are the header row or read-only
             // analysis rows, and they are never deleted. For example, with 1 fixed row and 2
             // analysis rows, rows 0 to 2 are refused and row 3 is the first user case.
-            if (nRow <= torsorsGrid.FixedRowCount + m_nGrayedRows - 1)
+            if (nRow <= torsorsGrid.FixedRowCount + getGrayedRows() - 1)
             {
                 return;
             } // end if
@@ -609,6 +610,7 @@ namespace EC3JointDesign
             pInputBeam_Second = null;
             // The analysis rows are read from the effort sets of the second beam (or of
             // InputObjects[2] for grid 2 of a double gusset).
+            setGrayedRows(0);
             if (getInputBeams(m_nCurrentGridIndex, ref pInputBeam_Main, ref pInputBeam_Second))
             {
                 // InputBeam will contain a single effort set, secondary beam (if existing - if not it will be a fixed support)
@@ -629,7 +631,7 @@ namespace EC3JointDesign
                         int nEffortSetsLength = pStressModuleJoint.GetNodeEffortSetsLengthAtId(strEffortSetName);
                         // Recorded before the rows are inserted, so the row offsets used for
                         // deleting and editing match what is displayed.
-                        m_nGrayedRows = nEffortSetsLength;
+                        setGrayedRows(nEffortSetsLength);
                         for (int ctr = 0; ctr < nEffortSetsLength; ctr++)
                         {
                             IEffortSet pEffortSet = pStressModuleJoint.GetNodeEffortSetAtId(strEffortSetName, ctr);
@@ -813,13 +815,13 @@ namespace EC3JointDesign
                     // Row mapping only works if this filter picks the same cases, in the same
                     // order, that callFillGridData lists below the analysis rows.
                     if (nBeamIndex == m_nCurrentGridIndex && pJointEfforts != null &&
-                        strName != strLoadTransferName && strName != strLoadTransferName2)
+                        strName != strLoadTransferName && strName != strLoadTransferName2 && 3 == pJointEfforts.Count)
                     {
                         // Converts a grid row into a position among the user cases shown in this
                         // grid. For example, with 1 fixed row and 3 grayed analysis rows, grid row
                         // 5 gives 5 - 1 - 3 = 1, which is the second matching case. The value
                         // returned is that case's index in the full collection, not the grid row.
-                        if (gridRow - torsorsGrid.FixedRowCount - m_nGrayedRows == ctr2)
+                        if (gridRow - torsorsGrid.FixedRowCount - getGrayedRows() == ctr2)
                         {
                             lTorsorIndex = ctr;
                         } // end if
@@ -829,6 +831,23 @@ namespace EC3JointDesign
             } // end if
             return lTorsorIndex;
         } // callGetTorsorsIndex
+
+        private int getGrayedRows()
+        {
+            return (2 == m_nCurrentGridIndex) ? m_nGrayedRows2 : m_nGrayedRows;
+        } // getGrayedRows
+
+        private void setGrayedRows(int nRows)
+        {
+            if (2 == m_nCurrentGridIndex)
+            {
+                m_nGrayedRows2 = nRows;
+            }
+            else
+            {
+                m_nGrayedRows = nRows;
+            } // end if
+        } // setGrayedRows
 
         // Add internal tag to manage ambiguities with loads having similar names between the input beams
         string createInternalLoadingName(string strLoadingName)

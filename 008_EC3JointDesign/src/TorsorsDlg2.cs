@@ -15,6 +15,7 @@ namespace EC3JointDesign
         
         int m_nCurrentGridIndex;
         int m_nGrayedRows;
+        int[] m_nGrayedRowsPerGrid = new int[4];
         bool m_bJointSupportsMoments;
         bool m_bJointSupportsShearForce;
 
@@ -150,6 +151,7 @@ namespace EC3JointDesign
 
             IBeam mainBeam = null;
             IBeam secBeam = null;
+            m_nGrayedRowsPerGrid[m_nCurrentGridIndex] = 0;
             if (getInputBeams(m_nCurrentGridIndex, ref mainBeam, ref secBeam))
             {
                 string strGeomID = "";
@@ -167,10 +169,9 @@ namespace EC3JointDesign
                     {
                         int i, nEffortSetSize;
                         nEffortSetSize = pJoint.GetNodeEffortSetsLengthAtId(strGeomID);
-                        // This count is later used for all three grids when locked rows are told
-                        // apart from user rows. It is set only when the node lookup succeeds, so a
-                        // grid with no analysis loads keeps whatever count the previous grid left.
-                        m_nGrayedRows = nEffortSetSize;
+                        // This count is kept for the current grid and later used when its locked
+                        // rows are told apart from user rows. A grid with no analysis loads keeps 0.
+                        m_nGrayedRowsPerGrid[m_nCurrentGridIndex] = nEffortSetSize;
                         for (i = 0; i < nEffortSetSize; i++)
                         {
                             EffortSet currEffortSet = (EffortSet)pJoint.GetNodeEffortSetAtId(strGeomID, i);
@@ -371,10 +372,9 @@ namespace EC3JointDesign
             int nFocusedCellRow = torsorsGrid.GetFocusCellRow();
 
             // Rows up to FixedRowCount + m_nGrayedRows - 1 hold the header and the locked loads
-            // from the analysis model. Only rows below them can be deleted. m_nGrayedRows holds
-            // the count from the last grid that setJoint filled, not a separate count for each
-            // grid.
-            if (nFocusedCellRow > torsorsGrid.FixedRowCount + m_nGrayedRows - 1)
+            // from the analysis model. Only rows below them can be deleted. The count is kept
+            // separately for each grid.
+            if (nFocusedCellRow > torsorsGrid.FixedRowCount + m_nGrayedRowsPerGrid[m_nCurrentGridIndex] - 1)
             {
                 int nTorsorsIndex = getTorsorIndex(nFocusedCellRow, 0, ref torsorsGrid);
                 if (-1 == nTorsorsIndex)
@@ -663,7 +663,7 @@ namespace EC3JointDesign
                         // Editable rows start after the header row and the locked analysis rows.
                         // With FixedRowCount 1 and 3 locked rows, grid row 5 maps to the second
                         // user case (relative index 1) that belongs to the current brace.
-                        if ((gridRow - torsorsGrid.FixedRowCount - m_nGrayedRows) == gridRowRel)
+                        if ((gridRow - torsorsGrid.FixedRowCount - m_nGrayedRowsPerGrid[m_nCurrentGridIndex]) == gridRowRel)
                         {
                             nRetIndex = i;
                             break;

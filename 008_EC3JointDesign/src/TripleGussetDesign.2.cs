@@ -81,12 +81,12 @@ namespace EC3JointDesign
 		{
 			eJointStatus nJointStatus = eJointStatus.eOK;
 			
-			// Any index other than 2 picks the last input object, so index 1 also lands on the
-			// last diagonal here, while checkBracing uses index 1 for it.
+			// Diagonal 1 sits at input index 1, diagonal 2 at Count / 2 and diagonal 3 at the
+			// last index, as in checkBracing.
 			int nMainBeamIndex = 1;
 			if ( 2 == nDiagIndex )
 				nMainBeamIndex = m_joint.InputObjects.Count / 2;
-			else
+			else if ( 3 == nDiagIndex )
 				nMainBeamIndex = m_joint.InputObjects.Count - 1;
 
 			GussetStrengthCheck gussetCheck = new GussetStrengthCheck(EC3Joints.TripleGusset, new UnitsManager(m_joint.Units), Report, m_DesignSystem,
@@ -337,15 +337,15 @@ namespace EC3JointDesign
 			else if ( 3 == nDiagIndex )
 				iMainBeamIndex = m_joint.InputObjects.Count - 1;
 			bool bRotated = false;
-			// When the diagonal is rotated against the column, its bolts bear on the web rather
-			// than on the flange, so the second bearing thickness switches to Tw.
+			// When the diagonal is rotated against the column, its bolts bear on the flange rather
+			// than on the web, so the second bearing thickness switches to Tf.
 			Utils.isMainBeamRotated(m_joint.InputObjects[iMainBeamIndex] as IBeam, m_joint.InputObjects[0] as IBeam, out bRotated, true);
 			if ( bRotated )
 				dPlateThickness[1] = (m_joint.InputObjects[iMainBeamIndex] as IBeam).getProfType().
-				getGeometricalData(eProfCommonData.eprD_Tw);
+				getGeometricalData(eProfCommonData.eprD_Tf);
 			else
 				dPlateThickness[1] = (m_joint.InputObjects[iMainBeamIndex] as IBeam).getProfType().
-					getGeometricalData(eProfCommonData.eprD_Tf);
+					getGeometricalData(eProfCommonData.eprD_Tw);
 
 			dplateFu[0] = m_PlateMaterial.Fu;
 			dplateFu[1] = m_DiagonalMaterial.Fu;

@@ -640,10 +640,10 @@ namespace EC3JointDesign
             eJointStatus Joint_Status = eJointStatus.eJointStatus_Checked_OK;
             int nWeldSeams = 2;
             Material[] material = new Material[2];
-            // With no end plate the weld joins the gusset to the diagonal material; otherwise it
+            // With no end plate the weld joins the gusset to the column material; otherwise it
             // joins the plate. The horizontal weld position is reversed in the same way.
             if( fillerData.nCreateEndPlatePg9 == (int)eCreateEndPlate.eNoEndPlate )
-                material[0] = m_DiagonalMaterial;
+                material[0] = m_ColumnMaterial;
             else
                 material[0] = m_PlateMaterial;
             material[1] = m_PlateMaterial;

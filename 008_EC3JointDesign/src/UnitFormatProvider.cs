@@ -3,6 +3,7 @@ namespace EC3JointDesign
   using AstSTEELAUTOMATIONLib;
   using DotNetRoots;
   using System;
+  using System.Globalization;
   /// <summary>
   /// Turns composite format items such as {0:Distance} into strings in the units of the given
   /// UnitsManager.
@@ -142,7 +143,10 @@ namespace EC3JointDesign
             // 12.5 and 3.000 becomes 3, and a comma is then written as a dot.
             if (format.StartsWith("N"))
             {
-              if (sRes.Split(new char[] { '.' }).Length > 1 || sRes.Split(new char[] { ',' }).Length > 1)
+              NumberFormatInfo nfi = NumberFormatInfo.GetInstance(provider);
+              if (nfi.NumberGroupSeparator.Length > 0)
+                sRes = sRes.Replace(nfi.NumberGroupSeparator, "");
+              if (nfi.NumberDecimalSeparator.Length > 0 && sRes.Contains(nfi.NumberDecimalSeparator))
               {
                 // Only trimmed when a separator is present, so 100 keeps its zeros.
                 sRes = sRes.TrimEnd(new char[] { '0' });

@@ -195,7 +195,7 @@ namespace EC3JointDesign
                         IsChecked |= CheckConditions(m_dWeldLength, m_dWeldThickness, true);
 
                         // When two additional welds exist, only the one with the thinner throat is
-                        // given the detailing check, and the longer one is used when the throats
+                        // given the detailing check, and the shorter one is used when the throats
                         // are equal. The thinner throat is the one that governs the minimum-size
                         // rule.
                         if (m_dWeldLengthAdditional > 0.000001 && m_dWeldLengthAdditional2 > 0.000001)
@@ -210,7 +210,7 @@ namespace EC3JointDesign
                             }
                             else
                             {
-                                IsChecked |= CheckConditions(Math.Max(m_dWeldLengthAdditional, m_dWeldLengthAdditional2), m_dWeldThicknessAdditional, false);
+                                IsChecked |= CheckConditions(Math.Min(m_dWeldLengthAdditional, m_dWeldLengthAdditional2), m_dWeldThicknessAdditional, false);
                             }
                         }
                         else if (m_dWeldLengthAdditional > 0.000001)
@@ -347,7 +347,7 @@ namespace EC3JointDesign
             Utils.getFilletWeldCorrelationFactorBeta(m_ConnObjMaterial[nIndex2].MaterialName, out dBeta);
 
             dWELD = Math.Min(m_ConnObjMaterial[1].Fu, m_ConnObjMaterial[2].Fu) / (Math.Sqrt(3) * dBeta * dGammaMW);
-            dWELD_I1 = HaunchWelds.dWeldLength_WebSecBeam - 2 * HaunchWelds.dWeldThickness_WebPlate;
+            dWELD_I1 = HaunchWelds.dWeldLength_WebPlate - 2 * HaunchWelds.dWeldThickness_WebPlate;
             // The sloped haunch force is divided by sin(dBeta), with dBeta taken in radians as
             // Math.Sin requires. At dBeta = 0 the division yields infinity or NaN and the check
             // cannot pass.

@@ -301,7 +301,9 @@ namespace CyvaBex
             double dfA;   //Half of the distance between adjacent bolt traverses perpendicular to the line of action
             // An end row takes its full outer distance plus half the inner spacing. The last row
             // mirrors this. Inner rows take half of each adjacent spacing.
-            if (nIndex == 0)
+            if (nIndex == 0 && nIndex == m_BoltPattern4Prying.IntermedDistRows.Length - 2)
+                dfA = m_BoltPattern4Prying.IntermedDistRows[nIndex] + m_BoltPattern4Prying.IntermedDistRows[nIndex + 1];
+            else if (nIndex == 0)
                 dfA = m_BoltPattern4Prying.IntermedDistRows[nIndex] + m_BoltPattern4Prying.IntermedDistRows[nIndex + 1] / 2.0;			//Distance from the center of the end bolt to the vertical centerline of the grip
             else if (nIndex == m_BoltPattern4Prying.IntermedDistRows.Length - 2)
                 dfA = m_BoltPattern4Prying.IntermedDistRows[nIndex] / 2.0 + m_BoltPattern4Prying.IntermedDistRows[nIndex + 1];			//Distance from the center of the end bolt to the vertical centerline of the grip

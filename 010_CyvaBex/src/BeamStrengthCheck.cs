@@ -309,8 +309,8 @@ namespace CyvaBex
             }
             else
             {
-                dfAnv = (m_dfHeight - m_BoltPattern.nv * (m_BoltPattern.BoltDiameter + 25.4) - (m_BoltPattern.IntermedDistRows[m_BoltPattern.nv / 2] -
-                   (m_BoltPattern.BoltDiameter + 25.4))) * m_dfThickness;
+                dfAnv = (m_dfHeight - m_BoltPattern.nv * (m_BoltPattern.BoltDiameter + 1.5875) - (m_BoltPattern.IntermedDistRows[m_BoltPattern.nv / 2] -
+                   (m_BoltPattern.BoltDiameter + 1.5875))) * m_dfThickness;
             }
 
             // The gross area counts every row across all columns plus the right edge distance ehR.

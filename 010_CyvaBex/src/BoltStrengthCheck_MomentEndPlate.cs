@@ -121,8 +121,8 @@ namespace CyvaBex
 			double TensileStress;
 			Utils.getBoltTensileStress(m_sBoltStandard, out TensileStress);
 			double ShearStr = NomShearStr * 3.1415927 * System.Math.Pow(m_BoltPattern.BoltDiameter, 2.0) / 4.0;
-			// Keeps the unreduced value whenever the reduced expression below is zero or negative.
-			double NomTensileStress = NomShearStr;
+			// Stays zero whenever the reduced expression below is zero or negative.
+			double NomTensileStress = 0.0;
 			#region Nominal Tensile Stress
 			if (m_CheckStandard == NAStandard.LRFD)
 			{

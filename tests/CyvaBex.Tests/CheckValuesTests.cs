@@ -96,5 +96,20 @@ namespace CyvaBex.Tests
             // A W shape is an I section, not an angle: the plate is welded to both flanges.
             Assert.DoesNotContain("≤ 0kN", report);
         }
+
+        [Fact]
+        public void MomentEndPlateBoltsFullyInTensionAddNoShearStrength()
+        {
+            MomentEndPlateDesign m = new MomentEndPlateDesign();
+            JointModel model = new JointModel("MomentEndPlate");
+            model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, -3000 }, new[] { 0.0, 0, 3000 });
+            model.Beam("W", "W12X26", "A992", new[] { 4000.0, 0, 0 }, new[] { 0.0, 0, 0 });
+            model.Param("OutsideBolts", 1);
+            model.Load(m, 1, 400, 10, 60);
+            string report;
+            model.Check(m, out report);
+            // 400 kN·m leaves the tension bolts no shear strength: V meets the shear bolts' alone.
+            Assert.Contains("60kN ≤ 271.43kN", report);
+        }
     }
 }

@@ -98,7 +98,7 @@ namespace CyvaBex
 			// Take the minor between both criterions
 			double nominalBraceStrength = System.Math.Min(TensileLoad, ShearLoad);
 			AddReportLine(Prompts.Instance["JCheck_BraceUltimateBlockShearRuptureStrengthFormula"]);
-			AddReportLine(GenericString.Format(Prompts.Instance["JCheck_BraceUltimateBlockShearRuptureStrengthVals"], m_BraceMaterial.Fu, AreaTypeF, Kt, m_BraceMaterial.Fu, AreaTypeG, m_BraceMaterial.Fy, AreaTypeF, Kt, m_BraceMaterial.Fu, AreaTypeG));
+			AddReportLine(GenericString.Format(Prompts.Instance["JCheck_BraceUltimateBlockShearRuptureStrengthVals"], m_BraceMaterial.Fu, AreaTypeFn, Kt, m_BraceMaterial.Fu, AreaTypeG, m_BraceMaterial.Fy, AreaTypeF, Kt, m_BraceMaterial.Fu, AreaTypeG));
 			// Only reports which of the two values is smaller. It does not change the result.
 			m_Report.Inequality2_GO("Inequality_Force", TensileLoad, ShearLoad);
 

@@ -69,9 +69,9 @@ namespace CyvaBex
                 }
                 else
                 {
-                    // This fallback uses the full profile shape value, not half of it as the catch
-                    // branch does. Changing either branch changes edgeOffset1 by a factor of two.
-                    edgeOffset1 = col.getProfType().getGeometricalData(eProfCommonData.ast3DProfileShape);
+                    // This fallback uses half the profile shape value, as the catch branch does.
+                    // Changing either branch changes edgeOffset1 by a factor of two.
+                    edgeOffset1 = col.getProfType().getGeometricalData(eProfCommonData.ast3DProfileShape) / 2;
                 }
             }
             catch (Exception)
@@ -361,9 +361,9 @@ namespace CyvaBex
 
                     if (intersectPoints3d.Count > 0)
                     {
-                        // Unlike edgeOffset1 and the fallback values, this distance is not halved,
-                        // so it is the full depth of the member.
-                        edgeOffset2 = (intersectPoints3d[0].DistanceTo(intersectPoints3d[intersectPoints3d.Count - 1]));
+                        // Like edgeOffset1 and the fallback values, this distance is halved,
+                        // so it is half the depth of the member.
+                        edgeOffset2 = (intersectPoints3d[0].DistanceTo(intersectPoints3d[intersectPoints3d.Count - 1])) / 2;
                     }
                     else
                     {
@@ -738,7 +738,7 @@ namespace CyvaBex
                     {
                         mainBeam.getRefAxisWCS(eProfRefAxis.ast3DReferenceAxisTopFlangeLeft, ref pFlange_1, ref moveVec3d);
 
-                        mainBeam.getRefAxisWCS(eProfRefAxis.ast3DReferenceAxisTopFlangeNeutral, ref pFlange_2, ref moveVec3d);
+                        mainBeam.getRefAxisWCS(eProfRefAxis.ast3DReferenceAxisBottomFlangeLeft, ref pFlange_2, ref moveVec3d);
                     }
 
                     pFlange_1.orthoProject(planeOrigine3d);

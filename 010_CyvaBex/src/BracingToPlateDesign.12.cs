@@ -206,9 +206,9 @@ namespace CyvaBex
 
             //Bolt AISC-13 J3 Design Check Paths.
             nReportFormat = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "MomentType", nReportFormat);
-            // The configuration value read above is replaced, and the fallback is 0, not that
+            // The configuration value read above is replaced, and the fallback is that
             // configuration value.
-            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", 0);
+            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", m_nBoltCheckMethod);
             //Custom Report
             int nRF = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "ReportFormat", Utils.getDefaultINT("C0_JointDesignReportFormat"));
 

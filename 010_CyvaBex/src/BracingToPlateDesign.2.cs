@@ -117,9 +117,9 @@ namespace CyvaBex
             dThickList[0] = fillerData.dGussetThickness;
             dThickList[1] = dThickness;
             dFuList[0] = m_PlateMaterial.Fu;
-            // The second metal is the angle material when member 1 uses an angle type (above 2).
-            // It is the plate material otherwise.
-            dFuList[1] = (fillerData.nConnectionAtMember1 > 2)? m_AngleMaterial.Fu : m_PlateMaterial.Fu;
+            // The second metal is the angle material when the member welded here uses an angle
+            // type (above 2). It is the plate material otherwise.
+            dFuList[1] = ((bAtColumn ? fillerData.nConnectionAtMember1 : fillerData.nConnectionAtMember2) > 2)? m_AngleMaterial.Fu : m_PlateMaterial.Fu;
             WeldStrengthCheck WS_Check = new WeldStrengthCheck(NAJoints.BracingToPlate, new UnitsManager(m_joint.Units), Report, m_NAStandard, m_DesignSystem, dHeight, dTotalWeldLength, m_dfFEXX, nRows, dThickList, dFuList, false);
             WS_Check.NumberOfIdenticalConnObjs = 1;
             // With no angles given for an angle connection, the weld counts as two identical
@@ -349,7 +349,7 @@ namespace CyvaBex
 
                 TempReport.AddChapter(sChapter);
                 TempReport.ConnectionCapacity.resetValues();
-                WeldStrengthCheck TempWS_Check = new WeldStrengthCheck(NAJoints.BracingToPlate, new UnitsManager(m_joint.Units), TempReport, m_NAStandard, m_DesignSystem, dHeight, dTotalWeldLength, m_dfFEXX, nRows, dThickList, dFuList, false);
+                WeldStrengthCheck TempWS_Check = new WeldStrengthCheck(NAJoints.BracingToPlate, new UnitsManager(m_joint.Units), TempReport, m_NAStandard, m_DesignSystem, dHeight, dInitialWeldInc, m_dfFEXX, nRows, dThickList, dFuList, false);
                 TempWS_Check.NumberOfIdenticalConnObjs = nWelds;
                 eResult = (eJointStatus)((TempWS_Check.CheckMinWeldSize() == 0) ? (int)eJointStatus.JSTATE_PASS : (int)eJointStatus.JSTATE_ERROR);
                 eResult |= (eJointStatus)((TempWS_Check.CheckMaxWeldSize() == 0) ? (int)eJointStatus.JSTATE_PASS : (int)eJointStatus.JSTATE_ERROR);
@@ -475,12 +475,12 @@ namespace CyvaBex
 
             if (eResult != eJointStatus.JSTATE_PASS)
             {
-                m_joint.SetJointParam(dInitialWeldInc, "ColumnGusset");
-                fillerData.dWeldColumnGusset = dInitialWeldInc;
+                m_joint.SetJointParam(dInitialWeldInc, "PlateBeam_Gusset");
+                fillerData.dWeldBasePlateGusset = dInitialWeldInc;
 
                 TempReport.AddChapter(sChapter);
                 TempReport.ConnectionCapacity.resetValues();
-                WeldStrengthCheck TempWS_Check = new WeldStrengthCheck(NAJoints.BracingToPlate, new UnitsManager(m_joint.Units), TempReport, m_NAStandard, m_DesignSystem, dHeight, dTotalWeldLength, m_dfFEXX, nRows, dThickList, dFuList, false);
+                WeldStrengthCheck TempWS_Check = new WeldStrengthCheck(NAJoints.BracingToPlate, new UnitsManager(m_joint.Units), TempReport, m_NAStandard, m_DesignSystem, dHeight, dInitialWeldInc, m_dfFEXX, nRows, dThickList, dFuList, false);
                 TempWS_Check.NumberOfIdenticalConnObjs = nWelds;
                 eResult = (eJointStatus)((TempWS_Check.CheckMinWeldSize() == 0) ? (int)eJointStatus.JSTATE_PASS : (int)eJointStatus.JSTATE_ERROR);
                 eResult |= (eJointStatus)((TempWS_Check.CheckMaxWeldSize() == 0) ? (int)eJointStatus.JSTATE_PASS : (int)eJointStatus.JSTATE_ERROR);
@@ -488,8 +488,8 @@ namespace CyvaBex
             }
             else
             {
-                m_joint.SetJointParam(dTotalWeldLength, "ColumnGusset");
-                fillerData.dWeldColumnGusset = dTotalWeldLength;
+                m_joint.SetJointParam(dTotalWeldLength, "PlateBeam_Gusset");
+                fillerData.dWeldBasePlateGusset = dTotalWeldLength;
             }
 
             Report.ConnectionCapacity.setNecessaryValuesFrom(TempReport.ConnectionCapacity);            

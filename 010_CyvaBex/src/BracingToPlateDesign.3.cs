@@ -130,7 +130,7 @@ namespace CyvaBex
             dThicknesses[0] = fillerData.dGussetThickness;
             dThicknesses[1] = dSectionHeight;
             dFus[0] = m_PlateMaterial.Fu;
-            dFus[1] = fillerData.nConnectionAtMember1 > (int)ConnectionType.WeldedBracing ? m_AngleMaterial.Fu : m_PlateMaterial.Fu;
+            dFus[1] = (bAtColumn ? fillerData.nConnectionAtMember1 : fillerData.nConnectionAtMember2) > (int)ConnectionType.WeldedBracing ? m_AngleMaterial.Fu : m_PlateMaterial.Fu;
 
 
             // Identical connector planes
@@ -179,14 +179,14 @@ namespace CyvaBex
                 double matCapacityFactor = 0.75;
                 // Presize throat from the resultant force over design weld strength per unit
                 // length, using phi 0.75 with 0.6 FEXX.
-                dCalculatedWeldThickness = dResultantLoads / (matCapacityFactor * nPlanes * 0.6 * m_dfFEXX * Math.Cos(45) * dSectionalLength);
+                dCalculatedWeldThickness = dResultantLoads / (matCapacityFactor * nPlanes * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4.0) * dSectionalLength);
             }
             else
             {
                 double matCapacityFactor = 2;
                 // Under allowable stress, the nominal weld strength is divided by the safety
                 // factor 2 instead of being multiplied by phi.
-                dCalculatedWeldThickness = dResultantLoads / (nPlanes * 0.6 * m_dfFEXX * Math.Cos(45) * dSectionalLength / matCapacityFactor);
+                dCalculatedWeldThickness = dResultantLoads / (nPlanes * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4.0) * dSectionalLength / matCapacityFactor);
             }
             // The presize only ever grows the entered weld. A larger entered size is kept as the
             // starting point.
@@ -439,14 +439,14 @@ namespace CyvaBex
             if (m_NAStandard == NAStandard.NAUSA_LRFD)
             {
                 double matCapacityFactor = 0.75;
-                // Here the signed axial force is used. A compressive value gives a negative
-                // presize, and the entered size is then kept.
-                dCalculatedWeldThickness = m_dfP[nTorsorsIndex] / (matCapacityFactor * nPlanes * 0.6 * m_dfFEXX * Math.Cos(45) * dLWeld);
+                // The magnitude of the axial force is used, so compression presizes the weld
+                // like tension.
+                dCalculatedWeldThickness = Math.Abs(m_dfP[nTorsorsIndex]) / (matCapacityFactor * nPlanes * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4.0) * dLWeld);
             }
             else
             {
                 double matCapacityFactor = 2;
-                dCalculatedWeldThickness = m_dfP[nTorsorsIndex] / (nPlanes * 0.6 * m_dfFEXX * Math.Cos(45) * dLWeld / matCapacityFactor);
+                dCalculatedWeldThickness = Math.Abs(m_dfP[nTorsorsIndex]) / (nPlanes * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4.0) * dLWeld / matCapacityFactor);
             }
             if (dWWeld < dCalculatedWeldThickness)
             {

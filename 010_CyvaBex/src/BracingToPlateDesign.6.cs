@@ -232,9 +232,9 @@ namespace CyvaBex
                 {
                     upperDist = lowerDist;
                     nNumberOfMomentCapableBolts = nCounter + 1;
-                    // When the cumulative distance equals upperDist, the row sits exactly on the
-                    // split, and one row is later taken from the shear group.
-                    if (!Utils.Equals(totalTempDist, upperDist))
+                    // When the cumulative distance equals the mean position, the row sits exactly
+                    // on the split, and one row is later taken from the shear group.
+                    if (!Utils.Equals(totalTempDist, upperTempDist))
                         break;
                     isNumberOfBoltsLess = true;
                     break;
@@ -242,7 +242,8 @@ namespace CyvaBex
             }
             // This is the centroid of the upper group measured from the first row: 80 / 2 = 40 in
             // the example.
-            upperDist /= nNumberOfMomentCapableBolts;
+            if (nNumberOfMomentCapableBolts > 0)
+                upperDist /= nNumberOfMomentCapableBolts;
             var lowerTempDist = 0.0;
             totalTempDist = 0.0;
             nNumberOfShearCapableBolts = nLoopCounter - nNumberOfMomentCapableBolts;
@@ -250,7 +251,7 @@ namespace CyvaBex
                 --nNumberOfShearCapableBolts;
             // The lower group is summed from the last row upward, so its centroid is measured from
             // the bottom row: offsets 0 and 80 give 40.
-            for (var nIndex = nLoopCounter - 2; nIndex >= nNumberOfShearCapableBolts; --nIndex)
+            for (var nIndex = nLoopCounter - 2; nIndex >= nLoopCounter - nNumberOfShearCapableBolts; --nIndex)
             {
                 lowerTempDist += dDist[nIndex] + totalTempDist;
                 totalTempDist += dDist[nIndex];

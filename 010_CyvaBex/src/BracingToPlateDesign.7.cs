@@ -193,9 +193,6 @@ namespace CyvaBex
                     BoltPattern.Hole.VertOffset[n] = 0;
                 }
             }
-
-            dLeftOffset = 0;
-            dRightOffset = 0;
         }
 
         /// <summary>

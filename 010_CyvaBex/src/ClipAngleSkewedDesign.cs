@@ -748,7 +748,17 @@ namespace CyvaBex
             string BoltMaterial = (string)Utils.getJointParameter(m_joint, "BoltsMaterial", Utils.getDefaultSTR("C401_Material"));
 
             loadedPlatesThickness[0] = m_dfAngleThickness;
-            loadedPlatesThickness[1] = ((IBeam)m_joint.InputObjects[1]).getProfType().getGeometricalData(eProfCommonData.epcdWebThickness);
+            if (bBoltsOnMain)
+            {
+                bool bRotated;
+                Utils.isMainBeamRotated((IBeam)m_joint.InputObjects[0], (IBeam)m_joint.InputObjects[1], out bRotated, true);
+                if (bRotated)
+                    loadedPlatesThickness[1] = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.epcdWebThickness);
+                else
+                    loadedPlatesThickness[1] = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.epcdFlangeThickness);
+            }
+            else
+                loadedPlatesThickness[1] = ((IBeam)m_joint.InputObjects[1]).getProfType().getGeometricalData(eProfCommonData.epcdWebThickness);
             loadedPlatesFu[0] = m_AngleMaterial.Fu;
             if (bBoltsOnMain)
                 loadedPlatesFu[1] = m_MainBeamMaterial.Fu;
@@ -1322,7 +1332,7 @@ namespace CyvaBex
             double[] dfThickness = new double[2];
             double[] dfFu = new double[2];
             dfThickness[0] = m_dfAngleThickness;
-            dfThickness[1] = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.epcdWebThickness);
+            dfThickness[1] = ((IBeam)m_joint.InputObjects[1]).getProfType().getGeometricalData(eProfCommonData.epcdWebThickness);
             dfFu[0] = m_AngleMaterial.Fu;
             dfFu[1] = m_SecBeamMaterial.Fu;
             int nNbAngles = (int)Utils.getJointParameter(m_joint, "NoAngles", 0) == (int)eNoAngles.eBoth ? 2 : 1;
@@ -1851,7 +1861,7 @@ namespace CyvaBex
             forceType = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "UFLType", forceType);
             strWeldElectrode = (string)Utils.getJointNSAModuleSpecificData(m_joint, this, "WeldElectrode", strWeldElectrode);
             nThreadCondition = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltThreadCondition", 0);
-            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", 0);
+            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", m_nBoltCheckMethod);
             int nDetailedReportFormat = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "ReportFormat", Utils.getDefaultINT("C0_JointDesignReportFormat"));
             if (nThreadCondition == 0)
                 m_BoltThreadCondition = eBoltThreadCondition.N;

@@ -636,9 +636,9 @@ namespace CyvaBex
 			result |= m_Report.Inequality1_GR("Inequality_Distance", (m_ColumnProfData.H - 2.0 * m_ColumnProfData.tf) / 2.0, traStiff.dLength);
 			AddReportSubSection(Prompts.Instance["Conditions_TraStiff_LocalBuck"]);
 			AddReportLine(Prompts.Instance["Conditions_TraStiff_LocalBuckFormula"]);
-			AddReportLine(GenericString.Format(Prompts.Instance["Conditions_TraStiff_LocalBuckVals"], traStiff.dLength, traStiff.dThick, traStiff.sMaterial.E, traStiff.sMaterial.Fy));
+			AddReportLine(GenericString.Format(Prompts.Instance["Conditions_TraStiff_LocalBuckVals"], traStiff.dWidth, traStiff.dThick, traStiff.sMaterial.E, traStiff.sMaterial.Fy));
 			// Width-to-thickness limit of 0.56·√(E/Fy) for the stiffener plate.
-			result |= m_Report.Inequality1_GR("Inequality", traStiff.dLength / traStiff.dThick, 0.56 * Math.Sqrt(traStiff.sMaterial.E / traStiff.sMaterial.Fy));
+			result |= m_Report.Inequality1_GR("Inequality", traStiff.dWidth / traStiff.dThick, 0.56 * Math.Sqrt(traStiff.sMaterial.E / traStiff.sMaterial.Fy));
 			double num = 0.0;
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
@@ -778,7 +778,7 @@ namespace CyvaBex
 			{
 				num = traStiff.dWeldThickWeb * Math.Cos(0.785398175) * (traStiff.dLength - traStiff.dCornerSize);
 			}
-			num2 = (double)(2 * traStiff.nFlangeWeldNoSeams) * num * 0.6 * dFEXX;
+			num2 = (double)(2 * traStiff.nWebWeldNoSeams) * num * 0.6 * dFEXX;
 			AddReportSubSection(Prompts.Instance["JCheck_WeldStrengthCheck"]);
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
@@ -817,7 +817,7 @@ namespace CyvaBex
 				AddReportSubSection(Prompts.Instance["Conditions_WebDblMinExt"]);
 				AddReportLine(Prompts.Instance["Conditions_WebDblMinExt_Formula"]);
 				AddReportLine(GenericString.Format(Prompts.Instance["Conditions_WebDblMinExt_Vals"], webDbl.dTopOffset, m_ColumnProfData.k, m_dfPlateThickness));
-				checkState |= m_Report.Inequality1_GR("Inequality_Distance", webDbl.dTopOffset, 3.0 * m_ColumnProfData.k + m_dfPlateThickness);
+				checkState |= m_Report.Inequality1_GR("Inequality_Distance", 3.0 * m_ColumnProfData.k + m_dfPlateThickness, webDbl.dTopOffset);
 			}
 			AddReportSection(Prompts.Instance["JCheck_ShearYieldingStrength_exCols"]);
 			// Shear yield capacity of all doublers together: count × 0.6·Fy·t·L.
@@ -865,8 +865,8 @@ namespace CyvaBex
 				}
 			}
 			AddChapter(Prompts.Instance["JCheck_WeldWebDbl"]);
-			CheckMinWeldSize(webDbl.dWeldThick, Math.Min(webDbl.dThick, m_ColumnProfData.tw), true);
-			CheckMaxWeldSize(webDbl.dWeldThick, webDbl.dThick);
+			checkState |= CheckMinWeldSize(webDbl.dWeldThick, Math.Min(webDbl.dThick, m_ColumnProfData.tw), true);
+			checkState |= CheckMaxWeldSize(webDbl.dWeldThick, webDbl.dThick);
 			AddReportSection(Prompts.Instance["JCheck_WeldStrengthCheck"]);
 			// Doubler weld throat along the doubler height, leg × cos 45°. Its capacity scales
 			// with both the number of seams and the number of doublers.
@@ -938,7 +938,7 @@ namespace CyvaBex
 			}
 			AddChapter(Prompts.Instance["JCheck_WeldSlopedStiff"]);
 			AddReportSection(Prompts.Instance["JCheck_WeldSlopStiff_ColFlange"]);
-			CheckMinWeldSize(slopStiff.dWeldThick, Math.Min(slopStiff.dThick, m_ColumnProfData.tf));
+			result |= CheckMinWeldSize(slopStiff.dWeldThick, Math.Min(slopStiff.dThick, m_ColumnProfData.tf));
 			AddReportSubSection(Prompts.Instance["JCheck_WeldStrengthCheck"]);
 			// The flange weld runs along the width minus one corner clip. The web weld below runs
 			// along the length, minus two clips when bFullLen is set.
@@ -960,7 +960,7 @@ namespace CyvaBex
 				result |= m_Report.Inequality1_GR("Inequality_Force", num12, num6 / 2.0 * Math.Cos(slopStiff.dAlpha));
 			}
 			AddReportSection(Prompts.Instance["JCheck_WeldSlopStiff_ColWeb"]);
-			CheckMinWeldSize(slopStiff.dWeldThick, Math.Min(slopStiff.dThick, m_ColumnProfData.tw));
+			result |= CheckMinWeldSize(slopStiff.dWeldThick, Math.Min(slopStiff.dThick, m_ColumnProfData.tw));
 			if (slopStiff.bFullLen)
 			{
 				num9 = slopStiff.dWeldThick * Math.Cos(0.785398175) * (slopStiff.dLength - 2.0 * slopStiff.dCornerSize);

@@ -322,8 +322,8 @@ namespace CyvaBex
             {
                 double dfTemp = m_dfBeamHeight - m_dfTopCopeDepth - m_dfBottomCopeDepth;
                 // The slenderness lambda uses the net web depth h0 and the longer cope length.
-                // Example: with 475 + 280 × (h0/c), a larger h0/c lowers lambda for the same h0.
-                double dfTemp2 = dfTemp * Math.Sqrt(m_Material.Fy) / (10.0 * m_dfBeamWebThick * Math.Sqrt(475.0 + 280.0 * (dfTemp / Math.Max(m_dfTopCopeLength, m_dfBottomCopeLength))));
+                // Example: with 475 + 280 × (h0/c)², a larger h0/c lowers lambda for the same h0.
+                double dfTemp2 = dfTemp * Math.Sqrt(m_Material.Fy) / (10.0 * m_dfBeamWebThick * Math.Sqrt(475.0 + 280.0 * Math.Pow(dfTemp / Math.Max(m_dfTopCopeLength, m_dfBottomCopeLength), 2)));
 
                 double dfQs;
                 // Qs is piecewise in lambda: 1.0 up to 0.70, linear up to 1.41, then 1.30/lambda².

@@ -400,6 +400,7 @@ namespace CyvaBex
 			IPlane endProjPlane2 = (IPlane)new DSCGEOMCOMLib.planeClass();
 			projStartPlane1.CreateFromPointAndNormal(mainBeamOuterCS2Origin, diagBeam2EndZAxis);
 			IVector3d dirVector2 = intersectPoint1.Subtract(startPoint2);
+			IVector3d dirVector2b = startPoint2.Subtract(intersectPoint1);
 			double diagGussetWeldLength2 = 0;
 			if (BoltPattern2.nv != 0 && BoltPattern2.nh != 0)
 			{
@@ -412,16 +413,15 @@ namespace CyvaBex
 			diagBeam2XAxis.Normalize();
 			diagBeam2XAxis.Multiply(diagGussetWeldLength2);
 			initialPoint21.Add(diagBeam2XAxis);
-            // On this side the projection is skipped for chamfer 3. dirVector2 is negated before
-            // scaling, so the offset points back toward the start point.
+            // On this side the projection is skipped for chamfer 3. dirVector2b points back
+            // toward the start point, so the offset does too.
             if (fillerData.nChamfer != 3 && System.Math.Abs(fillerData.dProjection4) > 1e-06)
             {
-                dirVector2.Multiply(-1);
-                dirVector2.Normalize();
-                dirVector2.Multiply(fillerData.dProjection4);
-                initialPoint21.Add(dirVector2);
+                dirVector2b.Normalize();
+                dirVector2b.Multiply(fillerData.dProjection4);
+                initialPoint21.Add(dirVector2b);
             }
-            // The plane normal is dirVector2, which is unscaled when the projection was skipped.
+            // The plane normal is dirVector2, which stays unscaled.
             endProjPlane2.CreateFromPointAndNormal(initialPoint21, dirVector2);
             initialPoint21.orthoProject(endProjPlane2);
 
@@ -431,7 +431,8 @@ namespace CyvaBex
 				initialPoint21.Project(projStartPlane1, diagBeam2.PhysicalCSMid.XAxis);
 
 			// Projections 5 and 6 stretch the column edge outward at each end along the line
-			// joining the two corners. The sign flip makes the second one push the opposite way.
+			// joining the two corners. The second one is made to push the opposite way, whatever
+			// the sign of the first.
 			IVector3d projectionVector = initialPoint2.Subtract(initialPoint21);
 			if (System.Math.Abs(fillerData.dProjection5) > 1e-06)
 			{
@@ -441,7 +442,7 @@ namespace CyvaBex
 			}
 			if (System.Math.Abs(fillerData.dProjection6) > 1e-06)
 			{
-				projectionVector.Multiply(-1);
+				projectionVector.Multiply(fillerData.dProjection5 < -1e-06 ? 1 : -1);
 				projectionVector.Normalize();
 				projectionVector.Multiply(fillerData.dProjection6);
 				initialPoint21.Add(projectionVector);

@@ -35,9 +35,9 @@ namespace CyvaBex
 			ProfileData   profileData = new ProfileData();
 			Utils.setProfileData( (IBeam)m_joint.InputObjects[nDiagIndex], ref profileData );
 			double dSectionalArea = Utils.getSectionalArea( ((IBeam)m_joint.InputObjects[nDiagIndex]).getProfType() );
-			// Input object 0 is the column, so the remaining count is the number of diagonals,
-			// passed on as the number of identical connected objects.
-			int nDiagInputObjs = m_joint.InputObjects.Count - 1;
+			// Input object 0 is the column and the rest are split between the two diagonals, so
+			// each brace counts as that share of identical connected objects.
+			int nDiagInputObjs = (m_joint.InputObjects.Count - 1) / 2;
 
 			// A welded connection has no bolt rows or columns, and the brace bolt check only
 			// applies when both counts are nonzero.
@@ -117,7 +117,7 @@ namespace CyvaBex
 			}
 
 			StrengthCheck2.SectionalArea = dSectionalArea;
-			StrengthCheck2.NumberOfIdenticalConnObjs = nDiagInputObjs;
+			StrengthCheck2.NumberOfIdenticalConnObjs = fillerData.nGussetPlCentered == 2 ? 2 : 1;
 			StrengthCheck2.WeldLength    = dSingleWeldLength;
 			StrengthCheck2.GussetLength  = m_dGussetLengthAtColumn;
 			StrengthCheck2.ForceDiag1    = m_dfP1[nTorsorsIndex];
@@ -496,9 +496,11 @@ namespace CyvaBex
 
 			// A zero bolt distance leaves vecDiag as a unit vector, so the offset from the
 			// midpoint is then one unit.
-			if( fillerData.dDistBoltDiag1 != 0.0 )
+			double dDistBolt = ( 1 == m_nDiagIndex ) ? fillerData.dDistBoltDiag1 : fillerData.dDistBoltDiag2;
+
+			if( dDistBolt != 0.0 )
 			{
-				vecDiag.Multiply( fillerData.dDistBoltDiag1 );
+				vecDiag.Multiply( dDistBolt );
 			}
 			
 			IPoint3d p13 = new Point3dClass();

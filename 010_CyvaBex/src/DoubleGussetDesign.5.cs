@@ -219,12 +219,12 @@ namespace CyvaBex
                 (IBeam)m_joint.InputObjects[0],
                 (IBeam)m_joint.InputObjects[1],
                 out bIsRotated,true);
-			// This uses H when the beam is not rotated, which is the reverse of the choice in
+			// This uses B when the beam is not rotated and H when it is, the same choice as in
 			// getBoltPatternOnColumn.
 			if(!bIsRotated)
-				dProfWidth = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.eProfH);
-			else
 				dProfWidth = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.eProfB);
+			else
+				dProfWidth = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.eProfH);
 
 			double dGaugeLine = 0;
 			double dGauge;
@@ -444,7 +444,7 @@ namespace CyvaBex
 				{
 					M=LastM;
 					nNumberOfMomentCapableBolts = k+1;
-					if(!Utils.Equals(temp,M))
+					if(!Utils.Equals(temp,total))
 						break;
 					else
 					{
@@ -453,12 +453,13 @@ namespace CyvaBex
 					}
 				}
 			}	
-			// If no row reaches the average, nNumberOfMomentCapableBolts stays 0 and this divides
-			// by zero, giving NaN or infinity rather than an exception.
-			M/=nNumberOfMomentCapableBolts;
+			// If no row reaches the average, nNumberOfMomentCapableBolts stays 0 and the division
+			// is skipped.
+			if(nNumberOfMomentCapableBolts > 0)
+				M/=nNumberOfMomentCapableBolts;
 		    double V=0;
 			temp=0;
-			// When the crossing row sits exactly on the running sum, it is taken out of the shear
+			// When the crossing row sits exactly on the average, it is taken out of the shear
 			// group too.
 			nNumberOfShearCapableBolts=n-nNumberOfMomentCapableBolts;
 			if(ContinueFlag)
@@ -466,7 +467,7 @@ namespace CyvaBex
 
 			// V sums distances walked back from the far end, so V/count is the mean lever of the
 			// shear rows and lasts-M-V the distance between the two weight centers.
-			for(i = n-2; i >= nNumberOfShearCapableBolts; i--)
+			for(i = n-2; i >= n-nNumberOfShearCapableBolts; i--)
 			{
 				V+= dfIntermedDist[i]+temp;
 				temp+=dfIntermedDist[i];

@@ -135,9 +135,9 @@ namespace CyvaBex
 
             double dPresize;
             if (1 == nBeamIndex)
-                dPresize = m_dfP1[nTorsorsIndex];
+                dPresize = Math.Abs(m_dfP1[nTorsorsIndex]);
             else
-                dPresize = m_dfP2[nTorsorsIndex];
+                dPresize = Math.Abs(m_dfP2[nTorsorsIndex]);
 
 			// Gives a first estimate of the thickness from force divided by capacity per unit
 			// thickness. The cos 45° term turns leg size into throat.

@@ -172,7 +172,7 @@ namespace CyvaBex
                 ReportWeld.AddChapter(sReportHeader);
                 ReportWeld.ConnectionCapacity.resetValues();
 
-                WeldStrengthCheck weld = new WeldStrengthCheck(NAJoints.DoubleGusset, new UnitsManager(m_joint.Units), ReportWeld, m_NAStandard, m_DesignSystem, dGussetLength, dWeldSize, m_dfFEXX, m_nPartsNumber, dPartsThickness, dPartsFu, false);
+                WeldStrengthCheck weld = new WeldStrengthCheck(NAJoints.DoubleGusset, new UnitsManager(m_joint.Units), ReportWeld, m_NAStandard, m_DesignSystem, dGussetLength, dBeamGussetWeldSize, m_dfFEXX, m_nPartsNumber, dPartsThickness, dPartsFu, false);
                 weld.NumberOfIdenticalConnObjs = m_nElements;
 
                 status = weld.CheckMinWeldSize() == CheckResult.kAccepted ? eJointStatus.kCondAccepted : eJointStatus.kRejected;

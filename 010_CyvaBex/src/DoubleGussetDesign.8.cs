@@ -259,7 +259,7 @@ namespace CyvaBex
 				Report2.ConnectionCapacity.resetValues();
 				
 				WeldStrengthCheck WeldCheck3 = new WeldStrengthCheck(NAJoints.DoubleGusset,
-					new UnitsManager(m_joint.Units), Report2, m_NAStandard, m_DesignSystem, dWeldLength, dThroat, 
+					new UnitsManager(m_joint.Units), Report2, m_NAStandard, m_DesignSystem, dWeldLength, dOriginalWeldSize, 
 					m_dfFEXX, iNumberOfLinesAlongOnePart, partThicknesses, partMaterial, false);
 				WeldCheck3.NumberOfIdenticalConnObjs = iNumberOfIdenticalObjects;
 				

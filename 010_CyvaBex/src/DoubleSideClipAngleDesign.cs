@@ -1265,8 +1265,8 @@ namespace CyvaBex
                 ThicknessArray[0] = m_dfAngleThickness2;
                 FuArray[0] = m_AngleMaterial2.Fu;
             }
-            ThicknessArray[1] = ((AstSTEELAUTOMATIONLib.IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(AstSTEELAUTOMATIONLib.eProfCommonData.ProfCommonData_Tw);
-            FuArray[1] = m_MainBeamMaterial.Fu;
+            ThicknessArray[1] = ((AstSTEELAUTOMATIONLib.IBeam)m_joint.InputObjects[nSide]).getProfType().getGeometricalData(AstSTEELAUTOMATIONLib.eProfCommonData.ProfCommonData_Tw);
+            FuArray[1] = (nSide == 1) ? m_SecBeam1Material.Fu : m_SecBeam2Material.Fu;
 
             Report.AddChapter(Prompts.Instance["JCheck_WeldCheckingOnSecondary"]);
             WeldStrengthCheck WeldCheckOnSec = new WeldStrengthCheck(NAJoints.DoubleSideClipAngle, new UnitsManager(m_joint.Units), Report, m_NAStandard, m_DesignSystem,
@@ -1492,6 +1492,8 @@ namespace CyvaBex
                 // Trial checks are marked as not checking, which keeps them apart from the final
                 // check in CheckJoint.
                 BoltStrengthCheck.UsedForChecking = false;
+                BoltStrengthCheck.ThreadCondition = m_BoltThreadCondition;
+                BoltStrengthCheck.BoltStandard = sBoltStandard;
                 if (bBoltsOnMain)
                 {
                     double dStagger = 0;
@@ -1835,13 +1837,13 @@ namespace CyvaBex
                 double dCExpourseCondition = 0.75;
                 // The starting throat estimate is V / (phi * n * 0.6 * FEXX * cos(45) * L), with
                 // phi 0.75 for LRFD.
-                dNecessaryWeldThickness = dLongitShear / (dCExpourseCondition * nNumberOfWelds * 0.6 * m_dfFEXX * System.Math.Cos(45) * dLengthOfWelds);
+                dNecessaryWeldThickness = dLongitShear / (dCExpourseCondition * nNumberOfWelds * 0.6 * m_dfFEXX * System.Math.Cos(System.Math.PI / 4) * dLengthOfWelds);
             }
             else
             {
                 double dOmega = 2;
                 // The ASD estimate uses Omega 2 on the same weld capacity expression.
-                dNecessaryWeldThickness = dLongitShear / (nNumberOfWelds * 0.6 * m_dfFEXX * System.Math.Cos(45) * dLengthOfWelds / dOmega);
+                dNecessaryWeldThickness = dLongitShear / (nNumberOfWelds * 0.6 * m_dfFEXX * System.Math.Cos(System.Math.PI / 4) * dLengthOfWelds / dOmega);
             }
             // The starting size is the larger of the parameter value and the computed need, so
             // presizing never shrinks a user weld.
@@ -2226,11 +2228,11 @@ namespace CyvaBex
             double dSecBeamEndDist;
             if (nSide == 1)
             {
-                dSecBeamEndDist = m_dfLegLengthOnMain1 - dHorizBeamOffset - dHorizSpacing * (nNoBoltsHoriz - 1);
+                dSecBeamEndDist = m_dfLegLengthOnSec1 - dHorizBeamOffset - dHorizSpacing * (nNoBoltsHoriz - 1);
             }
             else
             {
-                dSecBeamEndDist = m_dfLegLengthOnMain2 - dHorizBeamOffset - dHorizSpacing * (nNoBoltsHoriz - 1);
+                dSecBeamEndDist = m_dfLegLengthOnSec2 - dHorizBeamOffset - dHorizSpacing * (nNoBoltsHoriz - 1);
             }
             /// group5
             int nNoBoltsGroup3 = (int)Utils.getJointParameter(m_joint, "NoBoltsGroup3", 0);
@@ -3543,7 +3545,7 @@ namespace CyvaBex
 
             sWeldElectrode = (string)Utils.getJointNSAModuleSpecificData(m_joint, this, "WeldElectrode", sWeldElectrode);
             nBoltThreadCondition = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltThreadCondition", (int)0); // none
-            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", (int)0); // none
+            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", m_nBoltCheckMethod);
             nReportFormat = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "ReportFormat", Utils.getDefaultINT("C0_JointDesignReportFormat"));
             if (nBoltThreadCondition == 0)
             {

@@ -62,18 +62,9 @@ namespace CyvaBex
                 axLongLegSide.comboIndex = (int)var;
             else
                 axLongLegSide.comboIndex = 0;
-            if (Utils.getOvrdJointParameter(m_pCurSMRule, "WeldAtMain", ref var))
-                axConnectionType.comboIndex = (int)var;
-            else
-                axConnectionType.comboIndex = 0;
-            if (Utils.getOvrdJointParameter(m_pCurSMRule, "WeldAtSec1", ref var))
-                axConnectionType.comboIndex = (int)var;
-            else
-                axConnectionType.comboIndex = 0;
-            if (Utils.getOvrdJointParameter(m_pCurSMRule, "WeldAtSec2", ref var))
-                axConnectionType.comboIndex = (int)var;
-            else
-                axConnectionType.comboIndex = 0;
+            // The handlers store the index as the 0/1 flags WeldAtMain and WeldAtSec1/2.
+            axConnectionType.comboIndex = (Utils.getOvrdJointParameter(m_pCurSMRule, "WeldAtMain", ref var) ? (int)var : 0)
+                + 2 * (Utils.getOvrdJointParameter(m_pCurSMRule, "WeldAtSec1", ref var) ? (int)var : 0);
             if (Utils.getOvrdJointParameter(m_pCurSMRule, "StaggerSec1", ref var))
                 axBoltStagger.comboIndex = (int)var;
             else
@@ -165,9 +156,9 @@ namespace CyvaBex
 
         private void axConnectionType_SelChange(object sender, EventArgs e)
         {
-            ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axConnectionType.comboIndex, "WeldAtMain");
-            ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axConnectionType.comboIndex, "WeldAtSec1");
-            ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axConnectionType.comboIndex, "WeldAtSec2");
+            ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam((axConnectionType.comboIndex == 0 || axConnectionType.comboIndex == 2) ? 0 : 1, "WeldAtMain");
+            ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam((axConnectionType.comboIndex == 0 || axConnectionType.comboIndex == 1) ? 0 : 1, "WeldAtSec1");
+            ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam((axConnectionType.comboIndex == 0 || axConnectionType.comboIndex == 1) ? 0 : 1, "WeldAtSec2");
         }
 
         /// <summary>
@@ -263,6 +254,21 @@ namespace CyvaBex
         }
 
         /// <summary>
+        /// Both secondaries get the same index and the same attribute.
+        /// </summary>
+        private void axCheckBoltStagger_CheckedChanged(object sender, EventArgs e)
+        {
+            try
+            {
+                ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axBoltStagger.comboIndex, "StaggerSec1");
+                ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(axBoltStagger.comboIndex, "StaggerSec2");
+                ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParamAttr("StaggerSec1", axCheckBoltStagger.Checked ? 1 : 0);
+                ((IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParamAttr("StaggerSec2", axCheckBoltStagger.Checked ? 1 : 0);
+            }
+            catch (Exception err) { }
+        }
+
+        /// <summary>
         /// Both sides get the same clearance and the same attribute.
         /// </summary>
         private void axCheckClearance_CheckedChanged(object sender, EventArgs e)
@@ -340,6 +346,7 @@ namespace CyvaBex
             this.axCheckBoltStagger.Size = new System.Drawing.Size(15, 14);
             this.axCheckBoltStagger.TabIndex = 26;
             this.axCheckBoltStagger.UseVisualStyleBackColor = true;
+            this.axCheckBoltStagger.CheckedChanged += new System.EventHandler(this.axCheckBoltStagger_CheckedChanged);
             // 
             // axCheckConnectionType
             // 

@@ -517,7 +517,7 @@ namespace CyvaBex
             computePlate2OffsetAccordingToPlate1(out dTopOff, out dBottomOff, out dLeftOff, out dRightOff);
             BoltCheck.BoltVerticalTopOffset[0] = 0.0;
             BoltCheck.BoltVerticalTopOffset[1] = 0.0;
-            BoltCheck.BoltVerticalTopOffset[2] = -dTopOff;
+            BoltCheck.BoltVerticalTopOffset[2] = dTopOff;
             BoltCheck.ThreadCondition = m_BoltThreadCondition;
             string sBoltStandard = (string)Utils.getJointParameter(m_joint, "BoltsStandard", Utils.getDefaultSTR("C401_Norm"));
             BoltCheck.BoltStandard = sBoltStandard;
@@ -1106,7 +1106,7 @@ namespace CyvaBex
                         nBeamTypeW, dParts, dPlFu, true);
                     WeldCheck.WeldLengthAdditional = m_dfWeldLengthOnFlange2;
                 }
-                WeldCheck.WeldThicknessAdditional = dFlangeThickness;
+                WeldCheck.WeldThicknessAdditional = oldFlangeThickness;
                 WeldCheck.doCheckMaxWeldSize = false;
                 WeldCheck.StrengthCheck1Obj = true;
                 uRetVal = (0 == (int)WeldCheck.Check(dP2V2)) ? eJointStatus.eJY_Valid : eJointStatus.eJY_Invalid;  //  all output

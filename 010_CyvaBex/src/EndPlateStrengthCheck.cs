@@ -317,16 +317,16 @@ namespace CyvaBex
             double dfMp1;
             if (m_CheckStandard == NAStandard.kLRFD)
             {
-                // Demand moment is P × L / 4 with the same 0.001 scale. For LRFD phi is applied
-                // here, e.g. 0.9 × 10000 × 0.001 × 500 / 4 = 1125.
-                dfMp1 = dfPhi * P * 0.001
+                // Demand moment is P × L / 4 with the same 0.001 scale, e.g.
+                // 10000 × 0.001 × 500 / 4 = 1250.
+                dfMp1 = P * 0.001
                     * m_dfPlateBendingLength / 4.0;
             }
             else
             {
-                // ASD applies omega here, e.g. 10000 × 0.001 × 500 / (4 × 1.67) ≈ 748.5.
+                // The ASD demand moment is the same, e.g. 10000 × 0.001 × 500 / 4 = 1250.
                 dfMp1 = P * 0.001
-                    * m_dfPlateBendingLength / (4.0 * dfOmega);
+                    * m_dfPlateBendingLength / 4.0;
             }
 
             AddReportLine(Prompts.Instance["JCheck_NominalStrengthInBendingForEndPlateFormula"]);

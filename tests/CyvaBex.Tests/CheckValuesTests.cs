@@ -92,7 +92,7 @@ namespace CyvaBex.Tests
             model.Check(m, out report);
             // The flange force M / (d - tf) + N / 2 of 30 kN·m on a W12X26: 30000 / 300.75 + 5.
             Assert.Contains("104.75kN ≤", report);
-            Assert.Contains("3.54kNm ≤", report);
+            Assert.Contains("3.93kNm ≤", report);
             // A W shape is an I section, not an angle: the plate is welded to both flanges.
             Assert.DoesNotContain("≤ 0kN", report);
         }

@@ -993,16 +993,16 @@ namespace CyvaBex
 			{
 				dfSafetyWeldSize = 0.75;
 				// This sets an initial weld size from the shear V alone before iterating. Math.Cos
-				// takes radians, so Cos(45) is about 0.525, not cos 45°. A longer web weld length
-				// gives a smaller starting size.
-				dfWeldSize = dfEC3Thickness / (dfSafetyWeldSize * iNumberOfWeldAreasPerBeam * 0.6 * m_dfFEXX * Math.Cos(45) * dfWeldLengthOnWeb);
+				// takes radians, so 45° is passed as π/4. A longer web weld length gives a smaller
+				// starting size.
+				dfWeldSize = dfEC3Thickness / (dfSafetyWeldSize * iNumberOfWeldAreasPerBeam * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4) * dfWeldLengthOnWeb);
 			}
 			else
 			{
 				double m_dfWeldSafetyFactor = 2.0;
 				// ASD divides the capacity by the safety factor 2.0 instead of multiplying by the
 				// LRFD factor 0.75.
-				dfWeldSize = dfEC3Thickness / (iNumberOfWeldAreasPerBeam * 0.6 * m_dfFEXX * Math.Cos(45) * dfWeldLengthOnWeb / m_dfWeldSafetyFactor);
+				dfWeldSize = dfEC3Thickness / (iNumberOfWeldAreasPerBeam * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4) * dfWeldLengthOnWeb / m_dfWeldSafetyFactor);
 			}
 			// The start size only raises the joint values and never lowers them.
 			if (dfWeldThicknessAtWeb < dfWeldSize)
@@ -1532,12 +1532,12 @@ namespace CyvaBex
 				dfSafetyWeldSize = 0.75;
 				// The start size uses the projected V in this situation, unlike the unprojected V
 				// in the beam-beam presize.
-				dfWeldSize = m_dfV_proj[nTorsorsIndex] / (dfSafetyWeldSize * iNumberOfWeldAreasPerBeam * 0.6 * m_dfFEXX * Math.Cos(45) * dfWeldLengthOnWeb);
+				dfWeldSize = m_dfV_proj[nTorsorsIndex] / (dfSafetyWeldSize * iNumberOfWeldAreasPerBeam * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4) * dfWeldLengthOnWeb);
 			}
 			else
 			{
 				double m_dfWeldSafetyFactor = 2.0;
-				dfWeldSize = m_dfV_proj[nTorsorsIndex] / (iNumberOfWeldAreasPerBeam * 0.6 * m_dfFEXX * Math.Cos(45) * dfWeldLengthOnWeb / m_dfWeldSafetyFactor);
+				dfWeldSize = m_dfV_proj[nTorsorsIndex] / (iNumberOfWeldAreasPerBeam * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4) * dfWeldLengthOnWeb / m_dfWeldSafetyFactor);
 			}
 			if (dfWeldThicknessAtWeb < dfWeldSize)
 				dfWeldThicknessAtWeb = dfWeldSize;
@@ -2003,12 +2003,13 @@ namespace CyvaBex
 				{
 					dfLowerForceSum = dfUpperForceSum;		// Because the line from where the bolt pattern cannot be capable of transmitting moment is the line above the weight center
 					nNumberOfMomentCapableBolts = i + 1;
-					if (Utils.Equals (dfRowDist, dfLowerForceSum))
+					if (Utils.Equals (dfRowDist, dfWCenter))
 						bSeparateRows = true;
 					break;
 				}
 			}
-			dfLowerForceSum /= nNumberOfMomentCapableBolts;
+			if (nNumberOfMomentCapableBolts > 0)
+				dfLowerForceSum /= nNumberOfMomentCapableBolts;
 
 			double dfUpperForceSum2 = 0;
 			dfRowDist = 0;
@@ -2016,7 +2017,7 @@ namespace CyvaBex
 			// When a row sits exactly on the centre it belongs to neither zone.
 			if (bSeparateRows)
 				nNumberOfShearCapableBolts = nNumberOfShearCapableBolts - 1;
-			for (int i = nNumberOfIntermedDist - 2 ; i >= nNumberOfShearCapableBolts ; i --)
+			for (int i = nNumberOfIntermedDist - 2 ; i >= nNumberOfIntermedDist - nNumberOfShearCapableBolts ; i --)
 			{
 				dfUpperForceSum2 += adfVertIntermDist[i] + dfRowDist;
 				dfRowDist += adfVertIntermDist[i];
@@ -2148,7 +2149,7 @@ namespace CyvaBex
 			
 			if ((sBeamType == "I" || sBeamType == "U" || sBeamType == "T" || sBeamType == "C") && 
 				(dfProjTop > -1e-6 || System.Math.Abs (dfProjTop) < dfTflange) && 
-				(dfProjBottom > -1e-6 || (sBeamType != "T" || bAreTheBeamsDirectionsOnTheSameLine) && System.Math.Abs (dfProjTop) < dfTflange))
+				(dfProjBottom > -1e-6 || (sBeamType != "T" || bAreTheBeamsDirectionsOnTheSameLine) && System.Math.Abs (dfProjBottom) < dfTflange))
 			{
 				if (sBeamType != "T")
 					dfWeldLengthOnWeb += (dfHeight - 2 * dfTflange);

@@ -270,6 +270,8 @@ namespace CyvaBex
                 if (bShowLoadCaseName)
                     Report.AddChapter(GenericString.Format(Prompts.Instance["LoadingCaseName"], m_sCaseName[i]));
 
+                getBoltPattern(out BoltPattern, false);
+
                 // Bolts checking
                 if (i == 0)
                 {

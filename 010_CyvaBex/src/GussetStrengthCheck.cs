@@ -259,16 +259,16 @@ namespace CyvaBex
 
                 AddReportSection(Prompts.Instance["JCheck_GussetBucklingBetweenBraces1"]);
                 // ForceDiag1 and ForceDiag2 must be set for both double and triple joints. For a
-                // triple joint the third buckling check uses the brace force P as passed in, with
-                // its sign kept.
-                bCheckState |= Check_GussetBucklingBetweenBraces(m_dP1);
+                // triple joint the third buckling check uses the brace force P. Each check takes the
+                // magnitude of its force.
+                bCheckState |= Check_GussetBucklingBetweenBraces(Math.Abs(m_dP1));
                 AddReportSection(Prompts.Instance["JCheck_GussetBucklingBetweenBraces2"]);
-                bCheckState |= Check_GussetBucklingBetweenBraces(m_dP2);
+                bCheckState |= Check_GussetBucklingBetweenBraces(Math.Abs(m_dP2));
 
                 if (m_NAJoint == NAJoints.TripleGusset)
                 {
                     AddReportSection(Prompts.Instance["JCheck_GussetBucklingBetweenBraces3"]);
-                    bCheckState |= Check_GussetBucklingBetweenBraces(P);
+                    bCheckState |= Check_GussetBucklingBetweenBraces(Math.Abs(P));
                 }
 
                 AddReportSection(Prompts.Instance["JCheck_GussetFreeEdgeBuckling"]);
@@ -329,9 +329,9 @@ namespace CyvaBex
             // effective length
             double dFn;
             double dStaticSlendernessRatio;
-            // The slenderness ratio that selects the strength branch uses the gusset length, not
-            // Lb. The length Lb enters only through Fe.
-            dStaticSlendernessRatio = dEffectiveLengthFactorK * m_dGussetLength / dr;
+            // The slenderness ratio that selects the strength branch uses Lb, the same length
+            // that enters Fe.
+            dStaticSlendernessRatio = dEffectiveLengthFactorK * m_dLb / dr;
             // Three branches. When K*L/r is 25 or less, Fn = Fy. Up to 4.71*sqrt(E/Fy), the
             // inelastic formula 0.658^(Fy/Fe)*Fy applies. Above that, Fn = 0.877*Fe. The 1e-6
             // tolerance puts ratios that are practically equal to a limit into the lower branch.
@@ -641,11 +641,11 @@ namespace CyvaBex
                  (m_BoltPattern.nh - 1) * m_BoltPattern.sh -
                  ((m_BoltPattern.nh - 0.5) * (m_BoltPattern.Hole.VertLength[0] + BoreLossFactor))) *
                  m_BraceProfData.tw);
-            // The tension net area is (nv-1) spacings plus (nv-1) hole widths, each with the bore
+            // The tension net area is (nv-1) spacings less (nv-1) hole widths, each with the bore
             // allowance, times tw. With nv = 1, both terms are zero and no tension area is
             // counted.
             double GussetTensionNetArea = m_nNumberOfIdenticalConnObjs * ((m_BoltPattern.nv - 1) *
-                    m_BoltPattern.sv + (m_BoltPattern.nv - 1) * (m_BoltPattern.Hole.VertLength[0]
+                    m_BoltPattern.sv - (m_BoltPattern.nv - 1) * (m_BoltPattern.Hole.VertLength[0]
                     + BoreLossFactor)) * m_BraceProfData.tw;
             // With exactly two intermediate column distances, the full tension term is counted.
             // Any other count halves it.

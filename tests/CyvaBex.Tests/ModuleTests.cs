@@ -95,6 +95,18 @@ namespace CyvaBex.Tests
             Assert.Contains("Weld checking on main beam", failed);
         }
 
+        /// <summary>The gusset's block shear of each diagonal: the tension plane between the two gauge lines loses
+        /// one hole, and one gusset carries one diagonal's share.</summary>
+        [Fact]
+        public void DoubleGussetBlockShearTakesTheHolesOutOfTheTensionArea()
+        {
+            DoubleGussetDesign m = new DoubleGussetDesign();
+            string report;
+            Model(m, "bracing", 60).Check(m, out report);
+            // Diagonal 1's gusset: 0.75 * min(0.6 * 0.36 * 125.82 + 0.36 * 251.64, 0.6 * 0.24 * 209.7 + 0.36 * 251.64).
+            Assert.Contains("10kN ≤ 88.33kN", report);
+        }
+
         [Fact]
         public void SettingsChooseAsdAndTheHtmlReport()
         {

@@ -61,6 +61,7 @@ namespace CyvaBex
                 }
                 catch ( System.Exception )
                 {
+                    throw;
                 }
             }
             finally

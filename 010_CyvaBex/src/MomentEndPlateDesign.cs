@@ -653,9 +653,9 @@ namespace CyvaBex
                 dfRightMinDist = (dfWidthProj2) - dfOffsetFromCenter;
             }
 
-            // The larger edge distance is compared to the minimum. The rounding step is 5 in
+            // The smaller edge distance is compared to the minimum. The rounding step is 5 in
             // metric and 1/8 inch (3.175 mm) otherwise.
-            double dfMinWidth = Math.Max(dfRightMinDist, dfLeftMinDist);
+            double dfMinWidth = Math.Min(dfRightMinDist, dfLeftMinDist);
             double dfMinDist;
 
             if ((int)m_DesignSystem == 0)
@@ -1326,13 +1326,13 @@ namespace CyvaBex
             {
                 double dfPhi = 0.75;
                 // Starting weld size straight from the strength equation. Math.Cos takes radians,
-                // so Cos(45.0) is cos of 45 rad, not 45°.
-                dfAct = dfResultantForce / (dfPhi * nWeldPoz * 0.6 * m_dfFEXX * Math.Cos(45.0) * dfWeldLengthOnWeb);
+                // so 45° is passed as π/4.
+                dfAct = dfResultantForce / (dfPhi * nWeldPoz * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4) * dfWeldLengthOnWeb);
             }
             else
             {
                 double dfOmega = 2.0;
-                dfAct = dfResultantForce / (nWeldPoz * 0.6 * m_dfFEXX * Math.Cos(45.0) * dfWeldLengthOnWeb / dfOmega);
+                dfAct = dfResultantForce / (nWeldPoz * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4) * dfWeldLengthOnWeb / dfOmega);
             }
 
             if (dfWeldThicknessOnWeb < dfAct)
@@ -1404,14 +1404,16 @@ namespace CyvaBex
                 iAttempts++;
             }
 
-            // When presizing fails the stored sizes are restored. Only the web local is reset, so
-            // the final check runs with the raised flange sizes.
+            // When presizing fails the stored sizes are restored, and the final check runs with
+            // the original sizes.
             if (eRes != eJointStatus.SG_OK)
             {
                 m_joint.SetJointParam(dfOriginalWeldThicknessOnWeb, "EndPlateAtWeb");
                 m_joint.SetJointParam(dfOriginalWeldThicknessOnFlangeTop, "EndPlateAtFlangeTop");
                 m_joint.SetJointParam(dfOriginalWeldThicknessOnFlangeBottom, "EndPlateAtFlangeBottom");
                 dfWeldThicknessOnWeb = dfOriginalWeldThicknessOnWeb;
+                dfWeldThicknessOnFlangeTop = dfOriginalWeldThicknessOnFlangeTop;
+                dfWeldThicknessOnFlangeBottom = dfOriginalWeldThicknessOnFlangeBottom;
 
                 WeldReport.AddChapter(Prompts.Instance["JCheck_WeldChecking"]);
                 WeldReport.ConnectionCapacity.resetValues();
@@ -2156,12 +2158,12 @@ namespace CyvaBex
             if (m_NAStandard == NAStandard.LRFD)
             {
                 double dfPhi = 0.75;
-                dfAct = System.Math.Abs(dfN) / (dfPhi * nNumberOfSeams * 0.6 * m_dfFEXX * Math.Cos(45.0) * dWeldLength);
+                dfAct = System.Math.Abs(dfN) / (dfPhi * nNumberOfSeams * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4) * dWeldLength);
             }
             else
             {
                 double dfOmega = 2.0;
-                dfAct = System.Math.Abs(dfN) / (nNumberOfSeams * 0.6 * m_dfFEXX * Math.Cos(45.0) * dWeldLength / dfOmega);
+                dfAct = System.Math.Abs(dfN) / (nNumberOfSeams * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4) * dWeldLength / dfOmega);
             }
 
             if (dfWeldThickness1 < dfAct)
@@ -4097,7 +4099,7 @@ namespace CyvaBex
                     nNumberOfMomentCapableBolts = j + 1;
                     // A row lying exactly on the centre belongs to neither group and is taken out
                     // of the shear count below.
-                    if (Utils.Equals(dfTotalDist2, dfBoltPatternWeightCenter))
+                    if (Utils.Equals(dfTotalDist2, dfBoltPatternWeightCenter2))
                     {
                         bCenterRowExists = true;
                     }
@@ -4105,9 +4107,10 @@ namespace CyvaBex
                 }
             }
 
-            // If no row reaches the mean (for example a single row), the count stays zero and this
-            // divides by zero.
-            dfBoltPatternWeightCenter = dfBoltPatternWeightCenter / nNumberOfMomentCapableBolts;
+            // If no row reaches the mean (for example a single row), the count stays zero and the
+            // division is skipped.
+            if (nNumberOfMomentCapableBolts > 0)
+                dfBoltPatternWeightCenter = dfBoltPatternWeightCenter / nNumberOfMomentCapableBolts;
 
             // Compute how many bolts are allow for maximum shear check
             double dfBoltPatternWeightCenter3 = 0;
@@ -4118,7 +4121,7 @@ namespace CyvaBex
                 nNumberOfShearCapableBolts = nNumberOfShearCapableBolts - 1;
             }
             // The shear group's centroid is accumulated from the bottom upward over its row gaps.
-            for (int j = nRows - 2; j >= nNumberOfShearCapableBolts; --j)
+            for (int j = nRows - 2; j >= nRows - nNumberOfShearCapableBolts; --j)
             {
                 dfBoltPatternWeightCenter3 += pdfBoltDistances[j] + dfTotalDist2;
                 dfTotalDist2 += pdfBoltDistances[j];

@@ -35,30 +35,35 @@ namespace CyvaBex {
 			m_pCurSMRule = pVal;
 			axClearance.Units = (ValsaVel.IUnitsManager)((AstSTEELAUTOMATIONLib.IStressModuleJoint)m_pCurSMRule.Joint).Units;
 
-			// One variable serves every lookup, and each branch reads it only when the lookup
-			// reports an override.
+			// The set, grade and diameter overrides are read before any control value changes,
+			// since the bolt change handlers write the shown values back to the joint. Each
+			// branch reads its variable only when the lookup reports an override.
 			object vBoltValue = null;
+			object vBoltSet = null, vBoltGrade = null, vBoltDiameter = null;
+			bool bBoltSet = Utils.getOvrdJointParameter(m_pCurSMRule, "BoltAssembly", ref vBoltSet);
+			bool bBoltGrade = Utils.getOvrdJointParameter(m_pCurSMRule, "BoltGrade", ref vBoltGrade);
+			bool bBoltDiameter = Utils.getOvrdJointParameter(m_pCurSMRule, "BoltDiameter", ref vBoltDiameter);
 			if (Utils.getOvrdJointParameter(m_pCurSMRule, "BoltType", ref vBoltValue)) {
 				axBolts.BoltStandard = (string)vBoltValue;
 			} else {
 				axBolts.BoltStandard = Utils.getDefaultSTR("C401_Norm");
 			}
 
-			if (Utils.getOvrdJointParameter(m_pCurSMRule, "BoltAssembly", ref vBoltValue)) {
-				axBolts.BoltSet = (string)vBoltValue;
+			if (bBoltSet) {
+				axBolts.BoltSet = (string)vBoltSet;
 			} else {
 				axBolts.BoltSet = Utils.getDefaultSTR("C401_Garnitur");
 			}
 
-			if (Utils.getOvrdJointParameter(m_pCurSMRule, "BoltGrade", ref vBoltValue)) {
-				axBolts.BoltMaterial = (string)vBoltValue;
+			if (bBoltGrade) {
+				axBolts.BoltMaterial = (string)vBoltGrade;
 			} else {
 				axBolts.BoltMaterial = Utils.getDefaultSTR("C401_Material");
 			}
 
-			if (Utils.getOvrdJointParameter(m_pCurSMRule, "BoltDiameter", ref vBoltValue)) {
+			if (bBoltDiameter) {
 				// Unboxing requires the stored override to be a boxed double, or the cast throws.
-				axBolts.BoltDiameter = (double)vBoltValue;
+				axBolts.BoltDiameter = (double)vBoltDiameter;
 			} else {
 				axBolts.BoltDiameter = Utils.getDefaultDBL("C401_Diameter");
 			}

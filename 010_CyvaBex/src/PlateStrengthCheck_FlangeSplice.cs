@@ -142,16 +142,16 @@ namespace CyvaBex
 
             if (m_DesignSystem == DesignSystem.ISO)
             {
-                // The result is the larger of 0.85·t·h, which is an area, and h minus nv oversized
-                // holes, which is a length in the ISO case of hole + 2 mm. Only hole entry 0 is
+                // The result is the smaller of 0.85·t·h and t times h minus nv oversized
+                // holes, each of hole + 2 mm in the ISO case. Only hole entry 0 is
                 // used, whatever ConnObjIndex says.
-                Anv = Math.Max(0.85 * m_dfThickness * m_dfHeight, m_dfHeight - (m_BoltPattern.nv) * (m_BoltPattern.Hole.VertLength[0] + 2));
+                Anv = Math.Min(0.85 * m_dfThickness * m_dfHeight, (m_dfHeight - (m_BoltPattern.nv) * (m_BoltPattern.Hole.VertLength[0] + 2)) * m_dfThickness);
             }
             else
             {
                 // The non-ISO branch adds 1.5875 mm, which is 1/16 in, to each hole instead of 2
                 // mm.
-                Anv = Math.Max(0.85 * m_dfThickness * m_dfHeight, m_dfHeight - (m_BoltPattern.nv) * (m_BoltPattern.Hole.VertLength[0] + 1.5875));
+                Anv = Math.Min(0.85 * m_dfThickness * m_dfHeight, (m_dfHeight - (m_BoltPattern.nv) * (m_BoltPattern.Hole.VertLength[0] + 1.5875)) * m_dfThickness);
             }
             if (m_dfAddPlateThickness > 0 &&
                 !Utils.Equals(m_dfAddPlateThickness, 0) &&
@@ -160,13 +160,13 @@ namespace CyvaBex
             {
                 if (m_DesignSystem == DesignSystem.ISO)
                 {
-                    Anv_Ex = Math.Max(0.85 * m_dfAddPlateThickness * m_dfAddPlateHeight,
-                                      m_dfAddPlateHeight - (m_BoltPattern.nv) / 2 * (m_BoltPattern.Hole.VertLength[2] + 2));
+                    Anv_Ex = Math.Min(0.85 * m_dfAddPlateThickness * m_dfAddPlateHeight,
+                                      (m_dfAddPlateHeight - (m_BoltPattern.nv) / 2.0 * (m_BoltPattern.Hole.VertLength[2] + 2)) * m_dfAddPlateThickness);
                 }
                 else
                 {
-                    Anv_Ex = Math.Max(0.85 * m_dfAddPlateThickness * m_dfAddPlateHeight,
-                                      m_dfAddPlateHeight - (m_BoltPattern.nv) / 2 * (m_BoltPattern.Hole.VertLength[2] + 1.5875));
+                    Anv_Ex = Math.Min(0.85 * m_dfAddPlateThickness * m_dfAddPlateHeight,
+                                      (m_dfAddPlateHeight - (m_BoltPattern.nv) / 2.0 * (m_BoltPattern.Hole.VertLength[2] + 1.5875)) * m_dfAddPlateThickness);
                 }
             }
 

@@ -1278,6 +1278,7 @@ namespace CyvaBex
 					dfH,
 					dfLength,
 					m_PlateMaterial);
+				Check.NumberOfIdenticalConnObjs = (int)Utils.getJointParameter(m_joint, "ChangeSide" , 0) > 1 ?2:1;
 				status							= (int)Check.Check(m_dfV_proj[nTorsorIndex]) == 0 ? eJointStatus.JOINT_OK : eJointStatus.JOINT_WARNING;
 				iIterationNumber++;
 				if( status != eJointStatus.JOINT_OK)
@@ -1303,6 +1304,7 @@ namespace CyvaBex
 					dfH,
 					dfLength,
 					m_PlateMaterial);
+				CheckInitial.NumberOfIdenticalConnObjs = (int)Utils.getJointParameter(m_joint, "ChangeSide" , 0) > 1 ?2:1;
 				status = (int)CheckInitial.Check(m_dfV_proj[nTorsorIndex]) == 0 ? eJointStatus.JOINT_OK : eJointStatus.JOINT_WARNING;
 			}
 			else
@@ -2242,7 +2244,7 @@ namespace CyvaBex
 			sWeldElectrode				= (string) Utils.getJointNSAModuleSpecificData( m_joint, this, "WeldElectrode",		sWeldElectrode);
 			int nBoltThreadIn				= (int)Utils.getJointNSAModuleSpecificData( m_joint, this, "BoltThreadCondition", 0);
 			nMomentTypeSetting				= (int)Utils.getJointNSAModuleSpecificData( m_joint, this, "MomentType", nMomentTypeSetting);
-			m_nBoltCheckMethod				= (int)Utils.getJointNSAModuleSpecificData( m_joint, this, "BoltCheckMethod", 0);
+			m_nBoltCheckMethod				= (int)Utils.getJointNSAModuleSpecificData( m_joint, this, "BoltCheckMethod", m_nBoltCheckMethod);
 
 			int nReportFormat				= (int)Utils.getJointNSAModuleSpecificData( m_joint, this, "ReportFormat", Utils.getDefaultINT("C0_JointDesignReportFormat"));
 

@@ -184,7 +184,7 @@ namespace CyvaBex
 
         private void axCreateStiffener_Clicked(object sender, EventArgs e)
         {
-            ((AstSTEELAUTOMATIONLib.IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(this.axCreateStiffener.Value, "CreateStiffener");
+            ((AstSTEELAUTOMATIONLib.IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(this.axCreateStiffener.Value ? 1 : 0, "CreateStiffener");
         }
 
         private void axCreateColumnStiffener_SelChange(object sender, EventArgs e)
@@ -254,7 +254,7 @@ namespace CyvaBex
         {
             try
             {
-                ((AstSTEELAUTOMATIONLib.IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(this.axCreateStiffener.Value, "CreateStiffener");
+                ((AstSTEELAUTOMATIONLib.IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParam(this.axCreateStiffener.Value ? 1 : 0, "CreateStiffener");
                 ((AstSTEELAUTOMATIONLib.IStressModuleJoint)m_pCurSMRule.Joint).SetOvrdJointParamAttr("CreateStiffener", axCheckCreateStiffener.Checked ? 1 : 0);
             }
             catch (Exception)

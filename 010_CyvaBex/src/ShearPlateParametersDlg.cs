@@ -24,8 +24,8 @@ namespace CyvaBex
             axClearance.Units = (ValsaVel.IUnitsManager)((AstSTEELAUTOMATIONLib.IStressModuleJoint)m_pCurSMRule.Joint).Units;
             object value = null;
             // When this returns true, the stored value is unboxed with the type each parameter is
-            // expected to hold (string, double or int). Any other stored type throws
-            // InvalidCastException.
+            // expected to hold (string, double or int), except CreateStiffener, which is converted
+            // to bool. Any other stored type throws InvalidCastException.
             if (Utils.getOvrdJointParameter(m_pCurSMRule, "BoltsStandard", ref value))
             {
                 axBolts.BoltStandard = (string)value;
@@ -77,8 +77,8 @@ namespace CyvaBex
             }
             if (Utils.getOvrdJointParameter(m_pCurSMRule, "CreateStiffener", ref value))
             {
-                // Only a stored 1 counts as true; any other integer clears the box.
-                axCreateStiffener.Value = (((int)value == 1) ? true : false);
+                // A stored bool is used as is; a stored integer counts as true when non-zero.
+                axCreateStiffener.Value = Convert.ToBoolean(value);
             }
             else
             {

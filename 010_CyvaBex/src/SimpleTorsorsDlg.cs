@@ -1226,7 +1226,7 @@ public class SimpleTorsorsDlg : UserControl {
 
       if (null != m_pCurSMRule_DoubleGusset) {
          mainBeam = (IBeam)m_pCurSMRule_DoubleGusset.Joint.InputObjects[0];
-         secBeam = (IBeam)m_pCurSMRule_DoubleGusset.Joint.InputObjects[1];
+         secBeam = (IBeam)m_pCurSMRule_DoubleGusset.Joint.InputObjects[nSecBeamIndex];
          if ((null != mainBeam) && (null != secBeam)) {
             bFound = true;
          }

@@ -1429,13 +1429,13 @@ namespace CyvaBex
             {
                 double phi = 0.75;
                 // for each strength element the load is divided by number of weld passes
-                dRequiredArea = m_dfP[nTorsorsIndex] / (phi * nWeldPass * 0.6 * m_dfFEXX * Math.Cos(45.0 * Math.PI / 180.0) * dWeldLength);
+                dRequiredArea = Math.Abs(m_dfP[nTorsorsIndex]) / (phi * nWeldPass * 0.6 * m_dfFEXX * Math.Cos(45.0 * Math.PI / 180.0) * dWeldLength);
             }
             else
             {
                 double omega = 2.00;
                 // for each strength element the load is divided by number of weld passes
-                dRequiredArea = m_dfP[nTorsorsIndex] / (nWeldPass * 0.6 * m_dfFEXX * Math.Cos(45.0 * Math.PI / 180.0) * dWeldLength / omega);
+                dRequiredArea = Math.Abs(m_dfP[nTorsorsIndex]) / (nWeldPass * 0.6 * m_dfFEXX * Math.Cos(45.0 * Math.PI / 180.0) * dWeldLength / omega);
             }
             if (dWeldThickness < dRequiredArea)
             {
@@ -1784,10 +1784,7 @@ namespace CyvaBex
 
             #endregion
 
-            // Both offsets are reset to zero on exit, so the values computed for each width layout
-            // never reach the caller.
-            dLeftOffset = 0.0;
-            dRightOffset = 0.0;
+            // The offsets computed for each width layout are returned to the caller.
         }
 
         #endregion
@@ -3217,7 +3214,7 @@ namespace CyvaBex
                     dfSum = dfOldSum;
                     nNumberOfMomentCapableBolts = i + 1;
 
-                    if (!Utils.Equals(dfTemp2, dfSum))
+                    if (!Utils.Equals(dfTemp2, dfTemp1))
                         break;
                     else
                     {
@@ -3228,9 +3225,12 @@ namespace CyvaBex
                 }
             }
 
-            // If no row reaches the centre, nNumberOfMomentCapableBolts stays 0 and this division
-            // gives an infinite or NaN value.
-            dfSum = dfSum / nNumberOfMomentCapableBolts;
+            // If no row reaches the centre, nNumberOfMomentCapableBolts stays 0 and the division
+            // is skipped.
+            if (nNumberOfMomentCapableBolts > 0)
+            {
+                dfSum = dfSum / nNumberOfMomentCapableBolts;
+            }
 
             double dfMomAddition = 0.0;
             dfTemp2 = 0.0;
@@ -3242,7 +3242,7 @@ namespace CyvaBex
             }
 
             // Number of bolts that does nothig for beam column connection
-            for (int i = nCount - 2; i >= nNumberOfShearCapableBolts; i--)
+            for (int i = nCount - 2; i >= nCount - nNumberOfShearCapableBolts; i--)
             {
                 dfMomAddition += dfDistBtwBolts[i] + dfTemp2;
                 dfTemp2 += dfDistBtwBolts[i];
@@ -3291,7 +3291,7 @@ namespace CyvaBex
             sWeldElectrode = (string)Utils.getJointNSAModuleSpecificData(Joint, this, "WeldElectrode", sWeldElectrode);
             nBoltThreadCondition = (int)Utils.getJointNSAModuleSpecificData(Joint, this, "BoltThreadCondition", 0);
             nMomentType = (int)Utils.getJointNSAModuleSpecificData(Joint, this, "MomentType", nMomentType);
-            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(Joint, this, "BoltCheckMethod", 0);
+            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(Joint, this, "BoltCheckMethod", m_nBoltCheckMethod);
             int nReportFormat = (int)Utils.getJointNSAModuleSpecificData(Joint, this, "ReportFormat", Utils.getDefaultINT("C0_JointDesignReportFormat"));
 
             if (nBoltThreadCondition == 0)

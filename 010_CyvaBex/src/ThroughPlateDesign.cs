@@ -1215,15 +1215,15 @@ namespace CyvaBex
 				double	dOmega	= 2.0;
 				// Starting weld size taken from the resultant force, with the ASD safety factor
 				// 2.0 dividing the capacity. For example, V=30 and P=40 give a resultant of 50,
-				// which is then divided by n·0.6·FEXX·cos(45.0)·height/2.
-				dSizeFromForce	= Math.Sqrt(m_dfV * m_dfV + m_dfP * m_dfP) / (n * 0.6 * m_dfFEXX * Math.Cos(45.0) * dBeamHeight / dOmega);
+				// which is then divided by n·0.6·FEXX·cos(45°)·height/2.
+				dSizeFromForce	= Math.Sqrt(m_dfV * m_dfV + m_dfP * m_dfP) / (n * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4.0) * dBeamHeight / dOmega);
 			}
 			else
 			{
  				double	dPhi	= 0.75; // capacity factor
 				// LRFD variant of the same estimate, with the resistance factor 0.75 multiplying
 				// the capacity.
-				dSizeFromForce	= Math.Sqrt(m_dfV * m_dfV + m_dfP * m_dfP) / (dPhi * n * 0.6 * m_dfFEXX * Math.Cos(45.0) * dBeamHeight);
+				dSizeFromForce	= Math.Sqrt(m_dfV * m_dfV + m_dfP * m_dfP) / (dPhi * n * 0.6 * m_dfFEXX * Math.Cos(Math.PI / 4.0) * dBeamHeight);
 			}
 			// The force-based size only ever enlarges the stored weld size. It never shrinks it.
 			if(dWeldSize < dSizeFromForce)
@@ -1910,14 +1910,13 @@ namespace CyvaBex
 			{
 				if(nGr1Lines != 0)
 				{
-					// nGr1Lines / 2 is integer division, done before the cast. With 3 rows the
-					// factor is 1, so the offset is start + 1·spacing/2. Math.Floor changes
-					// nothing here.
-					dTopOffset = dGr1Start + Math.Floor((double)(nGr1Lines / 2)) * dGr1IntDist / 2;
+					// The middle of the group lies (rows − 1)/2 spacings below the first hole.
+					// With 3 rows the offset is start + 1·spacing.
+					dTopOffset = dGr1Start + (nGr1Lines - 1) * dGr1IntDist / 2.0;
 				}
 				else
 				{
-					dTopOffset = dGr2Start + Math.Floor((double)(nGr2Lines / 2)) * dGr2IntDist / 2;
+					dTopOffset = dGr2Start + (nGr2Lines - 1) * dGr2IntDist / 2.0;
 				}
 			}
 			// The part of the plate below mid-depth is whatever remains of the plate height after
@@ -2322,7 +2321,7 @@ namespace CyvaBex
 			nReactionType = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "UFLType", nReactionType); 
 			sWeldElectrode = (string)(Utils.getJointNSAModuleSpecificData(m_joint, this, "WeldElectrode", sWeldElectrode));
 			nThreadCondition = (int)(Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltThreadCondition", 0));
-            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", 0);
+            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", m_nBoltCheckMethod);
 			int	nReportFormat = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "ReportFormat", Utils.getDefaultINT("C0_JointDesignReportFormat"));
 			if(0 == nThreadCondition)
 			{
@@ -2493,7 +2492,7 @@ namespace CyvaBex
 			nReactionType = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "UFLType", nReactionType); 
 			sWeldElectrode = (string)(Utils.getJointNSAModuleSpecificData(m_joint, this, "WeldElectrode", sWeldElectrode));
 			nThreadCondition = (int)(Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltThreadCondition", 0));
-            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", 0);
+            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", m_nBoltCheckMethod);
 			if(0 == nThreadCondition)
 			{
 				m_BoltThreadCondition = eBoltThreadCondition.N;

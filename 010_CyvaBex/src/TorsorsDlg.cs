@@ -48,6 +48,10 @@ namespace CyvaBex
         /// </summary>
         int m_nGrayedRows = 0;
         /// <summary>
+        /// Number of read-only imported rows in each grid, indexed by grid index (1 to 3).
+        /// </summary>
+        int[] m_nGrayedRowsPerGrid = new int[4];
+        /// <summary>
         /// Read by setGrayedVals to disable the moment and shear columns for joints that do not
         /// take them.
         /// </summary>
@@ -817,10 +821,10 @@ namespace CyvaBex
         void callDelLoading(INodeStressAppModule m_pCurSMRule,ref AxAstOCXGrid torsorsGrid)
         {
             int nRow    = torsorsGrid.GetFocusCellRow();
-            // Imported rows cannot be deleted. The first deletable row is FixedRowCount +
-            // m_nGrayedRows, for example row 4 with 1 header row and 3 imported rows. Focus on the
-            // header or on an imported row does nothing.
-            if (nRow > torsorsGrid.FixedRowCount + m_nGrayedRows - 1)
+            // Imported rows cannot be deleted. The first deletable row is FixedRowCount + this
+            // grid's imported row count, for example row 4 with 1 header row and 3 imported rows.
+            // Focus on the header or on an imported row does nothing.
+            if (nRow > torsorsGrid.FixedRowCount + m_nGrayedRowsPerGrid[m_nCurrentGridIndex] - 1)
             {
                 int nTorsorIndex        = getTorsorIndex(nRow,0,ref torsorsGrid);
                 if (-1 == nTorsorIndex)
@@ -939,7 +943,8 @@ namespace CyvaBex
         /// <summary>
         /// Rebuilds one grid from scratch in three steps: the header row, then imported effort sets
         /// as read-only rows, then the user cases of the current grid. Imported rows must come
-        /// first because the row-to-case mapping subtracts m_nGrayedRows. Always returns true.
+        /// first because the row-to-case mapping subtracts the grid's imported row count. Always
+        /// returns true.
         /// </summary>
         bool callFillGridData(INodeStressAppModule m_pCurSMRule,ref AxAstOCXGrid torsorsGrid)
         {
@@ -1002,6 +1007,7 @@ namespace CyvaBex
 
             // The main and secondary member for the current grid decide which imported effort sets
             // are listed. When getInputBeams fails, no imported rows are added.
+            m_nGrayedRowsPerGrid[m_nCurrentGridIndex] = 0;
             IBeam pInpBeamMain                  = null;
             IBeam pInpBeamSec                   = null;
             if (getInputBeams(m_nCurrentGridIndex,ref pInpBeamMain,ref pInpBeamSec))
@@ -1021,6 +1027,7 @@ namespace CyvaBex
                         // rows this loop is about to add. It is one value for all three grids and
                         // holds the count from the most recent fill that reached this line.
                         m_nGrayedRows               = nEffSetLen;
+                        m_nGrayedRowsPerGrid[m_nCurrentGridIndex] = nEffSetLen;
                         for (int n = 0; n < nEffSetLen; n++)
                         {
                             EffortSet pEffSet           = pJoint.GetNodeEffortSetAtId(strMainMemberId, n);
@@ -1226,7 +1233,8 @@ namespace CyvaBex
         /// <summary>
         /// Converts a grid row into an index into this module's loading-case collection on the
         /// joint. User rows follow the header row and the read-only imported rows, so row
-        /// FixedRowCount + m_nGrayedRows holds the first user case of the current grid. Returns -1
+        /// FixedRowCount + the current grid's imported row count holds the first user case of the
+        /// current grid. Returns -1
         /// when the row has no matching case, and callers then do nothing.
         /// </summary>
         int callGetTorsorsIndex(INodeStressAppModule m_pCurSMRule,int gridRow,int gridCol,ref AxAstOCXGrid torsorsGrid)
@@ -1257,7 +1265,7 @@ namespace CyvaBex
                       // Example: with 1 fixed row and 2 imported rows, gridRow 4 gives position 1,
                       // the second counted case. With stored cases [grid 1 "A", grid 2 "B", grid 1
                       // "C"] and grid 1 current, that is collection index 2.
-                      if (gridRow - torsorsGrid.FixedRowCount - m_nGrayedRows == ngridIndex)
+                      if (gridRow - torsorsGrid.FixedRowCount - m_nGrayedRowsPerGrid[m_nCurrentGridIndex] == ngridIndex)
                       {
                         nSimpMaxTorsIndex = i;
                       }

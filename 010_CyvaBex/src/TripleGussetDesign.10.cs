@@ -56,18 +56,16 @@ namespace CyvaBex
             // find which coord of the XAxis vector is out of the plane
             bool bXInPlane = false, bYInPlane = false, bZInPlane = false;
             // Each flag is true when the Y axis has no component along that global axis. The chain
-            // below picks one component when exactly one of the flags is true. If none or several
-            // apply, the value stays 0 and no flip happens.
+            // below tests the Z component when it is nonzero, else Y, else X, as
+            // getCoordSystemForTopOfBeam does.
             bXInPlane = BeamCS.YAxis.IsPerpendicularTo(OX);
             bYInPlane = BeamCS.YAxis.IsPerpendicularTo(OY);
             bZInPlane = BeamCS.YAxis.IsPerpendicularTo(OZ);
-            // Both X and Y components are nonzero, so Z is the component tested, and likewise for
-            // the next two branches.
-            if (bXInPlane == false && bYInPlane == false)
+            if (bZInPlane == false)
                 coordOutOfSectionPlane = z_inSecPlane;
-            else if (bXInPlane == false && bZInPlane == false)
+            else if (bYInPlane == false)
                 coordOutOfSectionPlane = y_inSecPlane;
-            else if (bYInPlane == false && bZInPlane == false)
+            else if (bXInPlane == false)
                 coordOutOfSectionPlane = x_inSecPlane;
 
             // A small negative tolerance keeps components that are zero within rounding from

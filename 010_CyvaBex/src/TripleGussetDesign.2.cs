@@ -112,8 +112,9 @@ namespace CyvaBex
 			ProfileData profileData = new ProfileData();
 			Utils.setProfileData((IBeam) m_joint.InputObjects[nDiagIndex], ref profileData);
 			double dSectionalArea = Utils.getSectionalArea(((IBeam) m_joint.InputObjects[nDiagIndex]).getProfType());
-			// Every input object except one counts as an identical connected member.
-			int nNumIdenticalConnection = m_joint.InputObjects.Count - 1;
+			// Input object 0 is the column and the rest are split between the three braces. For
+			// the gusset, a placement value of 2 counts as two identical plates sharing the load.
+			int nNumIdenticalConnection = fillerData.nGussetPlCentered == 2 ? 2 : 1;
 
 			// The brace tension check needs both bolt rows and columns; a welded diagonal (nh or
 			// nv zero) skips it.
@@ -136,7 +137,7 @@ namespace CyvaBex
 					new UnitsManager(m_joint.Units), Report, m_NAStandard, m_DesignSystem,
 					BoltPattern, profileData, objFyFu);
 				braceGenCheck.SectionalArea = dSectionalArea;
-				braceGenCheck.NumberOfIdenticalConnObjs = nNumIdenticalConnection;
+				braceGenCheck.NumberOfIdenticalConnObjs = (m_joint.InputObjects.Count - 1) / 3;
 				// Statuses are OR-combined, so a violation in any check stays in the result.
 				if(1 == nDiagIndex)
 					retStatus|= 0 == braceGenCheck.Check(

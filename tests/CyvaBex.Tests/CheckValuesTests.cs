@@ -49,6 +49,8 @@ namespace CyvaBex.Tests
             // Each brace's edge distance is the L100's gauge, 55 from the heel, 45 from the toe.
             Assert.Equal(3, System.Text.RegularExpressions.Regex.Matches(report, " 55mm ≤ 120mm").Count);
             Assert.DoesNotContain("≤ -", report);
+            // Each brace is one connected member, not one of three sharing its force.
+            Assert.DoesNotContain("NumberOfIdenticalConnObjs = 3", report);
         }
 
         [Fact]

@@ -64,11 +64,11 @@ namespace CyvaBex
 
             double dPu = 0.0;
             if (1 == nDiagIndex)
-                dPu = m_dfP1[nTorsorsIndex];
+                dPu = Math.Abs(m_dfP1[nTorsorsIndex]);
             else if (2 == nDiagIndex)
-                dPu = m_dfP2[nTorsorsIndex];
+                dPu = Math.Abs(m_dfP2[nTorsorsIndex]);
             else
-                dPu = m_dfP3[nTorsorsIndex];
+                dPu = Math.Abs(m_dfP3[nTorsorsIndex]);
 
             double dReqWeldThickness = 0.0;
 
@@ -77,14 +77,14 @@ namespace CyvaBex
                 double dPhi = 0.75;
                 // Direct presize from the axial force, so the loop starts near the answer instead
                 // of stepping up from a small value.
-                dReqWeldThickness = dPu / (dPhi * nEffectiveWelds * 0.6 * m_dfFEXX * Math.Cos(45.0) * dWeldLength);
+                dReqWeldThickness = dPu / (dPhi * nEffectiveWelds * 0.6 * m_dfFEXX * Math.Cos(45.0 * Math.PI / 180.0) * dWeldLength);
             }
             else
             {
                 double dOmega = 2.0;
                 // The ASD variant divides the length by Omega = 2.0 where the LRFD form multiplies
                 // by Phi = 0.75.
-                dReqWeldThickness = dPu / (nEffectiveWelds * 0.6 * m_dfFEXX * Math.Cos(45.0) * (dWeldLength / dOmega));
+                dReqWeldThickness = dPu / (nEffectiveWelds * 0.6 * m_dfFEXX * Math.Cos(45.0 * Math.PI / 180.0) * (dWeldLength / dOmega));
             }
 
             // Presizing only ever enlarges the weld; a larger user value is kept.
@@ -139,6 +139,7 @@ namespace CyvaBex
             // built so only one chapter is left for this brace.
             if (RETVAL != eJointStatus.eJointStatus_OK)
             {
+                dWeldTh = dOrigWeldTh;
                 if (1 == nDiagIndex)
                 {
                     m_joint.SetJointParam(dOrigWeldTh, "Diag1GussetWeldTh");
@@ -274,13 +275,13 @@ namespace CyvaBex
                 double dPhi = 0.75;
                 // Same strength relation as on the brace side, but driven by the resultant and two
                 // weld lines.
-                dReqWeldThickness = dFinalSize / (dPhi * nEffectiveWelds * 0.6 * m_dfFEXX * Math.Cos(45.0) * dWeldLength);
+                dReqWeldThickness = dFinalSize / (dPhi * nEffectiveWelds * 0.6 * m_dfFEXX * Math.Cos(45.0 * Math.PI / 180.0) * dWeldLength);
             }
             else
             {
                 double dOmega = 2.0;
 
-                dReqWeldThickness = dFinalSize / (nEffectiveWelds * 0.6 * m_dfFEXX * Math.Cos(45.0) * (dWeldLength / dOmega));
+                dReqWeldThickness = dFinalSize / (nEffectiveWelds * 0.6 * m_dfFEXX * Math.Cos(45.0 * Math.PI / 180.0) * (dWeldLength / dOmega));
             }
 
             if (dWeldTh < dReqWeldThickness)
@@ -325,6 +326,7 @@ namespace CyvaBex
                 // attempt passed.
                 m_joint.SetJointParam(dOrigWeldTh, "BeamGussetWeldTh");
                 fillerData.dBeamGussetWeldTh = dOrigWeldTh;
+                dWeldTh = dOrigWeldTh;
 
                 // Unlike the brace path, this reuses LocalReport. Only its last chapter reaches
                 // Report below.

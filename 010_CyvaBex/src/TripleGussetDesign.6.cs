@@ -238,12 +238,12 @@ namespace CyvaBex
             dLRFD = 0;
             if (m_NAStandard == NAStandard.ASD)
             {
-               dLRFD2 = 0.75 * nWeldLines * 0.60 * m_dfFEXX * Math.Cos(45) * dWeldtoBeamFlangeLength;
+               dLRFD2 = nWeldLines * 0.60 * m_dfFEXX * Math.Cos(Math.PI / 4.0) * dWeldtoBeamFlangeLength / 2.00;
                dLRFD = dLRFD1 / dLRFD2;
             }
             else
             {
-               dLRFD2 = nWeldLines * 0.60 * m_dfFEXX * Math.Cos(45) * dWeldtoBeamFlangeLength / 2.00;
+               dLRFD2 = 0.75 * nWeldLines * 0.60 * m_dfFEXX * Math.Cos(Math.PI / 4.0) * dWeldtoBeamFlangeLength;
                dLRFD = dLRFD1 / dLRFD2;
             }
 

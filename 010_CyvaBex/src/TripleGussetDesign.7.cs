@@ -280,11 +280,11 @@ namespace CyvaBex
             // its own.
             int nIsARozat = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "UFLType", defaultBoltThreadValue);
             defaultWeldElectrodeValue = (String)Utils.getJointNSAModuleSpecificData(m_joint, this, "WeldElectrode", defaultWeldElectrodeValue);
-            // Bolt thread condition and bolt check method fall back to 0 rather than to the
-            // configured values. A stored 0 gives thread condition N, anything else gives X.
+            // Bolt thread condition falls back to 0 and bolt check method to the configured value.
+            // A stored 0 gives thread condition N, anything else gives X.
             defaultBoltThreadValue = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltThreadCondition", 0);
             defaultMomentValue = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "MomentType", defaultMomentValue);
-            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", 0);
+            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", m_nBoltCheckMethod);
             int nIsHtmlReport = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "ReportFormat", Utils.getDefaultINT("C0_JointDesignReportFormat"));
 
             if (defaultBoltThreadValue == 0)

@@ -66,10 +66,10 @@ namespace CyvaBex
 
             if (Math.Abs(fillerData.dProjection6) > 0.000001)
             {
-                // The vector is reversed before normalising so that brace 3's end moves away from
-                // brace 1. Reusing it is only valid because it still points along the same line
-                // after the first block.
-                vDiagAxis.Multiply(-1);
+                // The vector is made to point from brace 1 toward brace 3 before normalising, so
+                // that brace 3's end moves away from brace 1. Reusing it is only valid because it
+                // still points along the same line after the first block.
+                vDiagAxis.Multiply(fillerData.dProjection5 < -0.000001 ? 1 : -1);
                 vDiagAxis.Normalize();
                 vDiagAxis.Multiply(fillerData.dProjection6);
                 pBraceEndCenter3.Add(vDiagAxis);
@@ -408,12 +408,15 @@ namespace CyvaBex
             if ((1 == fillerData.nParallelGussetPlate) && (1 == fillerData.nShape))
             {
                 vDiagAxis1.Normalize();
-                vDiagAxis1.Multiply(fillerData.dProjection2);
-                pTmpEdge1.Add(vDiagAxis1);
+                IVector3d vProjStep = new Vector3dClass();
+                vProjStep.setFrom(vDiagAxis1);
+                vProjStep.Multiply(fillerData.dProjection2);
+                pTmpEdge1.Add(vProjStep);
 
                 vDiagAxis3.Normalize();
-                vDiagAxis3.Multiply(fillerData.dProjection3);
-                pTmpEdge3.Add(vDiagAxis3);
+                vProjStep.setFrom(vDiagAxis3);
+                vProjStep.Multiply(fillerData.dProjection3);
+                pTmpEdge3.Add(vProjStep);
 
                 pStartPointWebWeldDiagFirstEdge.setFrom(pTmpEdge1);
                 pEndPointWebWeldDiagFirstEdge.setFrom(pTmpEdge3);

@@ -119,6 +119,11 @@ namespace CyvaBex
                             strArg = strArg.TrimEnd(',');
                             strArg = strArg.TrimEnd('.');
                         }
+                        string groupSeparator = NumberFormatInfo.GetInstance(provider).NumberGroupSeparator;
+                        if (!string.IsNullOrEmpty(groupSeparator))
+                        {
+                            strArg = strArg.Replace(groupSeparator, "");
+                        }
                         // The result always uses '.' after this, whatever separator the provider
                         // produced.
                         strArg = strArg.Replace(",", ".");

@@ -151,11 +151,11 @@ namespace EC3JointDesign
                 double lambda = le / 
                     (Math.Sqrt(m_dBucklingMomentOfInertia / dA ) * dLambda);
 
-                double dphi = 0.5 * (lambda + dImperfectionFactor *(lambda - 2.0) + Math.Pow(lambda, 2.0));
+                double dphi = 0.5 * (1.0 + dImperfectionFactor *(lambda - 0.2) + Math.Pow(lambda, 2.0));
 
                 // The reduction factor is capped at 1.0, so the buckling resistance never exceeds
                 // dA*Fy/gammaM1.
-                double dxi = Math.Min(1.0 / (dphi + Math.Sqrt(dphi * dphi + lambda * lambda)), 1.0);
+                double dxi = Math.Min(1.0 / (dphi + Math.Sqrt(dphi * dphi - lambda * lambda)), 1.0);
 
                 double dVb1Rd = dxi * dA * m_ColumnMaterial.Fy / dgammaM1;
 

@@ -55,7 +55,7 @@ namespace AstCUIHandler
         public void ReplaceToolbarRibbon(string sRibbonButtonID, string sResourceDllName, string sNewSmallBitmap, string sNewLargeBitmap,
             string sNewName, string sNewDescription, string sNewCommandMacro)
         {
-            RibbonControl sRibbonControl = RibbonServices.RibbonPaletteSet.RibbonControl;
+            RibbonControl sRibbonControl = RibbonServices.RibbonPaletteSet == null ? null : RibbonServices.RibbonPaletteSet.RibbonControl;
             // With no ribbon palette there is nothing to change, so every argument is ignored.
             if (sRibbonControl == null)//非ribbon界面下不执行
             {
@@ -186,7 +186,7 @@ namespace AstCUIHandler
                 UnicodeEncoding utEncoding = new UnicodeEncoding();
                 // The expression is queued rather than run now, so the reload happens after this
                 // call has returned.
-                ads_queueexpr(utEncoding.GetBytes("(Command \"WSCURRENT\"  \"" + workspace + "\")"));
+                ads_queueexpr(utEncoding.GetBytes("(Command \"WSCURRENT\"  \"" + workspace + "\")\0"));
             }
             catch (System.Exception ex)
             {

@@ -156,10 +156,34 @@ namespace ValsaVel
 		#region IDisposable Members
 
 		/// <summary>
-		/// Releases no connection. Sinks stay advised until their handlers are removed.
+		/// Unadvises every remaining sink and releases the connection point.
 		/// </summary>
 		public void Dispose()
 		{
+			Monitor.Enter(this);
+
+			try
+			{
+				if (m_ConnectionPoint != null)
+				{
+					int count = m_aEventSinkHelpers.Count;
+
+					for (int i = 0; i < count; ++i)
+					{
+						_DLabelDesignerEvents_SinkHelper h2 = (_DLabelDesignerEvents_SinkHelper) m_aEventSinkHelpers[i];
+						m_ConnectionPoint.Unadvise(h2.m_dwCookie);
+					}
+
+					Marshal.ReleaseComObject(m_ConnectionPoint);
+					m_ConnectionPoint = null;
+					m_aEventSinkHelpers = null;
+				}
+			}
+			finally
+			{
+				Monitor.Exit(this);
+			}
+
 			GC.SuppressFinalize(this);
 		}
 

@@ -479,11 +479,30 @@ namespace ValsaVel
 		#region IDisposable Members
 
 		/// <summary>
-		/// Releases no connection. All sinks of all five events stay advised until their handlers
-		/// are removed.
+		/// Unadvises every sink of all five events and releases the shared connection point.
 		/// </summary>
 		public void Dispose()
 		{
+			Monitor.Enter(this);
+			try
+			{
+				if (m_ConnectionPoint != null)
+				{
+					if (m_aEventSinkHelpers != null)
+					{
+						foreach (_DPelnelinOCXGridEvents_SinkHelper h2 in m_aEventSinkHelpers)
+							m_ConnectionPoint.Unadvise(h2.m_dwCookie);
+						m_aEventSinkHelpers.Clear();
+					}
+					Marshal.ReleaseComObject(m_ConnectionPoint);
+					m_ConnectionPoint = null;
+					m_aEventSinkHelpers = null;
+				}
+			}
+			finally
+			{
+				Monitor.Exit(this);
+			}
 			GC.SuppressFinalize(this);
 		}
 

@@ -229,7 +229,7 @@ namespace RenbeNix
 				string sCurrentWorkspace = (String)Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("WSCURRENT");
 
 				// Requires "WSCURRENT" command alias
-				var bytesCommand = (new UnicodeEncoding()).GetBytes("(Command \"WSCURRENT\"  \"" + sCurrentWorkspace + "\")");
+				var bytesCommand = (new UnicodeEncoding()).GetBytes("(Command \"WSCURRENT\"  \"" + sCurrentWorkspace + "\")\0");
 				// The expression only runs once the host is ready for it; this call returns before
 				// the workspace is switched.
 				ads_queueexpr(bytesCommand);

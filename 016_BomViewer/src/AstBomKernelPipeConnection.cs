@@ -95,11 +95,11 @@ namespace BomViewer
             {
                 for (int i = 0; i < n; i++)
                 {
-                    String objId = usedObjects[i];
+                    String objId = usedObjects[i] ?? String.Empty;
                     res = m_pipe.Write(objId);
                     int j;
                     int tokensLength = 0;
-                    tokensLength = tokens[i].Length;
+                    tokensLength = tokens[i] != null ? tokens[i].Length : 0;
                     res = m_pipe.Write(tokensLength);
                     for (j = 0; j < tokensLength; j++)
                     {

@@ -83,9 +83,6 @@ namespace DotNetDialogs
 
 		private void RestoreUserSettings()
 		{
-			// SplitterDistance throws if the stored value does not fit the current panel sizes.
-			this.splitContainer.SplitterDistance = Properties.Settings.Default.ConnManagerSplitter1Dist;
-			this.splitContainer1.SplitterDistance = Properties.Settings.Default.ConnManagerSplitter2Dist;
 			SelectNode(Properties.Settings.Default.ConnManagerSelectedNodeFullPath);
 			if(Properties.Settings.Default.ConnManagerDlgIsMaximized)
 			{
@@ -96,6 +93,12 @@ namespace DotNetDialogs
 				base.Size = Properties.Settings.Default.ConnManagerDlgDimension;
 				base.DesktopLocation = Properties.Settings.Default.ConnManagerDlgLocation;
 			}
+			// SplitterDistance throws if the stored value does not fit the current panel sizes;
+			// such a value is skipped and the designer distance is kept.
+			try { this.splitContainer.SplitterDistance = Properties.Settings.Default.ConnManagerSplitter1Dist; }
+			catch(ArgumentException) {}
+			try { this.splitContainer1.SplitterDistance = Properties.Settings.Default.ConnManagerSplitter2Dist; }
+			catch(ArgumentException) {}
 		}
 
 		// Double Clicked node

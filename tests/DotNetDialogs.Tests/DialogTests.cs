@@ -129,6 +129,22 @@ namespace DotNetDialogs.Tests
         }
 
         [Fact]
+        public void TheNextStartRestoresAWiderWindowAndItsSplitter()
+        {
+            Form dialog = StartConnectionManager(new AstDotNetExchangeUtilitiesClass());
+            dialog.Size = new System.Drawing.Size(1400, 800);
+            Application.DoEvents();
+            Find<SplitContainer>(dialog, "splitContainer").SplitterDistance = 1000;
+            TreeView tree = Find<TreeView>(dialog, "treeView");
+            tree.SelectedNode = Node(tree, "Trimmers", "Trimmer connection");
+            Find<Button>(dialog, "buttonUse").PerformClick();
+            Application.DoEvents();
+
+            using (Form again = StartConnectionManager(new AstDotNetExchangeUtilitiesClass()))
+                Assert.Equal(1000, Find<SplitContainer>(again, "splitContainer").SplitterDistance);
+        }
+
+        [Fact]
         public void CancelSendsNoCommand()
         {
             AstDotNetExchangeUtilitiesClass kernel = new AstDotNetExchangeUtilitiesClass();

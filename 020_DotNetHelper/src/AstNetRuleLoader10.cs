@@ -72,14 +72,16 @@ namespace DotNetHelper
 
         private Type GetTypeWithGuid(Type[] types, Guid guidToSearch)
         {
-            // When no type matches, the first type in the assembly is returned; with several
+            // When no type matches, a TypeLoadException is thrown; with several
             // matches the last one wins.
-            Type match = types[0];
+            Type match = null;
             foreach (Type type in types)
             {
                 if (type.GUID == guidToSearch)
                     match = type;
             }
+            if (match == null)
+                throw new TypeLoadException("No type with GUID " + guidToSearch + " was found.");
             return match;
         }
 

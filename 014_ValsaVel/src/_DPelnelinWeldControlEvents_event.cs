@@ -162,10 +162,34 @@ namespace ValsaVel
 		#region IDisposable Members
 
 		/// <summary>
-		/// Releases no connection. Each advised sink stays connected until its handler is removed.
+		/// Unadvises every remaining sink and releases the connection point.
 		/// </summary>
 		public void Dispose()
 		{
+			Monitor.Enter(this);
+
+			try
+			{
+				if (m_ConnectionPoint != null)
+				{
+					int count = m_aEventSinkHelpers.Count;
+
+					for (int i = 0; i < count; ++i)
+					{
+						_DPelnelinWeldControlEvents_SinkHelper h2 = (_DPelnelinWeldControlEvents_SinkHelper) m_aEventSinkHelpers[i];
+						m_ConnectionPoint.Unadvise(h2.m_dwCookie);
+					}
+
+					Marshal.ReleaseComObject(m_ConnectionPoint);
+					m_ConnectionPoint = null;
+					m_aEventSinkHelpers = null;
+				}
+			}
+			finally
+			{
+				Monitor.Exit(this);
+			}
+
 			GC.SuppressFinalize(this);
 		}
 

@@ -766,9 +766,10 @@ namespace EC3JointDesign
                     dDistFirstCol = dWeldLength;
                     dDistFirstRowFirstBolt = BracingHeightAtGusset;
                 }
-                // Spreads the load at 30 degrees on both sides. Example: dDistBtwBeams 100 and a
-                // first gap of 50 give 50 + 2 × 0.577 × 100 = 165.5.
-                dBucklingHeight = dDistFirstRowFirstBolt + 2 * Math.Tan(Math.PI / 6) * (dDistBtwBeams / 2 + dDistFirstRowFirstBolt);
+                // Spreads the load at 30 degrees on both sides over half the distance between
+                // members plus the connection length. Example: dDistBtwBeams 100, a first gap of
+                // 50 and a connection length of 50 give 50 + 2 × 0.577 × 100 = 165.5.
+                dBucklingHeight = dDistFirstRowFirstBolt + 2 * Math.Tan(Math.PI / 6) * (dDistBtwBeams / 2 + dDistFirstCol);
             }
             // Stiffneners were added.
             else

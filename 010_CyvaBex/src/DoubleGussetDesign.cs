@@ -617,7 +617,7 @@ namespace CyvaBex
 			strElectrode = (string)Utils.getJointNSAModuleSpecificData(m_joint, this, "WeldElectrode", strElectrode);
 			iBoltThreadCondition = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltThreadCondition", 0);
 			iMomentType = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "MomentType", iMomentType);
-			m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", 0);
+			m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", m_nBoltCheckMethod);
 
 			int iReportFormat = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "ReportFormat", Utils.getDefaultINT("C0_JointDesignReportFormat"));
 

@@ -1728,7 +1728,7 @@ namespace CyvaBex
             tcValueStrFromLogg = (string)Utils.getJointNSAModuleSpecificData(m_joint, this, "WeldElectrode", (object)tcValueStrFromLogg);
             nValueINT = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltThreadCondition", (object)0);
             nValueINTUSEDLOAD = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "MomentType", (object)nValueINTUSEDLOAD);
-            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", (object)0);
+            m_nBoltCheckMethod = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "BoltCheckMethod", (object)m_nBoltCheckMethod);
             int nDetailedReportFormat = (int)Utils.getJointNSAModuleSpecificData(m_joint, this, "ReportFormat", Utils.getDefaultINT("C0_JointDesignReportFormat"));
             if (nValueINT == 0)
                 m_BoltThreadCondition = eBoltThreadCondition.N;

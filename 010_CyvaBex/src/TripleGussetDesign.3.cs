@@ -242,10 +242,11 @@ namespace CyvaBex
             ldpoint.setFrom(braceMid);
 
             braceXAxisDir.Normalize();
-            // When dDistBoltDiag1 is zero, braceXAxisDir stays a unit vector, so ldpoint moves by
-            // just one model unit along the brace.
-            if (fillerData.dDistBoltDiag1 != 0)
-                braceXAxisDir.Multiply(fillerData.dDistBoltDiag1);
+            double dDistBolt = (1 == nDiagIndex) ? fillerData.dDistBoltDiag1 : (2 == nDiagIndex) ? fillerData.dDistBoltDiag2 : fillerData.dDistBoltDiag3;
+            // When the brace's bolt distance is zero, braceXAxisDir stays a unit vector, so ldpoint
+            // moves by just one model unit along the brace.
+            if (dDistBolt != 0)
+                braceXAxisDir.Multiply(dDistBolt);
 
             ldpoint.Add(braceXAxisDir);
 

@@ -323,9 +323,9 @@ namespace CyvaBex
             double dFlange = 0;
             Utils.isMainBeamRotated((IBeam)m_joint.InputObjects[0], (IBeam)m_joint.InputObjects[1], out bIsRotated, true);
             if (!bIsRotated) //main beam upright
-                dFlange = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.PROFCOMMON_Height);
-            else
                 dFlange = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.PROFCOMMON_Width);
+            else
+                dFlange = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.PROFCOMMON_Height);
 
             double dWidth = 0;
 
@@ -639,7 +639,7 @@ namespace CyvaBex
                     nNumberOfMomentCapableBolts = i + 1;
                     // When a row sits exactly on the centroid it belongs to neither group, so one
                     // row is later taken off the shear count.
-                    if (Utils.Equals(dfDist, dfMomentCapArm))
+                    if (Utils.Equals(dfDist, dfCentroid))
                     {
                         bEqual = true;
                         dfMomentCapArm = dfPrevMomentCapArm;
@@ -647,10 +647,10 @@ namespace CyvaBex
                     break;
                 }
             }
-            // If no row ever reaches the centroid, nNumberOfMomentCapableBolts stays 0 and this
-            // division yields NaN or infinity. This happens, for example, when there is only one
-            // bolt row.
-            dfMomentCapArm /= nNumberOfMomentCapableBolts; //16.07.2014
+            // If no row ever reaches the centroid, nNumberOfMomentCapableBolts stays 0 and the
+            // division is skipped. This happens, for example, when there is only one bolt row.
+            if (nNumberOfMomentCapableBolts > 0)
+                dfMomentCapArm /= nNumberOfMomentCapableBolts; //16.07.2014
             double dfShearCapArm = 0;
             dfDist = 0;
             // The rows left below the centroid are the shear-capable ones. Their arm is
@@ -658,7 +658,7 @@ namespace CyvaBex
             nNumberOfShearCapableBolts = nInternalNumOfRows - nNumberOfMomentCapableBolts;
             if (bEqual)
                 nNumberOfShearCapableBolts = nNumberOfShearCapableBolts - 1;
-            for (int i = nInternalNumOfRows - 2; i >= nNumberOfShearCapableBolts; i--)
+            for (int i = nInternalNumOfRows - 2; i >= nInternalNumOfRows - nNumberOfShearCapableBolts; i--)
             {
                 dfShearCapArm += dfInternalDistArr[i] + dfDist;
                 dfDist += dfInternalDistArr[i];

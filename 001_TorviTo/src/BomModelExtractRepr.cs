@@ -1581,10 +1581,10 @@ namespace TorviTo
             strID = "MQuantity";
             strValue = "1";
             astGenericString.sAddSEntry(ref strID, ref strValue, (DSCROOTSCOMLib.eEntry)0);
-            unit = bomUnits.astUnitOfDistance.getDisplayString(beam.UnitWeight, bomUnits.TrimLastZeros);
+            unit = bomUnits.astUnitOfWeight.getDisplayString(beam.UnitWeight, bomUnits.TrimLastZeros);
             strID = "MUnitWeight";
             astGenericString.sAddSEntry(ref strID, ref unit, (DSCROOTSCOMLib.eEntry)0);
-            unit = bomUnits.astUnitOfDistance.getDisplayString(beam.UnitPaint, bomUnits.TrimLastZeros);
+            unit = bomUnits.astUnitOfArea.getDisplayString(beam.UnitPaint, bomUnits.TrimLastZeros);
             strID = "MUnitPaint";
             astGenericString.sAddSEntry(ref strID, ref unit, (DSCROOTSCOMLib.eEntry)0);
             strID = "MTotalWeight";
@@ -1746,10 +1746,10 @@ namespace TorviTo
             strID = "MQuantity";
             strValue = "1";
             astGenericString.sAddSEntry(ref strID, ref strValue, (DSCROOTSCOMLib.eEntry)0);
-            unit = bomUnits.astUnitOfDistance.getDisplayString(beam.UnitWeight, bomUnits.TrimLastZeros);
+            unit = bomUnits.astUnitOfWeight.getDisplayString(beam.UnitWeight, bomUnits.TrimLastZeros);
             strID = "MUnitWeight";
             astGenericString.sAddSEntry(ref strID, ref unit, (DSCROOTSCOMLib.eEntry)0);
-            unit = bomUnits.astUnitOfDistance.getDisplayString(beam.UnitPaint, bomUnits.TrimLastZeros);
+            unit = bomUnits.astUnitOfArea.getDisplayString(beam.UnitPaint, bomUnits.TrimLastZeros);
             strID = "MUnitPaint";
             astGenericString.sAddSEntry(ref strID, ref unit, (DSCROOTSCOMLib.eEntry)0);
             strID = "MTotalWeight";

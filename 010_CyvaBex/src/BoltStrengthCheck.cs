@@ -113,7 +113,7 @@ namespace CyvaBex
                 else
                     AddReportLine(Prompts.Instance["Conditions_Bolts_GaugeDistance_Min"]);
 
-                // Gauge is read from the middle column gap, nh / 2, and must be at least
+                // Gauge is read from the middle column gap, nh / 2, and must be at most
                 // SecBeamWidth. SecBeamWidth is 0 unless it has been set.
                 ReturnState |= m_Report.Inequality1_GR("Inequality_Distance", m_BoltPattern.IntermedDistCols[m_BoltPattern.nh / 2], SecBeamWidth);
             }

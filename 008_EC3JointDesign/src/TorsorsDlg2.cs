@@ -14,7 +14,6 @@ namespace EC3JointDesign
         TripleGussetDesign m_pCurSMRule_TripleGusset;
         
         int m_nCurrentGridIndex;
-        int m_nGrayedRows;
         int[] m_nGrayedRowsPerGrid = new int[4];
         bool m_bJointSupportsMoments;
         bool m_bJointSupportsShearForce;
@@ -371,7 +370,7 @@ namespace EC3JointDesign
         {
             int nFocusedCellRow = torsorsGrid.GetFocusCellRow();
 
-            // Rows up to FixedRowCount + m_nGrayedRows - 1 hold the header and the locked loads
+            // Rows up to FixedRowCount + the grid's grey-row count - 1 hold the header and the locked loads
             // from the analysis model. Only rows below them can be deleted. The count is kept
             // separately for each grid.
             if (nFocusedCellRow > torsorsGrid.FixedRowCount + m_nGrayedRowsPerGrid[m_nCurrentGridIndex] - 1)

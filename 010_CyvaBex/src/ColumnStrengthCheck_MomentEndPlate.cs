@@ -292,12 +292,12 @@ namespace CyvaBex
 		private CheckState Check_ColumnWebCrippling(double P, out double Rn)
 		{
 			CheckState result = CheckState.kOK;
-			// LRFD resistance factor num and ASD safety factor num2 for web crippling.
-			double num = 0.75;
-			double num2 = 2.0;
+			// LRFD resistance factor φ and ASD safety factor Ω for web crippling.
+			double dfPhi = 0.75;
+			double dfOmega = 2.0;
 			// Bearing length N is the beam flange plus two plate thicknesses and two weld sizes.
 			// Example: tf 15, plate 20, weld 8 gives N = 15 + 40 + 16 = 71.
-			double num3 = m_SecBeamProfData.tf + 2.0 * m_dfPlateThickness + 2.0 * m_dfWeldThickness;
+			double dfBearingLength = m_SecBeamProfData.tf + 2.0 * m_dfPlateThickness + 2.0 * m_dfWeldThickness;
 			Rn = 0.0;
 			// Loads applied more than H/2 from the column top use the 0.8 coefficient. Closer
 			// loads use 0.4, and the formula then branches on N/H at 0.2, with Utils.Equals
@@ -305,26 +305,26 @@ namespace CyvaBex
 			// 0.237, so the last formula applies.
 			if (m_dfDistSecBeam2ColTop > m_ColumnProfData.H / 2.0)
 			{
-				Rn = 0.8 * Math.Pow(m_ColumnProfData.tw, 2.0) * (1.0 + 3.0 * (num3 / m_ColumnProfData.H) * Math.Pow(m_ColumnProfData.tw / m_ColumnProfData.tf, 1.5)) * Math.Sqrt(m_ColumnMaterial.E * m_ColumnMaterial.Fy * m_ColumnProfData.tf / m_ColumnProfData.tw);
+				Rn = 0.8 * Math.Pow(m_ColumnProfData.tw, 2.0) * (1.0 + 3.0 * (dfBearingLength / m_ColumnProfData.H) * Math.Pow(m_ColumnProfData.tw / m_ColumnProfData.tf, 1.5)) * Math.Sqrt(m_ColumnMaterial.E * m_ColumnMaterial.Fy * m_ColumnProfData.tf / m_ColumnProfData.tw);
 			}
-			else if (num3 / m_ColumnProfData.H < 0.2 || Utils.Equals(num3 / m_ColumnProfData.H, 0.2))
+			else if (dfBearingLength / m_ColumnProfData.H < 0.2 || Utils.Equals(dfBearingLength / m_ColumnProfData.H, 0.2))
 			{
-				Rn = 0.4 * Math.Pow(m_ColumnProfData.tw, 2.0) * (1.0 + 3.0 * (num3 / m_ColumnProfData.H) * Math.Pow(m_ColumnProfData.tw / m_ColumnProfData.tf, 1.5)) * Math.Sqrt(m_ColumnMaterial.E * m_ColumnMaterial.Fy * m_ColumnProfData.tf / m_ColumnProfData.tw);
+				Rn = 0.4 * Math.Pow(m_ColumnProfData.tw, 2.0) * (1.0 + 3.0 * (dfBearingLength / m_ColumnProfData.H) * Math.Pow(m_ColumnProfData.tw / m_ColumnProfData.tf, 1.5)) * Math.Sqrt(m_ColumnMaterial.E * m_ColumnMaterial.Fy * m_ColumnProfData.tf / m_ColumnProfData.tw);
 			}
 			else
 			{
-				Rn = 0.4 * Math.Pow(m_ColumnProfData.tw, 2.0) * (1.0 + (4.0 * num3 / m_ColumnProfData.H - 0.2) * Math.Pow(m_ColumnProfData.tw / m_ColumnProfData.tf, 1.5)) * Math.Sqrt(m_ColumnMaterial.E * m_ColumnMaterial.Fy * m_ColumnProfData.tf / m_ColumnProfData.tw);
+				Rn = 0.4 * Math.Pow(m_ColumnProfData.tw, 2.0) * (1.0 + (4.0 * dfBearingLength / m_ColumnProfData.H - 0.2) * Math.Pow(m_ColumnProfData.tw / m_ColumnProfData.tf, 1.5)) * Math.Sqrt(m_ColumnMaterial.E * m_ColumnMaterial.Fy * m_ColumnProfData.tf / m_ColumnProfData.tw);
 			}
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
 				AddReportLine(Prompts.Instance["JCheck_LRFD_ColumnWebBucklingFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ColumnWebBucklingFormulaVals"], P, num, Rn));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ColumnWebBucklingFormulaVals"], P, dfPhi, Rn));
 				// Without transverse stiffeners a failure is reported as info that stiffeners are
 				// needed. With stiffeners configured, the other inequality form and a warning
 				// status are used, and Check then verifies the stiffeners themselves.
 				if (!m_bTransverseStiff)
 				{
-					result |= m_Report.Inequality1_GR("Inequality_Force", P, num * Rn);
+					result |= m_Report.Inequality1_GR("Inequality_Force", P, dfPhi * Rn);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusInfo);
@@ -332,7 +332,7 @@ namespace CyvaBex
 				}
 				else
 				{
-					result |= m_Report.Inequality4_GO("Inequality_Force", P, num * Rn);
+					result |= m_Report.Inequality4_GO("Inequality_Force", P, dfPhi * Rn);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusWarning);
@@ -342,10 +342,10 @@ namespace CyvaBex
 			else
 			{
 				AddReportLine(Prompts.Instance["JCheck_ASD_ColumnWebBucklingFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ColumnWebBucklingFormulaVals"], P, Rn, num2));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ColumnWebBucklingFormulaVals"], P, Rn, dfOmega));
 				if (!m_bTransverseStiff)
 				{
-					result |= m_Report.Inequality1_GR("Inequality_Force", P, Rn / num2);
+					result |= m_Report.Inequality1_GR("Inequality_Force", P, Rn / dfOmega);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusInfo);
@@ -353,7 +353,7 @@ namespace CyvaBex
 				}
 				else
 				{
-					result |= m_Report.Inequality4_GO("Inequality_Force", P, Rn / num2);
+					result |= m_Report.Inequality4_GO("Inequality_Force", P, Rn / dfOmega);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusWarning);
@@ -366,29 +366,29 @@ namespace CyvaBex
 		private CheckState Check_ColumnWebLocalYielding(double P, out double Rn)
 		{
 			CheckState result = CheckState.kOK;
-			double num = 1.0;
-			double num2 = 1.5;
+			double dfPhi = 1.0;
+			double dfOmega = 1.5;
 			// Same bearing length N as for crippling.
-			double num3 = m_SecBeamProfData.tf + 2.0 * m_dfPlateThickness + 2.0 * m_dfWeldThickness;
+			double dfBearingLength = m_SecBeamProfData.tf + 2.0 * m_dfPlateThickness + 2.0 * m_dfWeldThickness;
 			Rn = 0.0;
 			// The load spread is 5k when the load is more than the column depth H from the column
 			// end, and 2.5k otherwise. Example: k 30, N 71 gives 221 or 146 as the yielding length
 			// before multiplying by Fy·tw.
 			if (m_dfDistSecBeam2ColTop > m_ColumnProfData.H)
 			{
-				Rn = (5.0 * m_ColumnProfData.k + num3) * m_ColumnMaterial.Fy * m_ColumnProfData.tw;
+				Rn = (5.0 * m_ColumnProfData.k + dfBearingLength) * m_ColumnMaterial.Fy * m_ColumnProfData.tw;
 			}
 			else
 			{
-				Rn = (2.5 * m_ColumnProfData.k + num3) * m_ColumnMaterial.Fy * m_ColumnProfData.tw;
+				Rn = (2.5 * m_ColumnProfData.k + dfBearingLength) * m_ColumnMaterial.Fy * m_ColumnProfData.tw;
 			}
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
 				AddReportLine(Prompts.Instance["JCheck_LRFD_ColumnWebBucklingFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ColumnWebBucklingFormulaVals"], P, num, Rn));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ColumnWebBucklingFormulaVals"], P, dfPhi, Rn));
 				if (!m_bTransverseStiff)
 				{
-					result |= m_Report.Inequality1_GR("Inequality_Force", P, num * Rn);
+					result |= m_Report.Inequality1_GR("Inequality_Force", P, dfPhi * Rn);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusInfo);
@@ -396,7 +396,7 @@ namespace CyvaBex
 				}
 				else
 				{
-					result |= m_Report.Inequality4_GO("Inequality_Force", P, num * Rn);
+					result |= m_Report.Inequality4_GO("Inequality_Force", P, dfPhi * Rn);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusWarning);
@@ -406,10 +406,10 @@ namespace CyvaBex
 			else
 			{
 				AddReportLine(Prompts.Instance["JCheck_ASD_ColumnWebBucklingFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ColumnWebBucklingFormulaVals"], P, Rn, num2));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ColumnWebBucklingFormulaVals"], P, Rn, dfOmega));
 				if (!m_bTransverseStiff)
 				{
-					result |= m_Report.Inequality1_GR("Inequality_Force", P, Rn / num2);
+					result |= m_Report.Inequality1_GR("Inequality_Force", P, Rn / dfOmega);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusInfo);
@@ -417,7 +417,7 @@ namespace CyvaBex
 				}
 				else
 				{
-					result |= m_Report.Inequality4_GO("Inequality_Force", P, Rn / num2);
+					result |= m_Report.Inequality4_GO("Inequality_Force", P, Rn / dfOmega);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusWarning);
@@ -430,8 +430,8 @@ namespace CyvaBex
 		private CheckState Check_ColumnFlangeLocalBending(double P, out double Rn)
 		{
 			CheckState result = CheckState.kOK;
-			double num = 0.9;
-			double num2 = 1.67;
+			double dfPhi = 0.9;
+			double dfOmega = 1.67;
 			Rn = 0.0;
 			// Flange local bending strength is 6.25·tf²·Fy. Example: tf 20, Fy 345 gives 862,500.
 			Rn = 6.25 * Math.Pow(m_ColumnProfData.tf, 2.0) * m_ColumnMaterial.Fy;
@@ -444,10 +444,10 @@ namespace CyvaBex
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
 				AddReportLine(Prompts.Instance["JCheck_LRFD_ColumnWebBucklingFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ColumnWebBucklingFormulaVals"], P, num, Rn));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ColumnWebBucklingFormulaVals"], P, dfPhi, Rn));
 				if (!m_bTransverseStiff)
 				{
-					result |= m_Report.Inequality1_GR("Inequality_Force", P, num * Rn);
+					result |= m_Report.Inequality1_GR("Inequality_Force", P, dfPhi * Rn);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusInfo);
@@ -455,7 +455,7 @@ namespace CyvaBex
 				}
 				else
 				{
-					result |= m_Report.Inequality4_GO("Inequality_Force", P, num * Rn);
+					result |= m_Report.Inequality4_GO("Inequality_Force", P, dfPhi * Rn);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusWarning);
@@ -465,10 +465,10 @@ namespace CyvaBex
 			else
 			{
 				AddReportLine(Prompts.Instance["JCheck_ASD_ColumnWebBucklingFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ColumnWebBucklingFormulaVals"], P, Rn, num2));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ColumnWebBucklingFormulaVals"], P, Rn, dfOmega));
 				if (!m_bTransverseStiff)
 				{
-					result |= m_Report.Inequality1_GR("Inequality_Force", P, Rn / num2);
+					result |= m_Report.Inequality1_GR("Inequality_Force", P, Rn / dfOmega);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusInfo);
@@ -476,7 +476,7 @@ namespace CyvaBex
 				}
 				else
 				{
-					result |= m_Report.Inequality4_GO("Inequality_Force", P, Rn / num2);
+					result |= m_Report.Inequality4_GO("Inequality_Force", P, Rn / dfOmega);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusWarning);
@@ -489,24 +489,24 @@ namespace CyvaBex
 		private CheckState Check_ColumnWebBuckling(double P, out double Rn)
 		{
 			CheckState result = CheckState.kOK;
-			double num = 0.9;
-			double num2 = 1.67;
+			double dfPhi = 0.9;
+			double dfOmega = 1.67;
 			// The web depth between fillets, H − 2k, is used only for "I" sections. Every other
 			// section type uses the full depth H.
-			double num3 = m_ColumnProfData.H;
+			double dfWebDepth = m_ColumnProfData.H;
 			if (m_ColumnProfData.SectionType == "I")
 			{
-				num3 -= 2.0 * m_ColumnProfData.k;
+				dfWebDepth -= 2.0 * m_ColumnProfData.k;
 			}
 			Rn = 0.0;
-			Rn = 24.0 * Math.Pow(m_ColumnProfData.tw, 3.0) * Math.Pow(m_ColumnMaterial.E * m_ColumnMaterial.Fy, 0.5) / num3;
+			Rn = 24.0 * Math.Pow(m_ColumnProfData.tw, 3.0) * Math.Pow(m_ColumnMaterial.E * m_ColumnMaterial.Fy, 0.5) / dfWebDepth;
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
 				AddReportLine(Prompts.Instance["JCheck_LRFD_ColumnWebBucklingFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ColumnWebBucklingFormulaVals"], P, num, Rn));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ColumnWebBucklingFormulaVals"], P, dfPhi, Rn));
 				if (!m_bTransverseStiff)
 				{
-					result |= m_Report.Inequality1_GR("Inequality_Force", P, num * Rn);
+					result |= m_Report.Inequality1_GR("Inequality_Force", P, dfPhi * Rn);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusInfo);
@@ -514,7 +514,7 @@ namespace CyvaBex
 				}
 				else
 				{
-					result |= m_Report.Inequality4_GO("Inequality_Force", P, num * Rn);
+					result |= m_Report.Inequality4_GO("Inequality_Force", P, dfPhi * Rn);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusWarning);
@@ -524,10 +524,10 @@ namespace CyvaBex
 			else
 			{
 				AddReportLine(Prompts.Instance["JCheck_ASD_ColumnWebBucklingFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ColumnWebBucklingFormulaVals"], P, Rn, num2));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ColumnWebBucklingFormulaVals"], P, Rn, dfOmega));
 				if (!m_bTransverseStiff)
 				{
-					result |= m_Report.Inequality1_GR("Inequality_Force", P, Rn / num2);
+					result |= m_Report.Inequality1_GR("Inequality_Force", P, Rn / dfOmega);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusInfo);
@@ -535,7 +535,7 @@ namespace CyvaBex
 				}
 				else
 				{
-					result |= m_Report.Inequality4_GO("Inequality_Force", P, Rn / num2);
+					result |= m_Report.Inequality4_GO("Inequality_Force", P, Rn / dfOmega);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_TradStiff"], AstDocReport.ParagraphStatus.astParaStatusWarning);
@@ -548,36 +548,36 @@ namespace CyvaBex
 		private CheckState Check_ColumnWebPanelShear(double P, out double Rn)
 		{
 			CheckState result = CheckState.kOK;
-			double num = 0.9;
-			double num2 = 1.67;
+			double dfPhi = 0.9;
+			double dfOmega = 1.67;
 			Rn = 0.0;
 			// Column axial yield force A·Fy. ASD scales it by 0.6 so it stays comparable with the
 			// service-level P.
-			double num3 = m_dfColumnSectionArea * m_ColumnMaterial.Fy;
+			double dfAxialYieldForce = m_dfColumnSectionArea * m_ColumnMaterial.Fy;
 			if (m_CheckStandard == NAStandard.ASD)
 			{
-				num3 *= 0.6;
+				dfAxialYieldForce *= 0.6;
 			}
 			// While P is at most 0.4 of that force, full panel shear strength 0.6·Fy·H·tw applies.
 			// Above that it is scaled by (1.4 − P/Py). Example: P = 0.6·Py gives a factor of 0.8.
 			// At P = 1.4·Py or more the strength reaches zero or goes negative.
-			if (P < 0.4 * num3 || Utils.Equals(P, 0.4 * num3))
+			if (P < 0.4 * dfAxialYieldForce || Utils.Equals(P, 0.4 * dfAxialYieldForce))
 			{
 				Rn = 0.6 * m_ColumnMaterial.Fy * m_ColumnProfData.H * m_ColumnProfData.tw;
 			}
 			else
 			{
-				Rn = 0.6 * m_ColumnMaterial.Fy * m_ColumnProfData.H * m_ColumnProfData.tw * (1.4 - P / num3);
+				Rn = 0.6 * m_ColumnMaterial.Fy * m_ColumnProfData.H * m_ColumnProfData.tw * (1.4 - P / dfAxialYieldForce);
 			}
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
 				AddReportLine(Prompts.Instance["JCheck_LRFD_ColumnWebCripplingFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ColumnWebCripplingFormulaVals"], P, num, Rn));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ColumnWebCripplingFormulaVals"], P, dfPhi, Rn));
 				// A failure is reported as info when neither a doubler nor sloped stiffeners are
 				// set, and as a warning when one of them is.
 				if (!m_bSlopedStiff && !m_bWebDoubler)
 				{
-					result |= m_Report.Inequality1_GR("Inequality_Force", P, num * Rn);
+					result |= m_Report.Inequality1_GR("Inequality_Force", P, dfPhi * Rn);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_WedDbl_or_SlopedStiff"], AstDocReport.ParagraphStatus.astParaStatusInfo);
@@ -585,7 +585,7 @@ namespace CyvaBex
 				}
 				else
 				{
-					result |= m_Report.Inequality4_GO("Inequality_Force", P, num * Rn);
+					result |= m_Report.Inequality4_GO("Inequality_Force", P, dfPhi * Rn);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_WedDbl_or_SlopedStiff"], AstDocReport.ParagraphStatus.astParaStatusWarning);
@@ -595,10 +595,10 @@ namespace CyvaBex
 			else
 			{
 				AddReportLine(Prompts.Instance["JCheck_ASD_ColumnWebCripplingFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ColumnWebCripplingFormulaVals"], P, Rn, num2));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ColumnWebCripplingFormulaVals"], P, Rn, dfOmega));
 				if (!m_bSlopedStiff && !m_bWebDoubler)
 				{
-					result |= m_Report.Inequality1_GR("Inequality_Force", P, Rn / num2);
+					result |= m_Report.Inequality1_GR("Inequality_Force", P, Rn / dfOmega);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_WedDbl_or_SlopedStiff"], AstDocReport.ParagraphStatus.astParaStatusInfo);
@@ -606,7 +606,7 @@ namespace CyvaBex
 				}
 				else
 				{
-					result |= m_Report.Inequality4_GO("Inequality_Force", P, Rn / num2);
+					result |= m_Report.Inequality4_GO("Inequality_Force", P, Rn / dfOmega);
 					if (result == CheckState.kNotOK)
 					{
 						AddParagraph(Prompts.Instance["JRequired_WedDbl_or_SlopedStiff"], AstDocReport.ParagraphStatus.astParaStatusWarning);
@@ -639,58 +639,58 @@ namespace CyvaBex
 			AddReportLine(GenericString.Format(Prompts.Instance["Conditions_TraStiff_LocalBuckVals"], traStiff.dWidth, traStiff.dThick, traStiff.sMaterial.E, traStiff.sMaterial.Fy));
 			// Width-to-thickness limit of 0.56·√(E/Fy) for the stiffener plate.
 			result |= m_Report.Inequality1_GR("Inequality", traStiff.dWidth / traStiff.dThick, 0.56 * Math.Sqrt(traStiff.sMaterial.E / traStiff.sMaterial.Fy));
-			double num = 0.0;
+			double dfStiffenerForce = 0.0;
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
 				// Force left for the stiffener: the gap between P and the largest reduced local
 				// strength, using the same factors as the local checks (0.9, 0.9, 1.0 and 0.75, or
 				// 1.67, 1.67, 1.5 and 2.0). Math.Abs makes this positive even when P is below that
 				// strength.
-				num = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Max(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
+				dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Max(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
 			}
 			else
 			{
-				num = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Max(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
+				dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Max(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
 			}
-			double num2 = 0.0;
+			double dfStiffenerRn = 0.0;
 			// The effective stiffener length loses one corner clip, or two when bFullLen is set.
 			// The product is then taken with Fy and the thickness.
 			if (traStiff.bFullLen)
 			{
-				num2 = 1.2 * traStiff.sMaterial.Fy * (traStiff.dLength - 2.0 * traStiff.dCornerSize) * traStiff.dThick;
+				dfStiffenerRn = 1.2 * traStiff.sMaterial.Fy * (traStiff.dLength - 2.0 * traStiff.dCornerSize) * traStiff.dThick;
 			}
 			else
 			{
-				num2 = 1.2 * traStiff.sMaterial.Fy * (traStiff.dLength - 1.0 * traStiff.dCornerSize) * traStiff.dThick;
+				dfStiffenerRn = 1.2 * traStiff.sMaterial.Fy * (traStiff.dLength - 1.0 * traStiff.dCornerSize) * traStiff.dThick;
 			}
 			AddReportSection(Prompts.Instance["JCheck_ShearYieldingStrength"]);
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
 				AddReportLine(Prompts.Instance["JCheck_LRFD_ShearYield_TraStiff_Formula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ShearYield_TraStiff_Vals"], num, num2));
-				result |= m_Report.Inequality1_GR("Inequality_Force", num, 0.9 * num2);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ShearYield_TraStiff_Vals"], dfStiffenerForce, dfStiffenerRn));
+				result |= m_Report.Inequality1_GR("Inequality_Force", dfStiffenerForce, 0.9 * dfStiffenerRn);
 			}
 			else
 			{
 				AddReportLine(Prompts.Instance["JCheck_ASD_ShearYield_TraStiff_Formula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ShearYield_TraStiff_Vals"], num, num2));
-				result |= m_Report.Inequality1_GR("Inequality_Force", num, num2 / 1.67);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ShearYield_TraStiff_Vals"], dfStiffenerForce, dfStiffenerRn));
+				result |= m_Report.Inequality1_GR("Inequality_Force", dfStiffenerForce, dfStiffenerRn / 1.67);
 			}
 			// Axial capacity of the pair of stiffeners over their net width, one corner clip
 			// removed.
-			num2 = 2.0 * traStiff.sMaterial.Fy * (traStiff.dWidth - 1.0 * traStiff.dCornerSize) * traStiff.dThick;
+			dfStiffenerRn = 2.0 * traStiff.sMaterial.Fy * (traStiff.dWidth - 1.0 * traStiff.dCornerSize) * traStiff.dThick;
 			AddReportSection(Prompts.Instance["JCheck_TensionCompressionStrength"]);
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
 				AddReportLine(Prompts.Instance["JCheck_LRFD_TensionCompression_Formula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_TensionCompression_Vals"], num, num2));
-				result |= m_Report.Inequality1_GR("Inequality_Force", num, 0.9 * num2);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_TensionCompression_Vals"], dfStiffenerForce, dfStiffenerRn));
+				result |= m_Report.Inequality1_GR("Inequality_Force", dfStiffenerForce, 0.9 * dfStiffenerRn);
 			}
 			else
 			{
 				AddReportLine(Prompts.Instance["JCheck_ASD_TensionCompression_Formula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_TensionCompression_Vals"], num, num2));
-				result |= m_Report.Inequality1_GR("Inequality_Force", num, num2 / 1.67);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_TensionCompression_Vals"], dfStiffenerForce, dfStiffenerRn));
+				result |= m_Report.Inequality1_GR("Inequality_Force", dfStiffenerForce, dfStiffenerRn / 1.67);
 			}
 			return result;
 		}
@@ -700,10 +700,10 @@ namespace CyvaBex
 			CheckState checkState = CheckState.kOK;
 			// Weld throat is the leg size times cos 45° (about 0.7071), multiplied by the net weld
 			// length. Example: leg 8, net length 100 gives about 566.
-			double num = traStiff.dWeldThickFlange * Math.Cos(0.785398175) * (traStiff.dWidth - 1.0 * traStiff.dCornerSize);
+			double dfWeldThroatArea = traStiff.dWeldThickFlange * Math.Cos(0.785398175) * (traStiff.dWidth - 1.0 * traStiff.dCornerSize);
 			// Two sides per seam, at a weld stress of 0.6·FEXX. dFEXX must be set before Check,
 			// otherwise this capacity is 0.
-			double num2 = (double)(2 * traStiff.nFlangeWeldNoSeams) * num * 0.6 * dFEXX;
+			double dfWeldRn = 2 * traStiff.nFlangeWeldNoSeams * dfWeldThroatArea * 0.6 * dFEXX;
 			AddReportSection(Prompts.Instance["JCheck_WeldTensStiffFl"]);
 			checkState |= CheckMinWeldSize(traStiff.dWeldThickFlange, Math.Min(m_ColumnProfData.tf, traStiff.dThick));
 			AddReportSubSection(Prompts.Instance["JCheck_WeldStrengthCheck"]);
@@ -711,17 +711,17 @@ namespace CyvaBex
 			{
 				// The required force for the tension-side flange weld comes from the stiffener
 				// yield capacity, not from P.
-				double num3 = 1.5 * (traStiff.dWidth - 1.0 * traStiff.dCornerSize) * traStiff.dThick * traStiff.sMaterial.Fy;
+				double dfTensionWeldForce = 1.5 * (traStiff.dWidth - 1.0 * traStiff.dCornerSize) * traStiff.dThick * traStiff.sMaterial.Fy;
 				AddReportLine(Prompts.Instance["JCheck_LRFD_WeldTensStiffFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldTensStiffVals"], num3, num2));
-				checkState |= m_Report.Inequality1_GR("Inequality_Force", num3, num2 * 0.75);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldTensStiffVals"], dfTensionWeldForce, dfWeldRn));
+				checkState |= m_Report.Inequality1_GR("Inequality_Force", dfTensionWeldForce, dfWeldRn * 0.75);
 			}
 			else
 			{
-				double num4 = 2.0 * (traStiff.dWidth - 1.0 * traStiff.dCornerSize) * traStiff.dThick * traStiff.sMaterial.Fy / 1.67;
+				double dfTensionWeldForce = 2.0 * (traStiff.dWidth - 1.0 * traStiff.dCornerSize) * traStiff.dThick * traStiff.sMaterial.Fy / 1.67;
 				AddReportLine(Prompts.Instance["JCheck_ASD_WeldTensStiffFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldTensStiffVals"], num4, num2));
-				checkState |= m_Report.Inequality1_GR("Inequality_Force", num4, num2 / 2.0);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldTensStiffVals"], dfTensionWeldForce, dfWeldRn));
+				checkState |= m_Report.Inequality1_GR("Inequality_Force", dfTensionWeldForce, dfWeldRn / 2.0);
 			}
 			AddReportSection(Prompts.Instance["JCheck_WeldCompStiffFl"]);
 			checkState |= CheckMinWeldSize(traStiff.dWeldThickFlange, Math.Min(m_ColumnProfData.tf, traStiff.dThick));
@@ -730,73 +730,72 @@ namespace CyvaBex
 			{
 				// The compression-side flange weld is sized for the same leftover force used in
 				// Check_TraStiff.
-				double num5 = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Max(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
+				double dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Max(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
 				AddReportLine(Prompts.Instance["JCheck_LRFD_WeldCompStiffFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldCompStiffFormulaVals"], num5, num2));
-				checkState |= m_Report.Inequality1_GR("Inequality_Force", num5, num2 * 0.75);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldCompStiffFormulaVals"], dfStiffenerForce, dfWeldRn));
+				checkState |= m_Report.Inequality1_GR("Inequality_Force", dfStiffenerForce, dfWeldRn * 0.75);
 			}
 			else
 			{
-				double num6 = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Max(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
+				double dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Max(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
 				AddReportLine(Prompts.Instance["JCheck_ASD_WeldCompStiffFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldCompStiffFormulaVals"], num6, num2));
-				checkState |= m_Report.Inequality1_GR("Inequality_Force", num6, num2 / 2.0);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldCompStiffFormulaVals"], dfStiffenerForce, dfWeldRn));
+				checkState |= m_Report.Inequality1_GR("Inequality_Force", dfStiffenerForce, dfWeldRn / 2.0);
 			}
 			AddReportSection(Prompts.Instance["JCheck_WeldTraStiffWeb"]);
 			checkState |= CheckMinWeldSize(traStiff.dWeldThickWeb, Math.Min(m_ColumnProfData.tw, traStiff.dThick));
-			double num7 = 0.0;
+			double dfReductionFactor = 0.0;
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
-				num7 = 0.9;
+				dfReductionFactor = 0.9;
 			}
 			else
 			{
-				num7 = 0.5;
+				dfReductionFactor = 0.5;
 			}
-			// num9 is the stiffener's axial capacity over the width. num8 is then cut to the
-			// full-length net width, so num10 is its shear capacity using 0.6·Fy.
-			double num8 = (traStiff.dWidth - traStiff.dCornerSize) * traStiff.dThick;
-			double num9 = num7 * 2.0 * num8 * traStiff.sMaterial.Fy;
+			// dfStiffenerAxialRn is the stiffener's axial capacity over the width. dfStiffenerArea is then
+			// cut to the full-length net width, so dfStiffenerShearRn is its shear capacity using 0.6·Fy.
+			double dfStiffenerArea = (traStiff.dWidth - traStiff.dCornerSize) * traStiff.dThick;
+			double dfStiffenerAxialRn = dfReductionFactor * 2.0 * dfStiffenerArea * traStiff.sMaterial.Fy;
 			if (traStiff.bFullLen)
 			{
-				num8 = (traStiff.dWidth - 2.0 * traStiff.dCornerSize) * traStiff.dThick;
+				dfStiffenerArea = (traStiff.dWidth - 2.0 * traStiff.dCornerSize) * traStiff.dThick;
 			}
-			double num10 = num7 * 2.0 * num8 * traStiff.sMaterial.Fy * 0.6;
-			double num11 = dRn_web_shear;
+			double dfStiffenerShearRn = dfReductionFactor * 2.0 * dfStiffenerArea * traStiff.sMaterial.Fy * 0.6;
 			// double.MaxValue keeps the doubler term from limiting the Min below when no doubler
 			// is set.
-			double num12 = double.MaxValue;
+			double dfDoublerShearRn = double.MaxValue;
 			if (m_bWebDoubler)
 			{
-				num12 = num7 * (double)webDbl.nNoStiff * 0.6 * webDbl.sMaterial.Fy * webDbl.dLength * webDbl.dThick;
+				dfDoublerShearRn = dfReductionFactor * webDbl.nNoStiff * 0.6 * webDbl.sMaterial.Fy * webDbl.dLength * webDbl.dThick;
 			}
 			if (traStiff.bFullLen)
 			{
-				num = traStiff.dWeldThickWeb * Math.Cos(0.785398175) * (traStiff.dLength - 2.0 * traStiff.dCornerSize);
+				dfWeldThroatArea = traStiff.dWeldThickWeb * Math.Cos(0.785398175) * (traStiff.dLength - 2.0 * traStiff.dCornerSize);
 			}
 			else
 			{
-				num = traStiff.dWeldThickWeb * Math.Cos(0.785398175) * (traStiff.dLength - traStiff.dCornerSize);
+				dfWeldThroatArea = traStiff.dWeldThickWeb * Math.Cos(0.785398175) * (traStiff.dLength - traStiff.dCornerSize);
 			}
-			num2 = (double)(2 * traStiff.nWebWeldNoSeams) * num * 0.6 * dFEXX;
+			dfWeldRn = 2 * traStiff.nWebWeldNoSeams * dfWeldThroatArea * 0.6 * dFEXX;
 			AddReportSubSection(Prompts.Instance["JCheck_WeldStrengthCheck"]);
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
-				double num13 = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Max(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
+				double dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Max(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
 				// The web weld is sized for the smallest of the leftover force, the stiffener
 				// axial and shear capacities, the panel shear Rn and the doubler shear.
-				double a = Math.Min(Math.Min(Math.Min(num13, num9), Math.Min(num10, num11)), num12);
+				double dfWebWeldForce = Math.Min(Math.Min(Math.Min(dfStiffenerForce, dfStiffenerAxialRn), Math.Min(dfStiffenerShearRn, dRn_web_shear)), dfDoublerShearRn);
 				AddReportLine(Prompts.Instance["JCheck_LRFD_WeldTraStiffWebFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldTraStiffWebVals"], a, num2));
-				checkState |= m_Report.Inequality1_GR("Inequality_Force", a, num2 * 0.75);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldTraStiffWebVals"], dfWebWeldForce, dfWeldRn));
+				checkState |= m_Report.Inequality1_GR("Inequality_Force", dfWebWeldForce, dfWeldRn * 0.75);
 			}
 			else
 			{
-				double num14 = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Max(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
-				double a2 = Math.Min(Math.Min(Math.Min(num14, num9), Math.Min(num10, num11)), num12);
+				double dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Max(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
+				double dfWebWeldForce = Math.Min(Math.Min(Math.Min(dfStiffenerForce, dfStiffenerAxialRn), Math.Min(dfStiffenerShearRn, dRn_web_shear)), dfDoublerShearRn);
 				AddReportLine(Prompts.Instance["JCheck_ASD_WeldTraStiffWebFormula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldTraStiffWebVals"], a2, num2));
-				checkState |= m_Report.Inequality1_GR("Inequality_Force", a2, num2 / 2.0);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldTraStiffWebVals"], dfWebWeldForce, dfWeldRn));
+				checkState |= m_Report.Inequality1_GR("Inequality_Force", dfWebWeldForce, dfWeldRn / 2.0);
 			}
 			return checkState;
 		}
@@ -821,47 +820,47 @@ namespace CyvaBex
 			}
 			AddReportSection(Prompts.Instance["JCheck_ShearYieldingStrength_exCols"]);
 			// Shear yield capacity of all doublers together: count × 0.6·Fy·t·L.
-			double num = (double)webDbl.nNoStiff * 0.6 * webDbl.sMaterial.Fy * webDbl.dThick * webDbl.dLength;
+			double dfDoublerRn = webDbl.nNoStiff * 0.6 * webDbl.sMaterial.Fy * webDbl.dThick * webDbl.dLength;
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
 				// The doubler must carry the gap between P and the reduced panel shear strength.
-				double num2 = Math.Abs(P - dRn_web_shear * 0.9);
+				double dfPanelShearExcess = Math.Abs(P - dRn_web_shear * 0.9);
 				AddReportLine(Prompts.Instance["JCheck_LRFD_ShearYield_WebDbl_Formula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ShearYield_WebDbl_Vals"], num2, num));
-				checkState |= m_Report.Inequality1_GR("Inequality_Force", num2, 0.9 * num);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_ShearYield_WebDbl_Vals"], dfPanelShearExcess, dfDoublerRn));
+				checkState |= m_Report.Inequality1_GR("Inequality_Force", dfPanelShearExcess, 0.9 * dfDoublerRn);
 			}
 			else
 			{
-				double num3 = Math.Abs(P - dRn_web_shear / 1.67);
+				double dfPanelShearExcess = Math.Abs(P - dRn_web_shear / 1.67);
 				AddReportLine(Prompts.Instance["JCheck_ASD_ShearYield_WebDbl_Formula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ShearYield_WebDbl_Vals"], num3, num));
-				checkState |= m_Report.Inequality1_GR("Inequality_Force", num3, num / 1.67);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_ShearYield_WebDbl_Vals"], dfPanelShearExcess, dfDoublerRn));
+				checkState |= m_Report.Inequality1_GR("Inequality_Force", dfPanelShearExcess, dfDoublerRn / 1.67);
 			}
-			double num4 = 0.0;
+			double dfStiffenerForce = 0.0;
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
-				num4 = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Max(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
+				dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Max(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
 			}
 			else
 			{
-				num4 = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Max(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
+				dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Max(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
 			}
 			// The extra shear check for the stiffener force runs only with transverse stiffeners,
 			// a nonzero leftover force and a positive top offset.
-			if (m_bTransverseStiff && num4 > 0.0 && webDbl.dTopOffset > 0.0)
+			if (m_bTransverseStiff && dfStiffenerForce > 0.0 && webDbl.dTopOffset > 0.0)
 			{
 				AddReportSection(Prompts.Instance["JCheck_ShearYieldingStrength_shearF"]);
 				if (m_CheckStandard == NAStandard.LRFD)
 				{
 					AddReportLine(Prompts.Instance["JCheck_LRFD_TensionCompression_Formula"]);
-					AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_TensionCompression_Vals"], num4, num));
-					checkState |= m_Report.Inequality1_GR("Inequality_Force", num4, 0.9 * num);
+					AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_TensionCompression_Vals"], dfStiffenerForce, dfDoublerRn));
+					checkState |= m_Report.Inequality1_GR("Inequality_Force", dfStiffenerForce, 0.9 * dfDoublerRn);
 				}
 				else
 				{
 					AddReportLine(Prompts.Instance["JCheck_ASD_TensionCompression_Formula"]);
-					AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_TensionCompression_Vals"], num4, num));
-					checkState |= m_Report.Inequality1_GR("Inequality_Force", num4, num / 1.67);
+					AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_TensionCompression_Vals"], dfStiffenerForce, dfDoublerRn));
+					checkState |= m_Report.Inequality1_GR("Inequality_Force", dfStiffenerForce, dfDoublerRn / 1.67);
 				}
 			}
 			AddChapter(Prompts.Instance["JCheck_WeldWebDbl"]);
@@ -870,22 +869,22 @@ namespace CyvaBex
 			AddReportSection(Prompts.Instance["JCheck_WeldStrengthCheck"]);
 			// Doubler weld throat along the doubler height, leg × cos 45°. Its capacity scales
 			// with both the number of seams and the number of doublers.
-			double num5 = webDbl.dWeldThick * Math.Cos(0.785398175) * webDbl.dHeight;
-			double num6 = 0.6 * dFEXX;
-			num = (double)webDbl.nNoSeams * (double)webDbl.nNoStiff * num5 * num6;
+			double dfWeldThroatArea = webDbl.dWeldThick * Math.Cos(0.785398175) * webDbl.dHeight;
+			double dfWeldStress = 0.6 * dFEXX;
+			dfDoublerRn = (double)webDbl.nNoSeams * webDbl.nNoStiff * dfWeldThroatArea * dfWeldStress;
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
-				double num7 = Math.Abs(P - dRn_web_shear * 0.75);
+				double dfPanelShearExcess = Math.Abs(P - dRn_web_shear * 0.75);
 				AddReportLine(Prompts.Instance["JCheck_LRFD_WeldWebDbl_Formula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldWebDbl_Vals"], num7, num));
-				checkState |= m_Report.Inequality1_GR("Inequality_Force", num7, 0.75 * num);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldWebDbl_Vals"], dfPanelShearExcess, dfDoublerRn));
+				checkState |= m_Report.Inequality1_GR("Inequality_Force", dfPanelShearExcess, 0.75 * dfDoublerRn);
 			}
 			else
 			{
-				double num8 = Math.Abs(P - dRn_web_shear / 2.0);
+				double dfPanelShearExcess = Math.Abs(P - dRn_web_shear / 2.0);
 				AddReportLine(Prompts.Instance["JCheck_ASD_WeldWebDbl_Formula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldWebDbl_Vals"], num8, num));
-				checkState |= m_Report.Inequality1_GR("Inequality_Force", num8, num / 2.0);
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldWebDbl_Vals"], dfPanelShearExcess, dfDoublerRn));
+				checkState |= m_Report.Inequality1_GR("Inequality_Force", dfPanelShearExcess, dfDoublerRn / 2.0);
 			}
 			return checkState;
 		}
@@ -893,48 +892,48 @@ namespace CyvaBex
 		private CheckState Check_SlopedStiff(double P)
 		{
 			CheckState result = CheckState.kOK;
-			double num = 0.0;
+			double dfCriticalStress = 0.0;
 			// Radius of gyration of a rectangular plate about its thin axis, t/√12. Example: t 12
 			// gives r ≈ 3.464, so L 200 gives L/r ≈ 57.7.
-			double num2 = slopStiff.dThick / Math.Sqrt(12.0);
-			double num3 = slopStiff.dLength / num2;
+			double dfGyrationRadius = slopStiff.dThick / Math.Sqrt(12.0);
+			double dfSlenderness = slopStiff.dLength / dfGyrationRadius;
 			// At L/r of 25 or less the plate reaches Fy with no buckling reduction.
-			if (num3 < 25.0 || Math.Abs(num3 - 25.0) < 1E-06)
+			if (dfSlenderness < 25.0 || Math.Abs(dfSlenderness - 25.0) < 1E-06)
 			{
-				num = slopStiff.sMaterial.Fy;
+				dfCriticalStress = slopStiff.sMaterial.Fy;
 			}
 			else
 			{
 				// Above that, the stress is inelastic 0.658^(Fy/Fe)·Fy up to a slenderness of
 				// 4.71·√(E/Fy), and elastic 0.877·Fe beyond, where Fe = π²E/(L/r)².
-				double num4 = 4.71 * Math.Sqrt(slopStiff.sMaterial.E / slopStiff.sMaterial.Fy);
-				double num5 = Math.Pow(3.1415927, 2.0) * slopStiff.sMaterial.E / (num3 * num3);
-				if (num3 < num4 || Math.Abs(num3 - num4) < 1E-06)
+				double dfSlendernessLimit = 4.71 * Math.Sqrt(slopStiff.sMaterial.E / slopStiff.sMaterial.Fy);
+				double dfFe = Math.Pow(3.1415927, 2.0) * slopStiff.sMaterial.E / (dfSlenderness * dfSlenderness);
+				if (dfSlenderness < dfSlendernessLimit || Math.Abs(dfSlenderness - dfSlendernessLimit) < 1E-06)
 				{
-					num = Math.Pow(0.658, slopStiff.sMaterial.Fy / num5) * slopStiff.sMaterial.Fy;
+					dfCriticalStress = Math.Pow(0.658, slopStiff.sMaterial.Fy / dfFe) * slopStiff.sMaterial.Fy;
 				}
 				else
 				{
-					num = 0.877 * num5;
+					dfCriticalStress = 0.877 * dfFe;
 				}
 			}
 			// Two stiffeners times the critical stress times the plate area. Only the horizontal
 			// part, cos α, counts against the panel shear excess.
-			double num6 = 2.0 * num * (slopStiff.dWidth * slopStiff.dThick);
+			double dfStiffenerRn = 2.0 * dfCriticalStress * (slopStiff.dWidth * slopStiff.dThick);
 			AddReportSection(Prompts.Instance["JCheck_TensionCompressionStrength"]);
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
-				double num7 = Math.Abs(P - dRn_web_shear * 0.9);
+				double dfPanelShearExcess = Math.Abs(P - dRn_web_shear * 0.9);
 				AddReportLine(Prompts.Instance["JCheck_LRFD_SlopStiff_Fromula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_SlopStiff_Vals"], num7, num6, Math.Cos(slopStiff.dAlpha)));
-				result |= m_Report.Inequality1_GR("Inequality_Force", num7, 0.9 * num6 * Math.Cos(slopStiff.dAlpha));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_SlopStiff_Vals"], dfPanelShearExcess, dfStiffenerRn, Math.Cos(slopStiff.dAlpha)));
+				result |= m_Report.Inequality1_GR("Inequality_Force", dfPanelShearExcess, 0.9 * dfStiffenerRn * Math.Cos(slopStiff.dAlpha));
 			}
 			else
 			{
-				double num8 = Math.Abs(P - dRn_web_shear / 1.67);
+				double dfPanelShearExcess = Math.Abs(P - dRn_web_shear / 1.67);
 				AddReportLine(Prompts.Instance["JCheck_ASD_SlopStiff_Fromula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_SlopStiff_Vals"], num8, num6, Math.Cos(slopStiff.dAlpha)));
-				result |= m_Report.Inequality1_GR("Inequality_Force", num8, num6 / 1.67 * Math.Cos(slopStiff.dAlpha));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_SlopStiff_Vals"], dfPanelShearExcess, dfStiffenerRn, Math.Cos(slopStiff.dAlpha)));
+				result |= m_Report.Inequality1_GR("Inequality_Force", dfPanelShearExcess, dfStiffenerRn / 1.67 * Math.Cos(slopStiff.dAlpha));
 			}
 			AddChapter(Prompts.Instance["JCheck_WeldSlopedStiff"]);
 			AddReportSection(Prompts.Instance["JCheck_WeldSlopStiff_ColFlange"]);
@@ -942,49 +941,49 @@ namespace CyvaBex
 			AddReportSubSection(Prompts.Instance["JCheck_WeldStrengthCheck"]);
 			// The flange weld runs along the width minus one corner clip. The web weld below runs
 			// along the length, minus two clips when bFullLen is set.
-			double num9 = slopStiff.dWeldThick * Math.Cos(0.785398175) * (slopStiff.dWidth - slopStiff.dCornerSize);
-			double num10 = 0.6 * dFEXX;
-			num6 = (double)slopStiff.nNoStiff * (double)slopStiff.nNoSeams * num9 * num10;
+			double dfWeldThroatArea = slopStiff.dWeldThick * Math.Cos(0.785398175) * (slopStiff.dWidth - slopStiff.dCornerSize);
+			double dfWeldStress = 0.6 * dFEXX;
+			dfStiffenerRn = (double)slopStiff.nNoStiff * slopStiff.nNoSeams * dfWeldThroatArea * dfWeldStress;
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
-				double num11 = Math.Abs(P - dRn_web_shear * 0.9);
+				double dfPanelShearExcess = Math.Abs(P - dRn_web_shear * 0.9);
 				AddReportLine(Prompts.Instance["JCheck_LRFD_WeldSlopStiff_Fromula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldSlopStiff_Vals"], num11, num6, Math.Cos(slopStiff.dAlpha)));
-				result |= m_Report.Inequality1_GR("Inequality_Force", num11, 0.75 * num6 * Math.Cos(slopStiff.dAlpha));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldSlopStiff_Vals"], dfPanelShearExcess, dfStiffenerRn, Math.Cos(slopStiff.dAlpha)));
+				result |= m_Report.Inequality1_GR("Inequality_Force", dfPanelShearExcess, 0.75 * dfStiffenerRn * Math.Cos(slopStiff.dAlpha));
 			}
 			else
 			{
-				double num12 = Math.Abs(P - dRn_web_shear / 1.67);
+				double dfPanelShearExcess = Math.Abs(P - dRn_web_shear / 1.67);
 				AddReportLine(Prompts.Instance["JCheck_ASD_WeldSlopStiff_Fromula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldSlopStiff_Vals"], num12, num6, Math.Cos(slopStiff.dAlpha)));
-				result |= m_Report.Inequality1_GR("Inequality_Force", num12, num6 / 2.0 * Math.Cos(slopStiff.dAlpha));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldSlopStiff_Vals"], dfPanelShearExcess, dfStiffenerRn, Math.Cos(slopStiff.dAlpha)));
+				result |= m_Report.Inequality1_GR("Inequality_Force", dfPanelShearExcess, dfStiffenerRn / 2.0 * Math.Cos(slopStiff.dAlpha));
 			}
 			AddReportSection(Prompts.Instance["JCheck_WeldSlopStiff_ColWeb"]);
 			result |= CheckMinWeldSize(slopStiff.dWeldThick, Math.Min(slopStiff.dThick, m_ColumnProfData.tw));
 			if (slopStiff.bFullLen)
 			{
-				num9 = slopStiff.dWeldThick * Math.Cos(0.785398175) * (slopStiff.dLength - 2.0 * slopStiff.dCornerSize);
+				dfWeldThroatArea = slopStiff.dWeldThick * Math.Cos(0.785398175) * (slopStiff.dLength - 2.0 * slopStiff.dCornerSize);
 			}
 			else
 			{
-				num9 = slopStiff.dWeldThick * Math.Cos(0.785398175) * (slopStiff.dLength - slopStiff.dCornerSize);
+				dfWeldThroatArea = slopStiff.dWeldThick * Math.Cos(0.785398175) * (slopStiff.dLength - slopStiff.dCornerSize);
 			}
 			AddReportSubSection(Prompts.Instance["JCheck_WeldStrengthCheck"]);
-			num10 = 0.6 * dFEXX;
-			num6 = (double)slopStiff.nNoStiff * (double)slopStiff.nNoSeams * num9 * num10;
+			dfWeldStress = 0.6 * dFEXX;
+			dfStiffenerRn = (double)slopStiff.nNoStiff * slopStiff.nNoSeams * dfWeldThroatArea * dfWeldStress;
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
-				double num13 = Math.Abs(P - dRn_web_shear * 0.9);
+				double dfPanelShearExcess = Math.Abs(P - dRn_web_shear * 0.9);
 				AddReportLine(Prompts.Instance["JCheck_LRFD_WeldSlopStiff_Fromula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldSlopStiff_Vals"], num13, num6, Math.Cos(slopStiff.dAlpha)));
-				result |= m_Report.Inequality1_GR("Inequality_Force", num13, 0.75 * num6 * Math.Cos(slopStiff.dAlpha));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldSlopStiff_Vals"], dfPanelShearExcess, dfStiffenerRn, Math.Cos(slopStiff.dAlpha)));
+				result |= m_Report.Inequality1_GR("Inequality_Force", dfPanelShearExcess, 0.75 * dfStiffenerRn * Math.Cos(slopStiff.dAlpha));
 			}
 			else
 			{
-				double num14 = Math.Abs(P - dRn_web_shear / 1.67);
+				double dfPanelShearExcess = Math.Abs(P - dRn_web_shear / 1.67);
 				AddReportLine(Prompts.Instance["JCheck_ASD_WeldSlopStiff_Fromula"]);
-				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldSlopStiff_Vals"], num14, num6, Math.Cos(slopStiff.dAlpha)));
-				result |= m_Report.Inequality1_GR("Inequality_Force", num14, num6 / 2.0 * Math.Cos(slopStiff.dAlpha));
+				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldSlopStiff_Vals"], dfPanelShearExcess, dfStiffenerRn, Math.Cos(slopStiff.dAlpha)));
+				result |= m_Report.Inequality1_GR("Inequality_Force", dfPanelShearExcess, dfStiffenerRn / 2.0 * Math.Cos(slopStiff.dAlpha));
 			}
 			return result;
 		}
@@ -1006,44 +1005,44 @@ namespace CyvaBex
 			{
 				AddReportSubSection(Prompts.Instance["JCheck_MinimumWeldSize"]);
 			}
-			double num = 0.0;
+			double dfMinWeldSize = 0.0;
 			if (m_bMMChecking)
 			{
 				if (dConnObjsMinThick <= 6.0)
 				{
-					num = 3.0;
+					dfMinWeldSize = 3.0;
 				}
 				else if (dConnObjsMinThick <= 13.0)
 				{
-					num = 5.0;
+					dfMinWeldSize = 5.0;
 				}
 				else if (dConnObjsMinThick <= 19.0)
 				{
-					num = 6.0;
+					dfMinWeldSize = 6.0;
 				}
 				else
 				{
-					num = 8.0;
+					dfMinWeldSize = 8.0;
 				}
 			}
 			else if (dConnObjsMinThick <= 6.35)
 			{
-				num = 3.175;
+				dfMinWeldSize = 3.175;
 			}
 			else if (dConnObjsMinThick <= 12.7)
 			{
-				num = 4.762499999999999;
+				dfMinWeldSize = 4.762499999999999;
 			}
 			else if (dConnObjsMinThick <= 19.049999999999997)
 			{
-				num = 6.35;
+				dfMinWeldSize = 6.35;
 			}
 			else
 			{
-				num = 7.9375;
+				dfMinWeldSize = 7.9375;
 			}
 			AddReportLine(Prompts.Instance["JCheck_MinimumWeldSize_Formula"]);
-			result |= m_Report.Inequality1_GR("Inequality_Distance", num, dWeldThick);
+			result |= m_Report.Inequality1_GR("Inequality_Distance", dfMinWeldSize, dWeldThick);
 			return result;
 		}
 
@@ -1055,17 +1054,17 @@ namespace CyvaBex
 		{
 			CheckState result = CheckState.kOK;
 			AddReportSection(Prompts.Instance["JCheck_MaximumWeldSize"]);
-			double num = 0.0;
+			double dfMaxWeldSize = 0.0;
 			if (m_bMMChecking)
 			{
-				num = dConnObjThick - 2.0;
+				dfMaxWeldSize = dConnObjThick - 2.0;
 			}
 			else
 			{
-				num = dConnObjThick - 1.5875;
+				dfMaxWeldSize = dConnObjThick - 1.5875;
 			}
 			AddReportLine(Prompts.Instance["JCheck_MaximumWeldSize_Formula"]);
-			result |= m_Report.Inequality1_GR("Inequality_Distance", dWeldThick, num);
+			result |= m_Report.Inequality1_GR("Inequality_Distance", dWeldThick, dfMaxWeldSize);
 			return result;
 		}
 	}

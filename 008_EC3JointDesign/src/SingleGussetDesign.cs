@@ -1551,9 +1551,9 @@ namespace EC3JointDesign
             }
             IVector3d vecBeamDirection = ptEndEnd.Subtract(ptEndStart);
             vecBeamDirection.Normalize();
-            bool flag = csMainBeamCutStartZAxis.IsParallelWith(vecBeamDirection);
+            bool bIsParallel = csMainBeamCutStartZAxis.IsParallelWith(vecBeamDirection);
             IVector3d vecNormAtAngle;				//vector normal to the surface at the angle
-            if (flag != true)
+            if (bIsParallel != true)
                 vecNormAtAngle = csMainBeamCutStartZAxis.CrossProduct(vecBeamDirection);
             else
                 return;

@@ -336,11 +336,11 @@ namespace CyvaBex
                 // normal to testvec. The nearer one along dir is used.
                 refPlane.CreateFromPointAndNormal(cenpt, cbeam.PhysicalCSMid.XAxis);
                 
-                bool flag;
-                Utils.isMainBeamRotated(cbeam, mbeam, out flag, true);
+                bool bIsMainBeamRotated;
+                Utils.isMainBeamRotated(cbeam, mbeam, out bIsMainBeamRotated, true);
                 AstSTEELAUTOMATIONLib.IPoint3d pt1 = null, pt2 = null;
                 AstSTEELAUTOMATIONLib.IPoint3dArray intPtArr = (AstSTEELAUTOMATIONLib.IPoint3dArray)new DSCGEOMCOMLib.Point3dArrayClass();
-                if (flag)
+                if (bIsMainBeamRotated)
                 {
                     AstSTEELAUTOMATIONLib.IVector3d norm = null;
                     cbeam.getRefAxisWCS(eProfRefAxis.PROFREF_TOP_CENTER, ref pt1, ref norm);

@@ -2427,21 +2427,21 @@ namespace CyvaBex
             if (bUsedForChecking) {
                 string PlMat1 = Utils.getDefaultSTR("C300_Material");
                 string PlMat2 = Utils.getDefaultSTR("C300_Material");
-                int num = 0;
+                int nPlatesFound = 0;
                 // The plate materials are taken from the created parts with roles "Endplate" and
                 // "Endplate#1". The loop stops once both are found, and the default plate material
                 // is kept for any role that is missing.
                 for (int i = 0; i < m_joint.CreatedObjects.Count; i++) {
                     if (((IRole)m_joint.CreatedObjects[i].RoleObject).Name.ToString() == "Endplate") {
                         PlMat1 = ((IEqualPartObject)m_joint.CreatedObjects[i]).Material.ToString();
-                        ++num;
+                        ++nPlatesFound;
                     } else {
                         if (((IRole)m_joint.CreatedObjects[i].RoleObject).Name.ToString() == "Endplate#1") {
                             PlMat2 = ((IEqualPartObject)m_joint.CreatedObjects[i]).Material.ToString();
-                            ++num;
+                            ++nPlatesFound;
                         }
                     }
-                    if (2 == num) {
+                    if (2 == nPlatesFound) {
                         break;
                     }
                 }

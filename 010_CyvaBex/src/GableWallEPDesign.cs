@@ -1848,17 +1848,17 @@ namespace CyvaBex
             // Capacities go into the first chapter. Values that are zero or negative are left out.
             Report.Chapter[0].AddSection(Prompts.Instance["ConnectionCapacity_Title"]);
 
-            string text;
+            string sCapacityLine;
             if ((Report.ConnectionCapacity.MaxP > 0.0) && !Utils.Equals(Report.ConnectionCapacity.MaxP, 0.0))
             {
-                text = GenericString.Format(Prompts.Instance["ConnectionCapacity_MaxP"], Report.ConnectionCapacity.MaxP, Report.ConnectionCapacity.ChapterNameForMaxP);
-                Report.Chapter[0].Section[Report.Chapter[0].Section.Length - 1].AddParagraph(text, AstDocReport.ParagraphStatus.PS_Normal);
+                sCapacityLine = GenericString.Format(Prompts.Instance["ConnectionCapacity_MaxP"], Report.ConnectionCapacity.MaxP, Report.ConnectionCapacity.ChapterNameForMaxP);
+                Report.Chapter[0].Section[Report.Chapter[0].Section.Length - 1].AddParagraph(sCapacityLine, AstDocReport.ParagraphStatus.PS_Normal);
             }
 
             if ((Report.ConnectionCapacity.MaxV > 0.0) && !Utils.Equals(Report.ConnectionCapacity.MaxV, 0.0))
             {
-                text = GenericString.Format(Prompts.Instance["ConnectionCapacity_MaxV"], Report.ConnectionCapacity.MaxV, Report.ConnectionCapacity.ChapterNameForMaxV);
-                Report.Chapter[0].Section[Report.Chapter[0].Section.Length - 1].AddParagraph(text, AstDocReport.ParagraphStatus.PS_Normal);
+                sCapacityLine = GenericString.Format(Prompts.Instance["ConnectionCapacity_MaxV"], Report.ConnectionCapacity.MaxV, Report.ConnectionCapacity.ChapterNameForMaxV);
+                Report.Chapter[0].Section[Report.Chapter[0].Section.Length - 1].AddParagraph(sCapacityLine, AstDocReport.ParagraphStatus.PS_Normal);
             }
         }
         #endregion

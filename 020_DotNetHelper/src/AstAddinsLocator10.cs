@@ -32,16 +32,16 @@ namespace DotNetHelper
 
             // Registry.LocalMachine.ToString() yields the hive name, so the full key reads like
             // "HKEY_LOCAL_MACHINE\<base>\Environment"; a missing key or value gives null.
-            string text1 = (string) Registry.GetValue(strRegKey, s_RegValueName, null);
+            string strAddinsPaths = (string) Registry.GetValue(strRegKey, s_RegValueName, null);
 
             // See if the extension is Configured via registry.
-            if (text1 != null && text1 != "")
+            if (strAddinsPaths != null && strAddinsPaths != "")
             {
                 int start = 0;
                 int i = 0;
-                int textLength = text1.Length;
+                int textLength = strAddinsPaths.Length;
 
-                i = text1.IndexOf(';', start);
+                i = strAddinsPaths.IndexOf(';', start);
                 if (i == -1)
                     i = textLength;
 
@@ -49,7 +49,7 @@ namespace DotNetHelper
                 // ends parsing without adding an empty path.
                 while (i - start > 0)
                 {
-                    string addinsDir = text1.Substring(start, i - start);
+                    string addinsDir = strAddinsPaths.Substring(start, i - start);
                     m_paths.Add(addinsDir);
 
                     start = i + 1;
@@ -58,9 +58,9 @@ namespace DotNetHelper
                     if (start > textLength - 1)
                         break;
 
-                    i = text1.IndexOf(';', start);
+                    i = strAddinsPaths.IndexOf(';', start);
                     if (i == -1)
-                        i = text1.Length;
+                        i = strAddinsPaths.Length;
                 }
 
                 // this handler wires the paths

@@ -51,19 +51,19 @@ Partial Public Class ZenreNiaRoofAntiSag
         Dim PurlinaxisObj As New Axis
         PurlinaxisObj.Direction.setFrom(ProCS.YAxis)
         PurlinaxisObj.Origin.setFrom(HolePointOnPurlin)
-        Dim flag As Boolean = False
+        Dim HitsPurlin As Boolean = False
         Dim Refpoint As New Point3d
-        flag = PurlinaxisObj.IntersectWithBeam(Purlins.Item(m_PurlinCount), Refpoint, AstSTEELAUTOMATIONLib.eBodyContext.eARBITRARY, True, False)
+        HitsPurlin = PurlinaxisObj.IntersectWithBeam(Purlins.Item(m_PurlinCount), Refpoint, AstSTEELAUTOMATIONLib.eBodyContext.eARBITRARY, True, False)
         ' If the line misses a purlin, the rule is cancelled rather than placing a strut in open
         ' space.
-        If flag = False Then Throw New CancelRuleException
+        If HitsPurlin = False Then Throw New CancelRuleException
         HolePointOnPurlin.setFrom(Refpoint)
 
         Dim Side As Integer = 1
         ' Steeper roofs swap which gauge line each strut end uses.
         If RoofSlope > 15 Then Side = -1
-        flag = PurlinaxisObj.IntersectWithBeam(Purlins.Item(m_PurlinCount + 1), Refpoint, AstSTEELAUTOMATIONLib.eBodyContext.eARBITRARY, True, False)
-        If flag = False Then Throw New CancelRuleException
+        HitsPurlin = PurlinaxisObj.IntersectWithBeam(Purlins.Item(m_PurlinCount + 1), Refpoint, AstSTEELAUTOMATIONLib.eBodyContext.eARBITRARY, True, False)
+        If HitsPurlin = False Then Throw New CancelRuleException
         ForPurlin2.setFrom(Refpoint)
 
         RestrainedStrutEP1 = New Point3d

@@ -569,8 +569,8 @@ Public Class ZenreNiaRoofApexTie
         Dim BottomObj1Bolt2 As Bolt
         Dim BottomObj1Bolt3 As Bolt
         Dim resultObjects2 As AstObjectsArr
-        Dim Obj1 As StraightBeam
-        Dim Obj2 As StraightBeam
+        Dim Cleat1 As StraightBeam
+        Dim Cleat2 As StraightBeam
         Dim ApexTieWidth As Double
         Dim l_bpoint As Point3d
         Dim l_bpoint1 As Point3d
@@ -637,20 +637,20 @@ Public Class ZenreNiaRoofApexTie
 
         ' Mirroring swaps start and end, reversing the cleat's run.
         If Me.MirrorApexTie Then
-            Obj1 = Me.ThisJoint.CreateStraightBeam(Me.m_ApexStrutData.BottomCleatClassName, Me.m_ApexStrutData.BottomCleatSectionName, Me.m_ApexTieCleatRole, Op2Point4, Op1Point1, locSys)
+            Cleat1 = Me.ThisJoint.CreateStraightBeam(Me.m_ApexStrutData.BottomCleatClassName, Me.m_ApexStrutData.BottomCleatSectionName, Me.m_ApexTieCleatRole, Op2Point4, Op1Point1, locSys)
         Else
-            Obj1 = Me.ThisJoint.CreateStraightBeam(Me.m_ApexStrutData.BottomCleatClassName, Me.m_ApexStrutData.BottomCleatSectionName, Me.m_ApexTieCleatRole, Op1Point1, Op2Point4, locSys)
+            Cleat1 = Me.ThisJoint.CreateStraightBeam(Me.m_ApexStrutData.BottomCleatClassName, Me.m_ApexStrutData.BottomCleatSectionName, Me.m_ApexTieCleatRole, Op1Point1, Op2Point4, locSys)
         End If
 
-        Obj1.refAxis = eProfRefAxis.eProfOPPOSITEWEBAXIS
-        Obj1.Material = Me.ApexTieCleatMaterial
-        Obj1.Coating = Me.ApexTieCleatCoating
-        Obj1.Denotation = Me.ApexTieCleatName
-        Obj1.Note = Me.ApexTieCleatOthers
+        Cleat1.refAxis = eProfRefAxis.eProfOPPOSITEWEBAXIS
+        Cleat1.Material = Me.ApexTieCleatMaterial
+        Cleat1.Coating = Me.ApexTieCleatCoating
+        Cleat1.Denotation = Me.ApexTieCleatName
+        Cleat1.Note = Me.ApexTieCleatOthers
         If Me.ApexTieCleatCommodity <> "" Then
-            Obj1.ItemNumber = Me.ApexTieCleatCommodity
+            Cleat1.ItemNumber = Me.ApexTieCleatCommodity
         End If
-        ResultObjects.Add(Obj1)
+        ResultObjects.Add(Cleat1)
 
 
         ' With existing parts, only holes are cut in the cleat and nothing is bolted to the
@@ -676,7 +676,7 @@ Public Class ZenreNiaRoofApexTie
             Dim tmpRole As Role = ThisJoint.CreateRole("Hole#1")
             ' Holes are 2 larger than WebBoltsDiameter, matching the hole tolerance of 2 set on
             ' the new bolts.
-            TmpHole1 = Obj1.CreateHolePattern(tmpRole, eHoleType.eBasicHoleHorizontalHole, ePatternArranger.eRectangularArranger, Me.m_ApexStrutData.WebBoltsDiameter + 2, eBeamEnd.eBeamOmEnd, locSys)
+            TmpHole1 = Cleat1.CreateHolePattern(tmpRole, eHoleType.eBasicHoleHorizontalHole, ePatternArranger.eRectangularArranger, Me.m_ApexStrutData.WebBoltsDiameter + 2, eBeamEnd.eBeamOmEnd, locSys)
             ' Rows are spaced GaugeLine2 apart, and the count comes from the purlin gauge lines
             ' copied into m_ApexStrutData.
             TmpHole1.SetRectangularArrangerInfo(0, Me.PurlinData.GaugeLine2, 1, CInt(Me.m_ApexStrutData.EavesBeamGaugeLines))
@@ -707,7 +707,7 @@ Public Class ZenreNiaRoofApexTie
             purlinBolt.SetHoleTolerance(2, True)
 
             resultObjects1 = ThisJoint.CreateObjectsArray()
-            resultObjects1.Add(Obj1)
+            resultObjects1.Add(Cleat1)
             resultObjects1.Add(Me.Purlin1)
             purlinBolt.Connect(resultObjects1, eAssembleLocation.eAssembleMasterMaterial)
             ResultObjects.Add(purlinBolt)
@@ -751,21 +751,21 @@ Public Class ZenreNiaRoofApexTie
         RoofAntiSagBase1.EnableBeamAttributes(Me.m_ApexTieCleatRole)
 
         If Me.MirrorApexTie Then
-            Obj2 = Me.ThisJoint.CreateStraightBeam(Me.m_ApexStrutData.BottomCleatClassName, Me.m_ApexStrutData.BottomCleatSectionName, Me.m_ApexTieCleatRole, Op1Point1, Op2Point4, locSys)
+            Cleat2 = Me.ThisJoint.CreateStraightBeam(Me.m_ApexStrutData.BottomCleatClassName, Me.m_ApexStrutData.BottomCleatSectionName, Me.m_ApexTieCleatRole, Op1Point1, Op2Point4, locSys)
         Else
-            Obj2 = Me.ThisJoint.CreateStraightBeam(Me.m_ApexStrutData.BottomCleatClassName, Me.m_ApexStrutData.BottomCleatSectionName, Me.m_ApexTieCleatRole, Op2Point4, Op1Point1, locSys)
+            Cleat2 = Me.ThisJoint.CreateStraightBeam(Me.m_ApexStrutData.BottomCleatClassName, Me.m_ApexStrutData.BottomCleatSectionName, Me.m_ApexTieCleatRole, Op2Point4, Op1Point1, locSys)
         End If
 
-        Obj2.refAxis = eProfRefAxis.eProfOPPOSITEWEBAXIS
-        Obj2.Material = Me.ApexTieCleatMaterial
-        Obj2.Coating = Me.ApexTieCleatCoating
-        Obj2.Denotation = Me.ApexTieCleatName
-        Obj2.Note = Me.ApexTieCleatOthers
+        Cleat2.refAxis = eProfRefAxis.eProfOPPOSITEWEBAXIS
+        Cleat2.Material = Me.ApexTieCleatMaterial
+        Cleat2.Coating = Me.ApexTieCleatCoating
+        Cleat2.Denotation = Me.ApexTieCleatName
+        Cleat2.Note = Me.ApexTieCleatOthers
 
         If Me.ApexTieCleatCommodity <> "" Then
-            Obj2.ItemNumber = Me.ApexTieCleatCommodity
+            Cleat2.ItemNumber = Me.ApexTieCleatCommodity
         End If
-        ResultObjects.Add(Obj2)
+        ResultObjects.Add(Cleat2)
 
         If Me.NumberOfExistingItems > 0 Then
             locSys.setFrom(Me.SystemCS2)
@@ -786,7 +786,7 @@ Public Class ZenreNiaRoofApexTie
             Dim TmpHole2 As Hole
             Dim tmpRole As Role = ThisJoint.CreateRole("Hole#1")
 
-            TmpHole2 = Obj2.CreateHolePattern(tmpRole, eHoleType.eBasicHoleHorizontalHole, ePatternArranger.eRectangularArranger, Me.m_ApexStrutData.WebBoltsDiameter + 2, eBeamEnd.eBeamOmEnd, locSys)
+            TmpHole2 = Cleat2.CreateHolePattern(tmpRole, eHoleType.eBasicHoleHorizontalHole, ePatternArranger.eRectangularArranger, Me.m_ApexStrutData.WebBoltsDiameter + 2, eBeamEnd.eBeamOmEnd, locSys)
             TmpHole2.SetRectangularArrangerInfo(0, Me.PurlinData.GaugeLine2, 1, CInt(Me.m_ApexStrutData.EavesBeamGaugeLines))
             ResultObjects.Add(TmpHole2)
         Else
@@ -812,7 +812,7 @@ Public Class ZenreNiaRoofApexTie
             purlinBolt.BoltSet = Me.BoltAssembly
             purlinBolt.SetHoleTolerance(2, True)
             resultObjects1 = ThisJoint.CreateObjectsArray()
-            resultObjects1.Add(Obj2)
+            resultObjects1.Add(Cleat2)
             resultObjects1.Add(Me.Purlin2)
             purlinBolt.Connect(resultObjects1, eAssembleLocation.eAssembleMasterMaterial)
             ResultObjects.Add(purlinBolt)
@@ -833,7 +833,7 @@ Public Class ZenreNiaRoofApexTie
 
         ' The width is read from the section actually created for the first cleat, so changing
         ' BottomCleatSectionName also moves the strut.
-        ApexTieWidth = Obj1.getProfType.getGeometricalData(eProfCommonData.eProfWidth)
+        ApexTieWidth = Cleat1.getProfType.getGeometricalData(eProfCommonData.eProfWidth)
 
         tempVector.setFrom(Me.SystemCS1.XAxis)
         tempVector.Normalize()
@@ -923,7 +923,7 @@ Public Class ZenreNiaRoofApexTie
 
         holeRole = ThisJoint.CreateRole("Hole")
 
-        Hole1 = Obj1.CreateHolePattern(holeRole, eHoleType.eRotattingHole, ePatternArranger.eCircularArranger, Me.m_ApexStrutData.BottomBoltsDiameter + 2, eBeamEnd.eEndEndUp, locSys)
+        Hole1 = Cleat1.CreateHolePattern(holeRole, eHoleType.eRotattingHole, ePatternArranger.eCircularArranger, Me.m_ApexStrutData.BottomBoltsDiameter + 2, eBeamEnd.eEndEndUp, locSys)
 
         Hole1.SetCircularArrangerInfo(Me.m_ApexStrutData.BottomHolesPitch, 1)
 
@@ -949,7 +949,7 @@ Public Class ZenreNiaRoofApexTie
         BottomObj1Bolt.SetHoleTolerance(2, True)
 
         resultObjects2 = ThisJoint.CreateObjectsArray()
-        resultObjects2.Add(Obj1)
+        resultObjects2.Add(Cleat1)
         resultObjects2.Add(l_Sagbarobj)
         BottomObj1Bolt.Connect(resultObjects2, eAssembleLocation.eAssembleSlaveMaterial1)
         ResultObjects.Add(BottomObj1Bolt)
@@ -984,7 +984,7 @@ Public Class ZenreNiaRoofApexTie
         locSys.Origin = l_bpoint1
         locSys.RotateCSAroundZ(-15 * Math.PI / 180)
 
-        Hole2 = Obj2.CreateHolePattern(holeRole, eHoleType.eRotattingHole, ePatternArranger.eCircularArranger, Me.m_ApexStrutData.BottomBoltsDiameter + 2, eBeamEnd.eEndEndUp, locSys)
+        Hole2 = Cleat2.CreateHolePattern(holeRole, eHoleType.eRotattingHole, ePatternArranger.eCircularArranger, Me.m_ApexStrutData.BottomBoltsDiameter + 2, eBeamEnd.eEndEndUp, locSys)
         Hole2.SetCircularArrangerInfo(Me.m_ApexStrutData.BottomHolesPitch, 1)
         Hole2.SetHoleSlotLength(Me.m_ApexStrutData.BottomHolesPitch * Math.PI * 2 / 12 + Me.m_ApexStrutData.BottomBoltsDiameter + 2)
         ResultObjects.Add(Hole2)
@@ -1003,7 +1003,7 @@ Public Class ZenreNiaRoofApexTie
         BottomObj1Bolt2.BoltSet = Me.BoltAssembly
         BottomObj1Bolt2.SetHoleTolerance(2, True)
         resultObjects2 = ThisJoint.CreateObjectsArray()
-        resultObjects2.Add(Obj2)
+        resultObjects2.Add(Cleat2)
         resultObjects2.Add(l_Sagbarobj)
 
         BottomObj1Bolt2.Connect(resultObjects2, eAssembleLocation.eAssembleSlaveMaterial1)

@@ -41,12 +41,12 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
         Dim verticalAxis As New Axis
         verticalAxis.Direction.setFrom(TempCS.YAxis)
         verticalAxis.Origin.setFrom(TopPoint)
-        Dim flag As Boolean = False
+        Dim hitsBeam As Boolean = False
 
         Dim bottomPoint As New Point3d
-        flag = verticalAxis.IntersectWithBeam(SideRails.Item(0), bottomPoint)
+        hitsBeam = verticalAxis.IntersectWithBeam(SideRails.Item(0), bottomPoint)
 
-        If Not flag Then
+        If Not hitsBeam Then
             Throw New CancelRuleException
         End If
         TopPoint.setFrom(bottomPoint)
@@ -241,7 +241,7 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
         BPoint.Create(BaySpan / 2, -999, RailData.Height - 3)
         BPoint.TransformBy(SystemCS.Matrix3d)
 
-        Dim flag As Boolean = False
+        Dim hitsBeam As Boolean = False
         ' Find downward points.
         Dim setAxis As New Axis
         setAxis.Direction.setFrom(SystemCS.YAxis)
@@ -249,9 +249,9 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
 
         Dim bottomPoint As New Point3d
 
-        flag = setAxis.IntersectWithBeam(SideRails.Item(0), bottomPoint)
+        hitsBeam = setAxis.IntersectWithBeam(SideRails.Item(0), bottomPoint)
 
-        If Not flag Then
+        If Not hitsBeam Then
             Throw New CancelRuleException
         End If
         BPoint.setFrom(bottomPoint)
@@ -279,9 +279,9 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
             setBeamMembers = SideRails.Item(i)
 
 
-            flag = setAxis.IntersectWithBeam(setBeamMembers, bottomPoint)
+            hitsBeam = setAxis.IntersectWithBeam(setBeamMembers, bottomPoint)
 
-            If Not flag Then
+            If Not hitsBeam Then
                 Throw New CancelRuleException
             End If
             setFlangeWidth = GetFlangeWidth(setBeamMembers, BPoint)
@@ -305,9 +305,9 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
             setBeamMembers = EavesBeam
 
 
-            flag = setAxis.IntersectWithBeam(setBeamMembers, bottomPoint)
+            hitsBeam = setAxis.IntersectWithBeam(setBeamMembers, bottomPoint)
 
-            If Not flag Then
+            If Not hitsBeam Then
                 Throw New CancelRuleException
             End If
             bottomPoint.TransformBy(SystemCS.Matrix3d.Inverse)
@@ -434,11 +434,11 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
         verticalAxis.Origin.setFrom(BtmRefPoint)
 
         ' Intersect points for top of Rail (BPoint is 999 mm above the SysCS, hence 999 mm above the rail bottom flange).
-        Dim flag As Boolean = False
+        Dim hitsBeam As Boolean = False
 
-        flag = verticalAxis.IntersectWithBeam(CRmember, FlangeCheckPoint)
+        hitsBeam = verticalAxis.IntersectWithBeam(CRmember, FlangeCheckPoint)
 
-        If Not flag Then
+        If Not hitsBeam Then
             Throw New CancelRuleException
         End If
         'Create differnce by moving toward bottom.
@@ -457,9 +457,9 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
         verticalAxis.Direction.setFrom(settingOutVector)
         verticalAxis.Origin.setFrom(FlangeCheckPoint)
 
-        flag = verticalAxis.IntersectWithBeam(CRmember, FlangeCheckPoint)
+        hitsBeam = verticalAxis.IntersectWithBeam(CRmember, FlangeCheckPoint)
 
-        If Not flag Then
+        If Not hitsBeam Then
             Throw New CancelRuleException
         End If
 

@@ -81,6 +81,24 @@ namespace ValsaVel
 		}
 
 
+		/// <summary>
+		/// Unadvises every remaining sink and releases the connection point; Dispose runs it too.
+		/// </summary>
+		~_DAstCheckBoxControlEvents_EventProvider()
+		{
+			lock (this)
+			{
+				if (m_ConnectionPoint != null)
+				{
+					foreach (_DAstCheckBoxControlEvents_SinkHelper sinkHelper in m_aEventSinkHelpers)
+						m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
+					System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
+					m_ConnectionPoint = null;
+					m_aEventSinkHelpers = null;
+				}
+			}
+		}
+
 		#region IDisposable Members
 
 		public void Dispose()

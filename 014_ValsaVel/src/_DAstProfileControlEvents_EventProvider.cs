@@ -177,6 +177,24 @@ namespace ValsaVel
 		}
 
 
+		/// <summary>
+		/// Unadvises every remaining sink and releases the connection point; Dispose runs it too.
+		/// </summary>
+		~_DAstProfileControlEvents_EventProvider()
+		{
+			lock (this)
+			{
+				if (m_ConnectionPoint != null)
+				{
+					foreach (_DAstProfileControlEvents_SinkHelper sinkHelper in m_aEventSinkHelpers)
+						m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
+					System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
+					m_ConnectionPoint = null;
+					m_aEventSinkHelpers = null;
+				}
+			}
+		}
+
 		#region IDisposable Members
 
 		public void Dispose()

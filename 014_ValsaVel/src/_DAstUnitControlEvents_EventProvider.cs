@@ -109,6 +109,24 @@ namespace ValsaVel
 		}
 
 		/// <summary>
+		/// Unadvises every remaining sink and releases the connection point; Dispose runs it too.
+		/// </summary>
+		~_DAstUnitControlEvents_EventProvider()
+		{
+			lock (this)
+			{
+				if (m_ConnectionPoint != null)
+				{
+					foreach (_DAstUnitControlEvents_SinkHelper sinkHelper in m_aEventSinkHelpers)
+						m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
+					System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
+					m_ConnectionPoint = null;
+					m_aEventSinkHelpers = null;
+				}
+			}
+		}
+
+		/// <summary>
 		/// Runs the finalizer's cleanup now and suppresses the later finalizer run.
 		/// </summary>
 		public void Dispose()

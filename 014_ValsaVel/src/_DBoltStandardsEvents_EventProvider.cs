@@ -395,6 +395,24 @@ namespace ValsaVel
 		}
 
 		/// <summary>
+		/// Unadvises every remaining sink and releases the connection point; Dispose runs it too.
+		/// </summary>
+		~_DBoltStandardsEvents_EventProvider()
+		{
+			lock (this)
+			{
+				if (m_ConnectionPoint != null)
+				{
+					foreach (_DBoltStandardsEvents_SinkHelper sinkHelper in m_aEventSinkHelpers)
+						m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
+					System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
+					m_ConnectionPoint = null;
+					m_aEventSinkHelpers = null;
+				}
+			}
+		}
+
+		/// <summary>
 		/// Runs the finalizer's cleanup now, then suppresses finalization so it does not run again.
 		/// </summary>
 		public void Dispose()

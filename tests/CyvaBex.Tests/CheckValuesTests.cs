@@ -81,17 +81,24 @@ namespace CyvaBex.Tests
             Assert.Contains("10kN ≤ 325.79kN", report);
         }
 
-        [Fact]
-        public void ExtendedEndPlateOnAColumnFlangeTakesTheMoment()
+        /// <summary>The report of an extended end plate of a W12X26 on a W14X90's flange under a moment in kN·m.</summary>
+        static string ExtendedEndPlateOnAColumnFlange(double moment)
         {
             MomentEndPlateDesign m = new MomentEndPlateDesign();
             JointModel model = new JointModel("MomentEndPlate");
             model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, -3000 }, new[] { 0.0, 0, 3000 });
             model.Beam("W", "W12X26", "A992", new[] { 4000.0, 0, 0 }, new[] { 0.0, 0, 0 });
             model.Param("OutsideBolts", 1);
-            model.Load(m, 1, 30, 10, 60);
+            model.Load(m, 1, moment, 10, 60);
             string report;
             model.Check(m, out report);
+            return report;
+        }
+
+        [Fact]
+        public void ExtendedEndPlateOnAColumnFlangeTakesTheMoment()
+        {
+            string report = ExtendedEndPlateOnAColumnFlange(30);
             // The flange force M / (d - tf) + N / 2 of 30 kN·m on a W12X26: 30000 / 300.75 + 5.
             Assert.Contains("104.75kN ≤", report);
             Assert.Contains("3.93kNm ≤", report);
@@ -102,14 +109,7 @@ namespace CyvaBex.Tests
         [Fact]
         public void MomentEndPlateBoltsFullyInTensionAddNoShearStrength()
         {
-            MomentEndPlateDesign m = new MomentEndPlateDesign();
-            JointModel model = new JointModel("MomentEndPlate");
-            model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, -3000 }, new[] { 0.0, 0, 3000 });
-            model.Beam("W", "W12X26", "A992", new[] { 4000.0, 0, 0 }, new[] { 0.0, 0, 0 });
-            model.Param("OutsideBolts", 1);
-            model.Load(m, 1, 400, 10, 60);
-            string report;
-            model.Check(m, out report);
+            string report = ExtendedEndPlateOnAColumnFlange(400);
             // 400 kN·m leaves the tension bolts no shear strength: V meets the shear bolts' alone.
             Assert.Contains("60kN ≤ 271.43kN", report);
         }

@@ -167,7 +167,7 @@ namespace AstHost
         static void Report(string call, eJointStatus status, INodeStressAppModule module, StressModuleJoint joint)
         {
             int value = (int)status;
-            Console.WriteLine(call + ": status " + value + " (" + (value == 0 ? "passed" : (value & 1) != 0 ? "failed" : "not checked") + ")");
+            Console.WriteLine(call + ": status " + value + " (" + (status == eJointStatus.eOK ? "passed" : (status & eJointStatus.eFailed) != 0 ? "failed" : "not checked") + ")");
             foreach (string key in new[] { "ConnectionCapacityErrorsNumber", "ConnectionCapacityMaxRatio", "ConnectionCapacityMinRatio" })
             {
                 try

@@ -12,7 +12,7 @@ namespace CyvaBex.Tests
         {
             ClipAngleDesign m = new ClipAngleDesign();
             string report;
-            Assert.Equal(0, (int)ModuleTests.Model(m, "beam", 60).Check(m, out report));
+            Assert.Equal(eJointStatus.eJointOK, ModuleTests.Model(m, "beam", 60).Check(m, out report));
             Assert.DoesNotContain("≤ 0kN", report);
         }
 
@@ -21,7 +21,7 @@ namespace CyvaBex.Tests
         {
             MomentEndPlateDesign m = new MomentEndPlateDesign();
             string report;
-            Assert.Equal(0, (int)ModuleTests.Model(m, "beam", 60).Check(m, out report));
+            Assert.Equal(eJointStatus.SG_OK, ModuleTests.Model(m, "beam", 60).Check(m, out report));
             Assert.DoesNotContain("≤ 0kN", report);
         }
 
@@ -62,7 +62,7 @@ namespace CyvaBex.Tests
             model.Beam("L", "L100x100x10", "A36", new[] { 3000.0, 0, 0 }, new[] { 200.0, 0, 2800 });
             model.Load(m, 1, 0, 10, 60);
             string report;
-            Assert.Equal(0, (int)model.Check(m, out report));
+            Assert.Equal(eJointStatus.eJSOk, model.Check(m, out report));
             // H = 7.07 kN, 302 mm from where the brace's axis meets the flange to the middle of the 84.85 mm
             // of gusset at the column (the bolt rows' 120 mm along the brace); not 1135 mm down to the
             // brace's middle (564 N/mm²).

@@ -114,5 +114,14 @@ namespace CyvaBex.Tests
             report = File.Exists(file) ? File.ReadAllText(file) : "";
             return status;
         }
+
+        /// <summary>Gives the module the joint, runs PresizeJoint and returns the status with the short report's text.</summary>
+        public eJointStatus Presize(INodeStressAppModule module, out string report)
+        {
+            module.Joint = Joint;
+            eJointStatus status = module.PresizeJoint();
+            report = File.ReadAllText(module.GetLastReportFilename(true));
+            return status;
+        }
     }
 }

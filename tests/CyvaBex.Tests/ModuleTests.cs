@@ -86,10 +86,10 @@ namespace CyvaBex.Tests
         public void CheckJointFailsUnderTooLargeAShear()
         {
             string report;
-            Assert.Equal(0, (int)ShearPlate(60, out report));
+            Assert.Equal(eJointStatus.eJointChecked, ShearPlate(60, out report));
             Assert.Contains("[Check]Max-V : ", report);
             Assert.Contains("kN (Weld checking on main beam)", report);
-            Assert.Equal(1, (int)ShearPlate(400, out report));
+            Assert.Equal(eJointStatus.eJointFailed, ShearPlate(400, out report));
             string failed = report.Substring(report.IndexOf("Failed verifications"));
             Assert.Contains("Bolt Strength Verification", failed);
             Assert.Contains("Weld checking on main beam", failed);
@@ -147,6 +147,50 @@ namespace CyvaBex.Tests
                 model.Joint.GetJointParam(sizedParameter, ref exists);
                 Assert.True(exists);
             }
+        }
+
+        /// <summary>Two L100 diagonals on a W14X90 with the gusset bolted to the column through a 12 mm end
+        /// plate of five rows: presize tries the gusset's weld on the end plate and keeps the 6 mm that passes.</summary>
+        [Fact]
+        public void DoubleGussetOnAnEndPlatePresizesTheGussetWeld()
+        {
+            DoubleGussetDesign m = new DoubleGussetDesign();
+            JointModel model = new JointModel("DoubleGusset");
+            model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, -3000 }, new[] { 0.0, 0, 3000 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 2000.0, 0, 2000 }, new[] { 200.0, 0, 200 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 2000.0, 0, -2000 }, new[] { 200.0, 0, -200 });
+            model.Param("CreateEndPlatePg9", 2);
+            model.Param("HeightLayoutPg9", 3);
+            model.Param("NumberOfBolts", 5);
+            model.Param("ThicknessPg9", 12.0);
+            model.Load(m, 1, 0, 100, 0);
+            model.Load(m, 2, 0, -60, 0);
+            model.Joint.SetJointNSAModuleSpecificData(m, 0, "AutomaticValues2");
+            string report;
+            model.Presize(m, out report);
+            Assert.Contains("5mm ≤ 6mm", report.Substring(report.IndexOf("Column guss 2")));
+        }
+
+        /// <summary>An L100 brace welded to the gusset with 3 mm welds under 150 kN of compression: presize
+        /// checks the weld that the force needs, 5.9 mm, and keeps it.</summary>
+        [Fact]
+        public void BracingToPlatePresizesTheWeldAtTheBrace()
+        {
+            BracingToPlateDesign m = new BracingToPlateDesign();
+            JointModel model = new JointModel("BracingToPlate");
+            model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, 0 }, new[] { 0.0, 0, 4000 });
+            model.Beam("W", "W16X31", "A992", new[] { 0.0, 0, 3000 }, new[] { 5000.0, 0, 3000 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 3000.0, 0, 0 }, new[] { 200.0, 0, 2800 });
+            model.Param("DiagonalGusset", 1);
+            model.Param("NumberOfBoltsAlong", 0);
+            model.Param("WeldThicknessDiagonalGusset", 3.0);
+            model.Load(m, 1, 0, -150, 0);
+            string report;
+            Assert.Equal(eJointStatus.eJntStatusOK, model.Presize(m, out report));
+            bool exists = false;
+            double weld = (double)model.Joint.GetJointParam("WeldThicknessDiagonalGusset", ref exists);
+            Assert.Equal(5.9, Math.Round(weld, 1));
+            Assert.Contains("5mm ≤ 5.9mm", report);
         }
 
         [Fact]

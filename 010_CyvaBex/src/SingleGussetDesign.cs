@@ -420,9 +420,8 @@ namespace CyvaBex
                 x++;
             }
 
-            // If ten steps are not enough, the stored parameter goes back to the original size.
-            // The final check still uses the last enlarged size, so the report shows that size
-            // while the joint keeps the original.
+            // If ten steps are not enough, the stored parameter goes back to the original size,
+            // and the final check reports that size.
             if (nStatus != eJointStatus.eJSOk)
             {
                 Joint.SetJointParam(dOriginalWeldThickness, "BeamGussetWeldTh");
@@ -434,7 +433,7 @@ namespace CyvaBex
                 TempReport.ConnectionCapacity.resetValues();
 
                 WeldStrengthCheck pGussetWeldCheck2 = new WeldStrengthCheck(NAJoints.SingleGusset, new UnitsManager(Joint.Units), TempReport,
-                    m_NAStandard, m_DesignSystem, dGussetLength, dWeldThickness, m_dfFEXX,
+                    m_NAStandard, m_DesignSystem, dGussetLength, dOriginalWeldThickness, m_dfFEXX,
                     nNumberOfWeldFillers, arrThickness, arrFu, false);
 
                 pGussetWeldCheck2.NumberOfIdenticalConnObjs = nNumberOfIdenticalConnObjs;
@@ -1035,7 +1034,7 @@ namespace CyvaBex
 
                 // Check Weld On Column
                 WeldStrengthCheck pWeldChecker = new WeldStrengthCheck(NAJoints.SingleGusset, new UnitsManager(Joint.Units), TempReport,
-                    m_NAStandard, m_DesignSystem, dConnecPlateLength, dWeldThickness, m_dfFEXX,
+                    m_NAStandard, m_DesignSystem, dConnecPlateLength, dOriginalWeldThickness, m_dfFEXX,
                     nNumOfWeldFillers, arrThickness, arrFu, false);
 
                 pWeldChecker.NumberOfIdenticalConnObjs = nNumberOfIdenticalConnObjs;

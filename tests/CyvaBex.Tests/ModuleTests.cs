@@ -193,6 +193,27 @@ namespace CyvaBex.Tests
             Assert.Contains("5mm ≤ 5.9mm", report);
         }
 
+        /// <summary>A single gusset under 40 kN whose weld at the column (straight on it, or on the bolted end
+        /// plate) no size up to 16 mm makes pass: presize keeps the 6 mm, and its report checks that weld.</summary>
+        [Theory]
+        [InlineData(0)]
+        [InlineData(2)]
+        public void SingleGussetPresizeReportsTheColumnWeldThatItKeeps(int endPlate)
+        {
+            SingleGussetDesign m = new SingleGussetDesign();
+            JointModel model = new JointModel("SingleGusset");
+            model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, 0 }, new[] { 0.0, 0, 4000 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 3000.0, 0, 0 }, new[] { 200.0, 0, 2800 });
+            model.Param("CreateEndPlatePg9", endPlate);
+            model.Load(m, 1, 0, 40, 60);
+            string report;
+            model.Presize(m, out report);
+            bool exists = false;
+            Assert.Equal(6.0, model.Joint.GetJointParam("BeamGussetWeldTh", ref exists));
+            Assert.Contains("5mm ≤ 6mm", report);
+            Assert.Contains("622.5N/mm² ≤ 217.2N/mm²", report);
+        }
+
         [Fact]
         public void FitterJointPresizeTakesTheSituationGap()
         {

@@ -108,19 +108,21 @@ namespace CyvaBex.Tests
         /// <summary>Gives the module the joint, runs CheckJoint and returns the status with the short report's text.</summary>
         public eJointStatus Check(INodeStressAppModule module, out string report)
         {
-            module.Joint = Joint;
-            eJointStatus status = module.CheckJoint();
-            string file = module.GetLastReportFilename(true);
-            report = File.Exists(file) ? File.ReadAllText(file) : "";
-            return status;
+            return Run(module, module.CheckJoint, out report);
         }
 
         /// <summary>Gives the module the joint, runs PresizeJoint and returns the status with the short report's text.</summary>
         public eJointStatus Presize(INodeStressAppModule module, out string report)
         {
+            return Run(module, module.PresizeJoint, out report);
+        }
+
+        eJointStatus Run(INodeStressAppModule module, Func<eJointStatus> job, out string report)
+        {
             module.Joint = Joint;
-            eJointStatus status = module.PresizeJoint();
-            report = File.ReadAllText(module.GetLastReportFilename(true));
+            eJointStatus status = job();
+            string file = module.GetLastReportFilename(true);
+            report = File.Exists(file) ? File.ReadAllText(file) : "";
             return status;
         }
     }

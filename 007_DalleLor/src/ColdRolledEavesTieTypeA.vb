@@ -496,7 +496,7 @@ Partial Friend Class ColdRolledEavesTieTypeA
         ' face back toward the eaves beam, on the side set by the position.
         BeamRefCs.RotateCSAroundY((Math.PI / 2.0 * m_EavesTiePosistion) * -1.0)
 
-        ' This point is taken after the Z and Y turns and before the extra Y turn at 477, so the
+        ' This point is taken after the Z and Y turns and before the turn below undoes the Y turn, so the
         ' tie end lands on the purlin cleat hole line.
         FCInserPoint.setFrom(ConstructionHelpers.ConstructPoint3d(0.0#, m_EB_FIXING_CLEAT_HOLE_DISTANCE, 0))
         FCInserPoint.TransformBy(BeamRefCs.Matrix3d)
@@ -515,7 +515,7 @@ Partial Friend Class ColdRolledEavesTieTypeA
         m_FBCleat = FixingCleat
         m_IsFBCleat = True
 
-        BeamRefCs.RotateCSAroundY(Math.PI / 2.0)
+        BeamRefCs.RotateCSAroundY(Math.PI / 2.0 * m_EavesTiePosistion)
 
         TieRefline = m_Joint.CreateStraightBeam(m_EavesTieTypeNameText, m_EavesTieSectionName, m_Role_EavesTie, EavesTieInsPoint, FCInserPoint, BeamRefCs)
         ' The tie is set out on its top centre line, so the insert points above are top centre

@@ -80,6 +80,20 @@ Public Class RoofAntiSagTests
     End Sub
 
     <Fact>
+    Public Sub EavesTiesOnTheOtherSideOfTheRowsStandAsOnTheUsualSide()
+        Dim Members As List(Of StraightBeamClass) = Model.Roof("Mivira", 6000, 3)
+        Dim Rule As New MiviraRoofAntiSag
+        Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members(3), Members(4), Members(5)), Members(2))
+        Rule("RestraintStaggerPosition").Value = "Right"
+        Joint.SaveData(Rule)
+        Joint.UpdateDrivenConstruction()
+
+        Dim Ties As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Tie")
+        Assert.Equal({1970.0, 3970.0}, Ties.Select(Function(t) Math.Round(t.StartPoint.x)).OrderBy(Function(x) x))
+        Assert.All(Ties, Sub(t) Assert.Equal(0.0, Math.Round(t.Rotation, 6)))
+    End Sub
+
+    <Fact>
     Public Sub OverASingleRafterTheShorterCantileverIsRestrainedNearItsEnd()
         Dim Rafter As StraightBeamClass = Model.Beam("IPE", "IPE300", Model.OnRoof(0, 0, 0), Model.OnRoof(0, 8000, 0))
         Dim Purlins As New AstObjectsArrClass

@@ -236,6 +236,7 @@ Friend Class ColdRolledStrutTypeB
 
             IsValid = False
             IsValid = ASBaseLibrary.GeometryHelpers.IntersectionOfAxisAndBody(ResultPoint3, SystemCS.YAxis, BottomMember, ResultPoint1, AstSTEELAUTOMATIONLib.eBodyContext.eFINAL_GEOMETRY, True, False)
+            If Not IsValid Then GoTo CreateBoltHolesAndLabel
             ResultPoint3.setFrom(ResultPoint1)
             NormalScaled.setFrom(SystemCS.ZAxis)
             NormalScaled.Normalize()
@@ -246,14 +247,15 @@ Friend Class ColdRolledStrutTypeB
             ResultPoint3.Add(NormalScaled)
             IsValid = False
             IsValid = ASBaseLibrary.GeometryHelpers.IntersectionOfAxisAndBody(ResultPoint3, SystemCS.YAxis, TopMember, ResultPoint2, AstSTEELAUTOMATIONLib.eBodyContext.eFINAL_GEOMETRY, True, False)
+            If Not IsValid Then GoTo CreateBoltHolesAndLabel
 
             ' The rotation comes after the points are found, so it changes only the bar's section
             ' orientation and not its end points.
             TempCS2.RotateCSAroundY(System.Math.PI / 2)
 
-            ' The length is measured from the shifted point to the top intersection. Bars over
+            ' The length is measured between the bar's two end points. Bars over
             ' 2000 take the heavy section, which is Nothing if it was never set.
-            If ResultPoint3.DistanceTo(ResultPoint2) > 2000 Then
+            If ResultPoint1.DistanceTo(ResultPoint2) > 2000 Then
                 sName = m_StrutSectionNameHD
             Else
                 sName = m_StrutSectionName
@@ -277,6 +279,7 @@ Friend Class ColdRolledStrutTypeB
             OutObjects.Add(SagBar)
         End If
 CreateBoltHolesAndLabel:
+        If BottomMember Is Nothing Then Exit Sub
         ' This resets TempCS2, which the bar section translated and rotated.
         TempCS2.Matrix3d = SystemCS.Matrix3d
         TempCS2.Origin = SystemCS.Origin

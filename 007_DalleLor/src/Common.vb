@@ -39,7 +39,7 @@ Public Class Common
         Dim AcmProfType As IProfType = ActMember.getProfType()
 
         Dim SectionName As String
-        Dim SectionWidth As Single
+        Dim SectionWidth As Double
         Dim AcmMemberSysCS As Cs3d
 
         Dim AcmOriginPlane As plane
@@ -83,7 +83,7 @@ Public Class Common
             AcmOriginPlaneNormal.Normalize()
             AcmOriginPlane.CreateFromPointAndNormal(AcmOriginCS.Origin, AcmOriginPlaneNormal)
 
-            SectionWidth = CSng(AcmProfType.getGeometricalData(eProfCommonData.pcdH))
+            SectionWidth = CDbl(AcmProfType.getGeometricalData(eProfCommonData.pcdH))
 
             Dim CheckedMember As StraightBeam
             ' The reference member is also checked, against itself.

@@ -831,6 +831,7 @@ Partial Public Class RoofAntiSagType1
             'For strut Type A
             ColdRolledDiagonalBraceTypeA.StrutBoltsDiameter = dblDbOffsetFixing
 
+            m_4HolesMayReqd = False
             ColdRolledDiagonalBraceTypeA.FourHolesMayReqd = m_4HolesMayReqd
 
 
@@ -1028,6 +1029,7 @@ Partial Public Class RoofAntiSagType1
             For m_LevelCount = 0 To Me(P_NUMBER_OF_PURLINS).Value - 2
 
                 dblOffsetofStrut = 0.0
+                FirstPart = True
 
                 If (Me(P_NUMBER_OF_PURLINS).Value = 1) AndAlso (m_LevelCount = 0) Then
                     Rules(m_LevelCount, 3) = False
@@ -1818,7 +1820,7 @@ Partial Public Class RoofAntiSagType1
         offsetvector.setFrom(SecondRafterCS.XAxis)
         offsetvector.Normalize()
         offsetvector.Multiply(-SecondPurlin.StartLengthOffset)
-        CType(RafterCS.Origin, DSCGEOMCOMLib.Point3d).Add(offsetvector)
+        CType(SecondRafterCS.Origin, DSCGEOMCOMLib.Point3d).Add(offsetvector)
 
 
         'checking working CS of the Purlins from directions

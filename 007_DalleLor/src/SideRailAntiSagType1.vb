@@ -579,7 +579,7 @@ Partial Public Class SideRailAntiSagType1
                 SystemCS.RotateCSAroundZ(Math.PI)
             End If
 
-            If (SystemCS.YAxis.IsCodirectionalWith(RailCS3d.YAxis) = False) And (m_MemberStandards.IndexOf("CW") > 0) Then
+            If (SystemCS.YAxis.IsCodirectionalWith(RailCS3d.YAxis) = False) And (m_MemberStandards.IndexOf("CW") >= 0) Then
                 m_FBOffsetFromRail = -m_RailCleatThk
             End If
 
@@ -731,7 +731,7 @@ Partial Public Class SideRailAntiSagType1
             End If
 
             For m_LevelCount = 0 To m_NumberOfSideRails - 2
-                If Array.BinarySearch(Of String)(arrRails, (m_LevelCount + 1).ToString) < 0 Then
+                If Array.IndexOf(Of String)(arrRails, (m_LevelCount + 1).ToString) < 0 Then
                     m_IsDiagonalBrace(m_LevelCount) = False
                 Else
                     m_IsDiagonalBrace(m_LevelCount) = True

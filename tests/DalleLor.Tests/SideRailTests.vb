@@ -23,6 +23,19 @@ Public Class SideRailTests
     End Sub
 
     <Fact>
+    Public Sub BracesGoUpEveryGapTheLevelListNamesInAnyOrder()
+        Dim Members As List(Of StraightBeamClass) = Model.Wall("Mivira", 3)
+        Dim Rule As New MiviraSideRail
+        Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members(2), Members(3), Members(4)))
+        Rule("DiagonalBraceRailLevels").Value = "2,1"
+        Joint.SaveData(Rule)
+        Joint.UpdateDrivenConstruction()
+        ' From the strut row on the first and on the second rail.
+        Dim Braces As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Diag_Tie")
+        Assert.Equal({1002.0, 2998.0}, Braces.Select(Function(b) Math.Round(b.StartPoint.z)).Distinct().OrderBy(Function(z) z))
+    End Sub
+
+    <Fact>
     Public Sub JalvitixSideRailTakesThirdSpanRowsWhenThePageAsksForThem()
         Dim Members As List(Of StraightBeamClass) = Model.Wall("Jalvitix", 3)
         Dim Rule As New JalvitixSideRail

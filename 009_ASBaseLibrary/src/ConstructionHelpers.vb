@@ -360,7 +360,7 @@ Public Class ConstructionHelpers
             NewRole.Attribute(a.eAttributeCodes.eAtt_Cr_GrossFy) = ATTRIBUTE_ALLOW_EDIT
 
             NewRole.Attribute(a.eAttributeCodes.eAtt_CrLength) = ATTRIBUTE_READ_ONLY
-            NewRole.Attribute(a.eAttributeCodes.eAtt_CrLine) = ATTRIBUTE_ALLOW_EDIT
+            NewRole.Attribute(a.eAttributeCodes.eAtt_CrLine) = ATTRIBUTE_READ_ONLY
             NewRole.Attribute(a.eAttributeCodes.eAtt_CrLn_E) = ATTRIBUTE_ALLOW_EDIT
             NewRole.Attribute(a.eAttributeCodes.eAtt_CrM_IntDistance) = ATTRIBUTE_ALLOW_EDIT
             NewRole.Attribute(a.eAttributeCodes.eAtt_CrM_IntFailure) = ATTRIBUTE_READ_ONLY

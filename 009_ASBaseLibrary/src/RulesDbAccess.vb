@@ -32,7 +32,8 @@ Public Class RulesDbAccess
                         End If
 
                         Dim configDataset As DataSet = New DataSet
-                        Dim reader As System.IO.FileStream
+                        Dim reader As System.IO.FileStream = Nothing
+                        Try
                         reader = New System.IO.FileStream(PathEnd, IO.FileMode.Open)
                         configDataset.ReadXml(reader)
                         Dim index As Integer
@@ -64,7 +65,12 @@ Public Class RulesDbAccess
                                                                   "\Steel\Data\AstorRules.mdb"
                             End If
                         End If
-                        reader.Close()
+                        Catch
+                            ThisConnection = Nothing
+                            Throw
+                        Finally
+                            If reader IsNot Nothing Then reader.Close()
+                        End Try
 
                     End If
                 End If

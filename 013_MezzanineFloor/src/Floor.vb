@@ -7,8 +7,8 @@ Public Class Floor
     Private m_ThisRule As MezzFloor
     Private m_BoxInput As AstSTEELAUTOMATIONLib.StructuralBox
     ''' <summary>
-    ''' While True, BeamProfileList_ProfileChanged skips saving, so filling the controls from the
-    ''' rule does not write the same values back. No other handler reads this flag.
+    ''' While True, BeamProfileList_ProfileChanged and the edit and list change handlers skip saving,
+    ''' so filling the controls from the rule does not write the same values back.
     ''' </summary>
     Private m_Initialize As Boolean = False
     Private FloorClsAdapt As OdbcDataAdapter
@@ -65,6 +65,13 @@ Public Class Floor
                 'Set VertikalOffset Type 
                 VerticalOffsetTypeList.stringKey = m_ThisRule("VerticalOffsetType").Value
                 VerticalOffsetEdit.DoubleValue = m_ThisRule("VerticalOffset").Value
+
+                'Set SO from other end
+                If (m_ThisRule("SOFromOtherEnd").value = 1) Then
+                    SOFromOtherEndCheck.Value = True
+                Else
+                    SOFromOtherEndCheck.Value = False
+                End If
 
 
                 'Set the Beam Profile
@@ -140,6 +147,7 @@ Public Class Floor
                 ' Any failure only prints to the command prompt, and the rest of the load is
                 ' skipped.
                 GeneralHelpers.AsBaseAcadCommandPrompt(ex.Message)
+                m_Initialize = False
             End Try
         End Set
     End Property
@@ -149,6 +157,7 @@ Public Class Floor
         ' This suppresses profile saves for its whole run and clears the flag on exit, so the flag
         ' is False after the load as well.
         m_Initialize = True
+        Try
 
         'Load needed connections from Joint
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -175,10 +184,13 @@ Public Class Floor
                 VerticalOffsetEdit.Enabled = True
         End Select
 
-        m_Initialize = False
+        Finally
+            m_Initialize = False
+        End Try
 
     End Sub
     Private Sub StructBoxLengthEdit_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles StructBoxLengthEdit.ValueChanged
+        If m_Initialize Then Exit Sub
 
         Try
             m_ThisRule("StructBoxLength").value = StructBoxLengthEdit.DoubleValue
@@ -197,6 +209,7 @@ Public Class Floor
         End Try
     End Sub
     Private Sub StructBoxWidthEdit_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles StructBoxWidthEdit.ValueChanged
+        If m_Initialize Then Exit Sub
 
         Try
             m_ThisRule("StructBoxWidth").value = StructBoxWidthEdit.DoubleValue
@@ -243,6 +256,7 @@ Public Class Floor
         End Try
     End Sub
     Private Sub VerticalOffsetTypeList_SelChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles VerticalOffsetTypeList.SelChange
+        If m_Initialize Then Exit Sub
         Try
             m_ThisRule("VerticalOffsetType").Value = VerticalOffsetTypeList.stringKey
             m_ThisRule.Joint.SaveData(m_ThisRule)
@@ -253,6 +267,7 @@ Public Class Floor
         End Try
     End Sub
     Private Sub VerticalOffsetEdit_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles VerticalOffsetEdit.ValueChanged
+        If m_Initialize Then Exit Sub
         Try
             m_ThisRule("VerticalOffset").Value = VerticalOffsetEdit.DoubleValue
             m_ThisRule.Joint.SaveData(m_ThisRule)

@@ -184,4 +184,14 @@ Public Class FloorTests
         Assert.Equal(1, Joint.BuildCount)
     End Sub
 
+    <Fact>
+    Public Sub TheFloorPageShowsTheStoredSetOutFromTheOtherEnd()
+        Dim Rule As New Mezzanine_Floor.MezzFloorOverSail
+        Place(Rule, 3000, "SOFromOtherEnd", 1)
+        Dim Pages As New RulePageArrayClass
+        Rule.GetUserPages(Pages, New PropertySheetDataClass)
+        Dim Page As Form = CType(Control.FromHandle(New IntPtr(Pages(0).hWnd)), Form)
+        Assert.True(CType(Page.Controls.Find("SOFromOtherEndCheck", True)(0), AxASTCONTROLSLib.AxAstCheckBoxControl).Value)
+    End Sub
+
 End Class

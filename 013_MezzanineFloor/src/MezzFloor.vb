@@ -928,7 +928,7 @@ Public MustInherit Class MezzFloor
         ' The first tie line is centred between the first two beams. Example: start gap 50 and
         ' start centres 500 give 50 + 250 = 300 from the origin.
         If CBool(Me.Item(J1_FIRSTFLOOR_BEAM_ORIENTATION).Value = 1) Then
-            dblCentersbwsets = Me.Item(J2_START_GAP).Value + (Me.Item(JO_CENTER_BETWEEN_PAIRS_OVER).Value * 0.5)
+            dblCentersbwsets = Me.Item(J2_START_GAP).Value + (Me.Item(J2_START_CENTRES).Value * 0.5)
         Else
             dblCentersbwsets = Me.Item(J2_START_GAP).Value + (Me.Item(J2_START_CENTRES).Value * 0.5)
         End If
@@ -1098,9 +1098,9 @@ Public MustInherit Class MezzFloor
         ptOddTieOrg.Add(m_vStaggered)
 
         ' With FirstBeamOrientation 1, the lone first beam is tied first, to the first beam of the
-        ' first pair, using the between-pairs centres.
+        ' first pair, using the start centres.
         If CBool(Me.Item(J1_FIRSTFLOOR_BEAM_ORIENTATION).Value = 1) Then
-            CalcTieLength(Me.Item(JO_CENTER_BETWEEN_PAIRS_OVER).Value, True, True)
+            CalcTieLength(Me.Item(J2_START_CENTRES).Value, True, True)
             Dim vOddTiedx As DSCGEOMCOMLib.Vector3d
             Dim iTiePosition As Integer
             vOddTiedx = New DSCGEOMCOMLib.Vector3dClass
@@ -1147,9 +1147,9 @@ Public MustInherit Class MezzFloor
             ' reset from the user setting for the pairs that follow.
             Me.Item(JO_CREATE_TIES_OVER).Value = Me(J4_CREATE_TIES).Value
 
-            ' Moves from the lone-beam tie line to the first pair's tie line. Example: between
-            ' pairs 600 and centres 500 give 550.
-            dblCentersbwsets = (Me.Item(JO_CENTER_BETWEEN_PAIRS_OVER).Value + Me(J2_CENTERS_OF_PAIRS).Value) * 0.5
+            ' Moves from the lone-beam tie line to the first pair's tie line. Example: start
+            ' centres 500 and centres of pairs 600 give 550.
+            dblCentersbwsets = (Me.Item(J2_START_CENTRES).Value + Me(J2_CENTERS_OF_PAIRS).Value) * 0.5
 
             If CBool(Me.Item(J4_ODD_TIE_POSITION).Value = "TopHoles") Then
                 If m_CenterToCenter > 0.0 Then

@@ -141,6 +141,16 @@ Public Class FloorTests
     End Sub
 
     <Fact>
+    Public Sub ALoneFirstBeamIsTiedOnTheStartCentresAndThePairAfterIt()
+        Dim Joint As JointClass = Place(New Mezzanine_Floor.MezzFloorOverSail, 3000, "TiePositions", "MidSpan", "FirstBeamOrientation", 1, "OddTiePosition", "Offset")
+        Assert.Equal(New Double() {50, 550, 1150, 1750, 2350, 2950}, Xs(Beams(Joint, "Cold_Rolled_Floorbeam")))
+        Dim Ties As List(Of StraightBeamClass) = Beams(Joint, "Cold_Rolled_Tie")
+        ' The lone beam at 50 is tied to 550 (start centres 500), the first pair is 550 and 1150.
+        Assert.Equal(300.0, (Ties(0).StartPoint.x + Ties(0).EndPoint.x) / 2, 6)
+        Assert.Equal(850.0, (Ties(1).StartPoint.x + Ties(1).EndPoint.x) / 2, 6)
+    End Sub
+
+    <Fact>
     Public Sub EquispacedFloorsUseThePairCentresBetweenPairs()
         Dim Pairs As JointClass = Place(New Mezzanine_Floor.MezzFloorOverSail, 3000, "CenBTWpairs", 900.0)
         Assert.Equal(New Double() {50, 550, 1450, 2050, 2950}, Xs(Beams(Pairs, "Cold_Rolled_Floorbeam")))

@@ -64,6 +64,8 @@ Public Class Parameters : Inherits ASPropertyPageBase
                 Me.AdjEqCleatHolesCheck.Visible = False
             End If
 
+            Me.setErrorAdjustEqCleatHoles()
+
 
         Catch ex As Exception
             ' Errors during refresh go to the command prompt rather than to a field indicator.
@@ -272,6 +274,8 @@ Public Class Parameters : Inherits ASPropertyPageBase
             ' Save the joint object to the database
             Me.m_ThisRule.Joint.SaveData(Me.m_ThisRule)
             m_ThisRule.Joint.UpdateDrivenConstruction()
+
+            InvalidInputIndicator.SetError(Me.AdjEqCleatHolesCheck, "")
 
         Catch ex As Exception
             InvalidInputIndicator.SetError(Me.AdjEqCleatHolesCheck, ex.Message)

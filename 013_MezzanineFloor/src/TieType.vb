@@ -76,8 +76,8 @@ Public Class TieType
     Public Overrides Sub UpdateDisplay()
         Try
             ' Stays True for the whole refresh so the TieTypeList handler ignores selection
-            ' changes caused by rebinding. It is cleared at the normal end and on the early exit
-            ' below.
+            ' changes caused by rebinding. It is cleared at the normal end, on the early exit
+            ' below and when the refresh fails.
             m_Initialize = True
             m_ThisRule.Joint.LoadData(m_ThisRule)
             TieTypeLabel.Enabled = False
@@ -229,6 +229,7 @@ Public Class TieType
             m_Initialize = False
 
         Catch exc As Exception
+            m_Initialize = False
             AsBaseAcadCommandPrompt(exc.Message)
         End Try
     End Sub

@@ -141,10 +141,10 @@ Partial Public Class ZenreNiaRoofAntiSag
 
     Public Property DiagonalBraceOthers() As String
         Get
-            Return Me("DiagonalBraceModelRoleName").Value
+            Return Me("DiagonalBraceOthers").Value
         End Get
         Set(ByVal value As String)
-            Me("DiagonalBraceModelRoleName").Value = value
+            Me("DiagonalBraceOthers").Value = value
         End Set
     End Property
 
@@ -212,10 +212,10 @@ Partial Public Class ZenreNiaRoofAntiSag
 
     Public Property DiagonalBraceHeaOthers() As String
         Get
-            Return Me("DiagonalBrace(Heavy)ModelRoleName").Value
+            Return Me("DiagonalBrace(Heavy)Others").Value
         End Get
         Set(ByVal value As String)
-            Me("DiagonalBrace(Heavy)ModelRoleName").Value = value
+            Me("DiagonalBrace(Heavy)Others").Value = value
         End Set
     End Property
 

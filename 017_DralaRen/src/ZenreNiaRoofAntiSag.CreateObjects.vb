@@ -208,7 +208,7 @@ Partial Public Class ZenreNiaRoofAntiSag
             dblCleatDenotation = 0
 
             If intSideRailCount > 3 Then intSideRailCount = 3
-            For i As Integer = 0 To NumberOfLowerEbCleats - 1
+            For i As Integer = 0 To intSideRailCount - 1
                 Dim objBrCleat As StraightBeam
                 objBrCleat = LowerEavesBraceCleats(i)
 
@@ -506,6 +506,8 @@ Partial Public Class ZenreNiaRoofAntiSag
             For m_PurlinCount = 0 To NumberOfPurlins - 2
                 If m_PurlinCount < NumberOfPurlins - 2 Then
                     bNextBraceAdjacent = m_IsDiagonalBrace(m_PurlinCount + 1, intRowPointer)
+                Else
+                    bNextBraceAdjacent = False
                 End If
                 If m_PurlinCount > 0 Then
                     bPreviousBraceAdjacent = m_IsDiagonalBrace(m_PurlinCount - 1, intRowPointer)
@@ -604,7 +606,7 @@ Partial Public Class ZenreNiaRoofAntiSag
                     strDiagonalBraceLevels = strDiagonalBraceLevels & (m_PurlinCount + 1).ToString & ","
                 End If
             Next
-            DiagonalBracePurlinLevels = straStr
+            DiagonalBracePurlinLevels = strDiagonalBraceLevels
 
             SagbarType = strOldSagbarType
             CladdingType = strOldCladdingType
@@ -622,7 +624,9 @@ Partial Public Class ZenreNiaRoofAntiSag
 
         Catch ex As Exception
             'Errors will be caught out in the Engine
-            MessageBox.Show(ex.Message, ApplicationTitle, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            If ex.Message <> "" Then
+                MessageBox.Show(ex.Message, ApplicationTitle, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            End If
             Throw New CancelRuleException
 
         Finally

@@ -596,6 +596,7 @@ WholeSideRailStrut12:
         ResultObjects.Add(AddBeamer)
 
         TempPoint.setFrom(EndCleatPt1)
+        TempVector.setFrom(TempCS.YAxis)
         TempVector.Normalize()
         TempVector.Multiply(-EndClearance)
         TempPoint.Add(TempVector)

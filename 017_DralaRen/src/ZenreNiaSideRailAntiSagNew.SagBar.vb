@@ -271,10 +271,10 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
                         If SideRailFlushWeb = "Both" Then SideRailFlushWeb = "Bottom"
                         If SideRailFlushWeb = "Top" Then SideRailFlushWeb = "None"
                     Else
-                        'translate to ex flange of first Side Rail
+                        'translate to ex flange of second Side Rail
                         tempVector.setFrom(tempCS.YAxis)
                         tempVector.Normalize()
-                        tempVector.Multiply(firstSideRail.getProfType.getGeometricalData(eProfCommonData.ProfHeight_h) - firstSideRailThickness)
+                        tempVector.Multiply(secondSideRail.getProfType.getGeometricalData(eProfCommonData.ProfHeight_h) - secondSideRailThickness)
                         tempVector.Multiply(-1)
                         ' This changes upperPoint itself. The bars end from here, and the plate
                         ' holes are based on it.

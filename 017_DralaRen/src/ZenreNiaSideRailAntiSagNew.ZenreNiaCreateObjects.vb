@@ -600,6 +600,8 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
 
             angleStrutGen = False
 
+            rowSpan = Me.m_SettingOut(0)
+
             For m_RowCount = 0 To RowsCount - 1
 
                 cummulativeDistance += m_SettingOut(m_RowCount)
@@ -669,7 +671,7 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
 
                     ' The result is stored per row, and angleStrutGen records whether any row on
                     ' this rail got a brace.
-                    m_IsDiagonalBrace(m_RailCount, m_RowCount) = CreateZenreNiaSideDiagonalBrace(rowNode, railDist, rowSpan, StrutType, False, False)
+                    m_IsDiagonalBrace(m_RailCount, m_RowCount) = CreateZenreNiaSideDiagonalBrace(rowNode, railDist, rowSpan, strRestType, False, False)
 
                     If m_IsDiagonalBrace(m_RailCount, m_RowCount) = True Then
                         angleStrutGen = True

@@ -347,7 +347,7 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
                     If currentDistance - 210 >= setSummation Then
                         ' The rails on both sides of the limit are at least 210 mm away, so a full
                         ' 4000 mm piece fits.
-                        If m_RelativeRailDistances(i - 1) + 210 <= setSummation Then
+                        If If(i > LBound(m_RelativeRailDistances), m_RelativeRailDistances(i - 1), 0.0) + 210 <= setSummation Then
                             ReDim Preserve m_TopHatLengths(setIndex)
                             m_TopHatLengths(setIndex) = maxDistance
                             setSummation = setSummation + maxDistance

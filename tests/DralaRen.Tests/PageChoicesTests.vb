@@ -84,6 +84,22 @@ Public Class PageChoicesTests
         AssertBoltedThroughSleeveAndEach(Joint, Sleeve, TopHats)
     End Sub
 
+    <Fact>
+    Public Sub SideRailTopHatsSplitAFirstRailGapLongerThanOnePiece()
+        Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 2)
+        Members(2) = Model.Beam("CR_EB", "EB20220", {0, -243, 6501}, {6000, -243, 6501})
+        ' The second rail 4400 above the first: the first 4000 piece ends between them.
+        Members(4) = Model.Beam("CR_C", "C20216", {0, -196, 5400}, {6000, -196, 5400}, 90)
+        Dim Rule As New ZenreNiaSideRailAntiSagNew
+        Using Box As New MessageAnswers
+            Dim Joint As JointClass = Model.Place(Rule, Members(0), Members(1), Model.Picks(Members.Skip(3)), Members(2))
+            Model.Change(Joint, Rule, "SideRailRestraintType", "Verticalrail")
+            Model.Change(Joint, Rule, "UseTopHat", 1)
+            Dim TopHats As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Tie").Where(Function(b) b.SectionName = "C20216").ToList()
+            Assert.Equal({4000.0, 1634.0}, TopHats.Select(Function(t) Math.Round(t.EndPoint.z - t.StartPoint.z)))
+        End Using
+    End Sub
+
     ''' <summary>Each top hat takes the sleeve's joint bolt and a pair of its angled side bolts, and each
     ''' of the three runs from the sleeve straight into the top hat: the sleeve lies against it.</summary>
     Private Shared Sub AssertBoltedThroughSleeveAndEach(ByVal Joint As JointClass, ByVal Sleeve As StraightBeamClass, ByVal TopHats As List(Of StraightBeamClass))

@@ -487,17 +487,19 @@ Partial Public Class ZenreNiaVCRatColumn
 
                 End Select
             Next
-            ' The eaves strut reuses dOffset1 as the loop left it, so with fewer than two rails it
-            ' stays 0.0 even on the fin plate path.
+            ' The eaves strut takes the rail offset on the fin plate paths, as the loop does; the
+            ' VCR strut path receives dOffset1 as 0.0.
             If IsEavesBeam Then
                 Select Case sCStrutSymbolName
                     Case "SV"
                         If VCRatColumnFixingMethodDummy = "FinPlate" Then
+                            dOffset1 = VCRatColumnOffset
                             CreateFinPlateStrut(dOffset1, m_StrutData, True)
                         Else
                             CreateSideRailVCRStrut(dOffset1, m_StrutData, True)
                         End If
                     Case "SC"
+                        dOffset1 = VCRatColumnOffset
                         CreateFinPlateStrut(dOffset1, m_StrutData, True)
                 End Select
             End If

@@ -140,7 +140,7 @@ Partial Public Class ZenreNiaVCRatColumn
                 'Introducing a tolerance check
                 If RelativeTopHatLength - 210 >= RelativeTopHatPosition Then
                     'Check additional tophats have to be introduced?
-                    If m_RelativeRailDistances(i - 1) + 210 <= RelativeTopHatPosition Then
+                    If i = m_RelativeRailDistances.GetLowerBound(0) OrElse m_RelativeRailDistances(i - 1) + 210 <= RelativeTopHatPosition Then
                         ReDim Preserve m_TopHatLengths(NumberOftopHats)
                         m_TopHatLengths(NumberOftopHats) = (LeastTophatLength)
                         RelativeTopHatPosition = RelativeTopHatPosition + LeastTophatLength

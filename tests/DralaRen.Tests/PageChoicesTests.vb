@@ -100,6 +100,24 @@ Public Class PageChoicesTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TopHatsAtAColumnSplitAFirstRailGapLongerThanOnePiece()
+        Dim Members As List(Of StraightBeamClass) = Model.Column(2)
+        Members(0) = Model.Beam("HEA", "HEA200", {0, 0, 0}, {0, 0, 6400})
+        ' The second rails 4400 above the first: the first 4000 piece ends between them.
+        Members(2) = Model.Beam("CR_C", "C20216", {150, -196, 5400}, {-6000, -196, 5400}, 90)
+        Members(4) = Model.Beam("CR_C", "C20216", {-150, -196, 5400}, {6000, -196, 5400}, 90)
+        Members(5) = Model.Beam("CR_EB", "EB20220", {150, -243, 6501}, {-6000, -243, 6501})
+        Members(6) = Model.Beam("CR_EB", "EB20220", {-150, -243, 6501}, {6000, -243, 6501})
+        Dim Rule As New ZenreNiaVCRatColumn
+        Dim Joint As JointClass = Model.Place(Rule, Members(0), Model.Picks(Members.Skip(1).Take(2)), Model.Picks(Members.Skip(3).Take(2)), Members(5), Members(6))
+        Using Box As New MessageAnswers
+            Model.Change(Joint, Rule, "UseTopHat", 1)
+        End Using
+        Dim TopHats As List(Of StraightBeamClass) = Model.Created(Joint, "Cold_Rolled_Tie").Where(Function(b) b.SectionName = "C20216").ToList()
+        Assert.Equal({4000.0, 1634.0}, TopHats.Select(Function(t) Math.Round(t.EndPoint.z - t.StartPoint.z)))
+    End Sub
+
     ''' <summary>Each top hat takes the sleeve's joint bolt and a pair of its angled side bolts, and each
     ''' of the three runs from the sleeve straight into the top hat: the sleeve lies against it.</summary>
     Private Shared Sub AssertBoltedThroughSleeveAndEach(ByVal Joint As JointClass, ByVal Sleeve As StraightBeamClass, ByVal TopHats As List(Of StraightBeamClass))

@@ -662,10 +662,10 @@ Public Class TalvedexLatticeBeam
         Next
 
         Dim lVersion As Integer
-        lVersion = pFiler.readVersion
+        lVersion = Version
         For Each lJointProperty As JointProperty In m_LacingInserted
             If lJointProperty.Persistent = ePersistency.[Global] Then
-                ' Entries newer than the stored version are skipped and keep their defaults.
+                ' Entries newer than the rule's version are skipped and keep their defaults.
                 If lJointProperty.Version <= lVersion Then
                     lJointProperty.ReadFromFiler(pFiler)
                 End If
@@ -1253,7 +1253,11 @@ Public Class TalvedexLatticeBeam
                 Else
                     If .m_Count = 0 Then
                         tempLacing1 = m_NodeLines(.m_Count)
-                        tempLacing2 = m_Lacings(.m_Count + 1)
+                        If .m_Count = CInt(NumberOfNodes - 2) Then
+                            tempLacing2 = m_NodeLines(.m_Count + 1)
+                        Else
+                            tempLacing2 = m_Lacings(.m_Count + 1)
+                        End If
                     ElseIf .m_Count = CInt(NumberOfNodes - 2) Then
                         tempLacing1 = m_Lacings(.m_Count - 1)
                         tempLacing2 = m_NodeLines(.m_Count + 1)
@@ -1712,6 +1716,7 @@ Public Class TalvedexLatticeBeam
                 Continue For
             End If
             StartPoint.setFrom(m_InnerNodes(i))
+            gapDirection.setFrom(m_SystemCS.YAxis)
             If isTempCurved Then
                 finalLaceStartPnt.setFrom(tempJoint.ArcCenter(True))
                 gapDirection = StartPoint.Subtract(finalLaceStartPnt)
@@ -1792,6 +1797,9 @@ Public Class TalvedexLatticeBeam
                 Else
                     TempLace.StartPoint = EndPoint
                     TempLace.EndPoint = StartPoint
+                    Dim swapPnt As Point3d = StartPoint
+                    StartPoint = EndPoint
+                    EndPoint = swapPnt
                 End If
 
             Else

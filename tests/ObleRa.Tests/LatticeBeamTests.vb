@@ -88,6 +88,36 @@ Public Class LatticeBeamTests
     End Sub
 
     <Fact>
+    Public Sub AnInsertedLacingTrimmedToTheChordFacesIsCutAtTheFaceOfEachEnd()
+        Dim Members As List(Of StraightBeamClass) = Model.Lattice(0, 1500, 3000)
+        Dim Rule As New TalvedexLatticeBeam
+        Dim Joint As JointClass = Place(Rule, Members, Members(2), Members(3), Members(4))
+        Dim Inserted As JointPropertyList = GetType(TalvedexLatticeBeam).GetField("m_LacingInserted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Rule)
+        Inserted(2).Value = True
+        Rule.TrimSystemLinesToChordFace = True
+        Joint.SaveData(Rule)
+        Joint.UpdateDrivenConstruction()
+        ' Up from the bottom chord's face to the top chord's, its start cut at the bottom face and
+        ' its end at the top one.
+        Dim Additional As StraightBeamClass = Model.Created(Joint, "Lacing_Middle").Single()
+        Assert.Equal({1500.0, 50.0, 1500.0, 950.0}, Ends(Additional))
+        Dim Cuts As List(Of BeamShorteningClass) = Joint.Construction.OfType(Of BeamShorteningClass).Where(Function(s) s.Owner Is Additional).ToList()
+        Assert.Equal(50.0, Math.Round(Cuts.Single(Function(s) s.BeamEnd = eBeamEnd.kStart).cs.Origin.z))
+        Assert.Equal(950.0, Math.Round(Cuts.Single(Function(s) s.BeamEnd = eBeamEnd.kEnd).cs.Origin.z))
+    End Sub
+
+    <Fact>
+    Public Sub TwoNodeLinesGetTheOneLacingBetweenThem()
+        Dim Members As List(Of StraightBeamClass) = Model.Lattice(0, 1500)
+        Using Answers As New MessageAnswers
+            Dim Joint As JointClass = Place(New TalvedexLatticeBeam, Members, Members(2), Members(3))
+            Assert.Empty(Answers.Messages)
+            Dim Lacing As StraightBeamClass = Joint.Construction.OfType(Of StraightBeamClass).Single(Function(b) b.SectionName = "SHS60x60x4")
+            Assert.Equal({0.0, 985.0, 1500.0, 15.0}, Ends(Lacing))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ASwappedSlopeStartsTheLacingsAtTheBottomChord()
         Dim Members As List(Of StraightBeamClass) = Model.Lattice(0, 1500, 3000)
         Dim Rule As New TalvedexLatticeBeam

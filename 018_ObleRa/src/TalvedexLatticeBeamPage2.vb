@@ -62,6 +62,7 @@ Public Class TalvedexLatticeBeamPage2
 
     Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
 
         ' Reload first so the colour reset below reaches the objects created by the latest
         ' rebuild.
@@ -91,7 +92,9 @@ Public Class TalvedexLatticeBeamPage2
         Next
 
         m_ThisRule.Joint.FocusToAcad()
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
 #End Region
@@ -139,12 +142,12 @@ Public Class TalvedexLatticeBeamPage2
     End Sub
 
     Private Sub TalvedexLatticeBeamPage2_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
-        ' Showing or hiding the page always starts with no node selected.
-        SelectPositionUpDown.Value = 0
-
         If m_ThisRule Is Nothing Then
             Exit Sub
         End If
+
+        ' Showing or hiding the page always starts with no node selected.
+        SelectPositionUpDown.Value = 0
 
         If Visible Then
             ' Called directly because ValueChanged is not raised when the value was already 0.

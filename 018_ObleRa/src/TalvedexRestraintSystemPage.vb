@@ -25,6 +25,7 @@ Public Class TalvedexRestraintSystemPage
         ' Any change events raised while the controls are filled below return early on this flag,
         ' so loading the page never saves or rebuilds the joint.
         m_IsInitialising = True
+        Try
 
         ' The rule is reloaded from the joint first, so the controls show the stored values rather
         ' than stale ones in memory.
@@ -63,6 +64,9 @@ Public Class TalvedexRestraintSystemPage
             If (0 < m_ThisRule.NumberOfLowerEbCleats) OrElse (0 < m_ThisRule.NumberOfUpperEbCleats) Then
                 TypeList.Enabled = False
                 EavesBraceCSKboltCheck.Enabled = False
+            Else
+                TypeList.Enabled = True
+                EavesBraceCSKboltCheck.Enabled = True
             End If
 
         End If
@@ -91,7 +95,9 @@ Public Class TalvedexRestraintSystemPage
             CladdingTypeList.Enabled = False
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

@@ -510,6 +510,8 @@ Partial Public Class TalvedexRoofAntiSag
 
                 If m_PurlinCount < NumberOfPurlins - 2 Then
                     m_CheckImplicit = m_IsDiagonalBrace(m_PurlinCount + 1, l_NumberOfRows)
+                Else
+                    m_CheckImplicit = False
                 End If
 
                 If m_PurlinCount > 0 Then
@@ -653,7 +655,9 @@ Partial Public Class TalvedexRoofAntiSag
             Throw (New ASBaseLibrary.CancelRuleException)
 
         Catch ex As Exception
-            MsgBox(ex.Message, MsgBoxStyle.Exclamation, ApplicationTitle)
+            If ex.Message <> "" Then
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, ApplicationTitle)
+            End If
             Throw (New ASBaseLibrary.CancelRuleException)
 
         End Try

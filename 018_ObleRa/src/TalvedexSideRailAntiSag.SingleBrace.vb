@@ -271,6 +271,7 @@ There:
         ResultObjects.Add(beamShortening1)
 
         'DB+ and Cr1-
+        bPoint.setFrom(PointEnd.Subtract(PointStart))
         bPoint.Normalize()
         bPoint.Multiply(m_DiagonalBrace.ShortenAtEnd * -1)
         DbMinusCutPoint.setFrom(PointEnd)

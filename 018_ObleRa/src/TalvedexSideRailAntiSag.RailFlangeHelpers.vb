@@ -72,7 +72,10 @@ Partial Public Class TalvedexSideRailAntiSag
 
         rayT = New Axis()
         rayT = New Axis(thisCS.YAxis, refPoint)
-        rayT.IntersectWithBeam(CType(thisRail, AstSTEELAUTOMATIONLib.IBeam), pTmp)
+        If (Not rayT.IntersectWithBeam(CType(thisRail, AstSTEELAUTOMATIONLib.IBeam), pTmp)) Then
+            CheckRailFlange = False
+            Exit Function
+        End If
         yDist1 = refPoint.DistanceTo(pTmp)
 
         ' The second probe is the same point moved dist along Z.
@@ -82,7 +85,10 @@ Partial Public Class TalvedexSideRailAntiSag
         moveVector.Multiply(dist)
         linePoint.Add(moveVector)
         rayT = New Axis(thisCS.YAxis, linePoint)
-        rayT.IntersectWithBeam(CType(thisRail, AstSTEELAUTOMATIONLib.IBeam), pTmp)
+        If (Not rayT.IntersectWithBeam(CType(thisRail, AstSTEELAUTOMATIONLib.IBeam), pTmp)) Then
+            CheckRailFlange = False
+            Exit Function
+        End If
         yDist2 = linePoint.DistanceTo(pTmp)
 
         ' If both probes are the same Y distance from the rail, within EPS, the line stays on one

@@ -35,7 +35,7 @@ Partial Public Class TalvedexSideRailAntiSag
 
         Dim ArmaturaTraceLinePle As Point3d = New Point3d
         Dim ArmaturaTraceLine As New Point3d
-        ArmaturaTraceLinePle.Create(0, DistanceFromSupports, RailData.Height - StrutData.CSRotation - RailData.GaugeLine2 / 2)
+        ArmaturaTraceLinePle.Create(0, DistanceFromSupports, RailData.Height - RailData.GaugeLine1 - RailData.GaugeLine2 / 2)
         ArmaturaTraceLinePle.TransformBy(innerLocalRailCS.Matrix3d)
         Dim ArmaturaTraceAxis As Axis = New Axis(innerLocalRailCS.YAxis, ArmaturaTraceLinePle)
 

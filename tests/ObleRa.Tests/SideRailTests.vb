@@ -35,6 +35,20 @@ Public Class SideRailTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub TheStrutsAreBoltedThroughTheRailsGaugeLines()
+        Dim Members As List(Of StraightBeamClass) = Model.Wall(6000, 3)
+        Dim Joint As JointClass = Model.Place(New TalvedexSideRailAntiSag, Members(0), Members(1), Model.Picks(Members(2), Members(3), Members(4)), Members(5))
+        ' The rails' web of 202 at y = -196 has its gauge lines 66 and 136 from its edge, 35 either
+        ' side of its middle: every strut cleat's pair of bolts into a rail goes through them.
+        Dim Rails As StraightBeamClass() = {Members(2), Members(3), Members(4)}
+        Dim Bolts As List(Of BoltClass) = Joint.Construction.OfType(Of BoltClass).Where(Function(b) Rails.Any(Function(r) b.ConnectedParts.Contains(r))).ToList()
+        Assert.NotEmpty(Bolts)
+        For Each Bolt As BoltClass In Bolts
+            Assert.Equal({-231.0, -161.0}, Bolt.MidPoints.Cast(Of Point3d).Select(Function(p) Math.Round(p.y)).OrderBy(Function(y) y))
+        Next
+    End Sub
+
     ''' <summary>
     ''' The rule placed on the wall's columns, rails and eaves beam, then rebuilt without the eaves
     ''' hanger, its diagonal braces by the design rule or by the levels ticked on the page.

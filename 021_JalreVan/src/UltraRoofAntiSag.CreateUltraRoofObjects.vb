@@ -275,7 +275,9 @@ AstSTEELAUTOMATIONLib.eProfCommonData.eProfGD_Width)
                     ' CInt rounds half to even. With dBraceCentre 31000 and a 15000 limit, this
                     ' gives 2 rows. With 13 purlins the spacing is 12 / 2 = 6, so the levels are
                     ' 6,12, which the shift below moves to 4,10. This branch adds no end levels.
-                    nNoOfRows = CInt(dBraceCentre / nMaxStrutDist)
+                    If nMaxStrutDist > 0 Then
+                        nNoOfRows = CInt(dBraceCentre / nMaxStrutDist)
+                    End If
                     If nNoOfRows > 0 Then
                         profilevalue = CType((Purlins.Count - 1) / nNoOfRows, Integer)
                     End If
@@ -390,7 +392,7 @@ AstSTEELAUTOMATIONLib.eProfCommonData.eProfGD_Width)
 
         oCS = New DSCGEOMCOMLib.CS3d
         dTempDist = 0
-        For nPos = 0 To NumberOfLowerEbCleats - 1
+        For nPos = 0 To System.Math.Min(NumberOfLowerEbCleats, 4) - 1
             ' dTempDist accumulates the increments, which gives this cleat's position along the
             ' bay. A cleat whose rounded mid-point x falls short of it stops the whole rule after
             ' the warning.
@@ -409,7 +411,7 @@ AstSTEELAUTOMATIONLib.eProfCommonData.eProfGD_Width)
         Next nPos
 
         dTempDist = 0
-        For nPos = 0 To NumberOfUpperEbCleats - 1
+        For nPos = 0 To System.Math.Min(NumberOfUpperEbCleats, 4) - 1
             dTempDist = dTempDist + m_SettingOutUpper(nPos)
             If nPos < NumberOfUpperEbCleats Then
                 oBraceEbs = UpperEavesBraceCleats(nPos)
@@ -697,6 +699,7 @@ AstSTEELAUTOMATIONLib.eProfCommonData.eProfGD_Width)
                             SettingOut3 = RoofBaySpan / 3
                             SettingOut4 = 0
                         End If
+                        HaveTwoOptionsForRows = True
                         m_MainStrutType = "ROOF_PURLINTIE"
                     Else
                         If DecreaseNoOfStandardRows Then
@@ -1442,10 +1445,14 @@ AstSTEELAUTOMATIONLib.eProfCommonData.eProfGD_Width)
                 dTempDist = dTempDist + m_FirstSettingOuts(m_RowCount)
                 If m_IsDiagonalBrace(m_PurlinCount, NumberOfRows) Then
                     ' CreateUltraDiagonalBrace returns whether a brace was created. The result is
-                    ' kept per row and also sets the flag for the missing-brace notice.
-                    m_IsDiagonalBrace(m_PurlinCount, m_RowCount) = CreateUltraDiagonalBrace(
+                    ' kept per row where the bay has a row column, and also sets the flag for the
+                    ' missing-brace notice.
+                    Dim bFirstRowBrace As Boolean = CreateUltraDiagonalBrace(
                m_FirstSettingOuts(m_RowCount), dTempDist, m_FirstSettingOuts(m_RowCount + 1))
-                    If m_IsDiagonalBrace(m_PurlinCount, m_RowCount) Then
+                    If m_RowCount < NumberOfRows Then
+                        m_IsDiagonalBrace(m_PurlinCount, m_RowCount) = bFirstRowBrace
+                    End If
+                    If bFirstRowBrace Then
                         bRowWithDiagBrace = True
                     End If
                 End If

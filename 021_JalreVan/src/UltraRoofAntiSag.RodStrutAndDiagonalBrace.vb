@@ -360,7 +360,7 @@ Partial Public Class UltraRoofAntiSag
                 SettingOut += 100.0
             End If
             If m_RowCount > 0 Then
-                If Not Me.m_IsSRSOffset(CInt(m_RowCount - 1)) Then
+                If Me.m_IsSRSOffset(CInt(m_RowCount)) AndAlso Not Me.m_IsSRSOffset(CInt(m_RowCount - 1)) Then
                     PreSettingOut += 100.0
                 End If
             ElseIf Me.m_IsSRSOffset(CInt(m_RowCount)) Then

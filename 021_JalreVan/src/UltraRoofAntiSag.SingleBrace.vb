@@ -287,13 +287,13 @@ Partial Public Class UltraRoofAntiSag
         vShortening = vBS.addBeamShortening(AstSTEELAUTOMATIONLib.eBeamEnd.eBeginEnd, BraceShorteningPlane)
         Me.ResultObjects.Add(vShortening)
 
-        ' The vector was scaled for the start shortening, so it must be normalized again before it
-        ' is scaled for the end.
+        ' The vector was scaled for the start shortening, so the end takes the brace's direction again.
+        Call directionVector.setFrom(TopPointModify.Subtract(BottomPointModify))
         Call directionVector.Normalize()
         If (IsMiddle = True) AndAlso (isUseHeavy = False) Then
             Call directionVector.Multiply(-Me.m_DiagonalBrace.ShortenAtStart - 10)
         Else
-            Call directionVector.Multiply(Me.m_DiagonalBrace.ShortenAtEnd)
+            Call directionVector.Multiply(-Me.m_DiagonalBrace.ShortenAtEnd)
         End If
         Call BraceShorteningOrigin.setFrom(TopPointModify)
         Call BraceShorteningOrigin.Add(directionVector)

@@ -60,4 +60,20 @@ Partial Public Class RuleTests
             Assert.Equal(AtStart.Max(), AtEnd.Max(), 6)
         Next
     End Sub
+
+    ''' <summary>
+    ''' Each diagonal brace is cut back at its end as at its start, not lengthened past its top point.
+    ''' </summary>
+    <Fact>
+    Public Sub RoofDiagonalBracesAreCutBackAtBothEnds()
+        Dim Rule As New UltraRoofAntiSag
+        Dim Joint As JointClass = PlaceRoof(Rule, Model.Roof(6000, 4))
+        Model.Change(Joint, Rule, "DiagonalBracePurlinLevels", "2")
+        Dim Braces As List(Of StraightBeamClass) = Model.CreatedWithSection(Joint, "C20216").Where(Function(b) Math.Abs(b.StartPoint.x - b.EndPoint.x) > 2000).ToList()
+        Assert.Equal(2, Braces.Count)
+        For Each Brace As StraightBeamClass In Braces
+            Assert.True(Brace.StartLengthOffset < 0)
+            Assert.Equal(Brace.StartLengthOffset, Brace.EndLengthOffset, 6)
+        Next
+    End Sub
 End Class

@@ -1001,8 +1001,8 @@ Partial Public Class UltraRoofAntiSag
         ResultObjects.Add(FBCleatBolts)
 
 
-        ' The purlin web hole is cut in Purlins(0), GaugeLine2 below TopPoint (above with
-        ' HookBolts), only when bIsDropped is False.
+        ' The purlin web hole is cut in the end purlin (the last one at the ridge), GaugeLine2
+        ' below TopPoint (above with HookBolts), only when bIsDropped is False.
         If bIsDropped = False Then
             CSBraceStartEnd.setFrom(CSGeneric)
             CSBraceStartEnd.Origin = TopPoint
@@ -1021,7 +1021,7 @@ Partial Public Class UltraRoofAntiSag
             Dim aPurlinBeam As StraightBeam
             Dim ThirdPurWebHole As Hole
 
-            aPurlinBeam = Purlins.Item(0)
+            aPurlinBeam = Purlins.Item(StrutEndConnectionOnPurlin)
 
             ThirdPurWebHole = aPurlinBeam.CreateHolePattern(AnHoleRole2, eHoleType.eCirc, ePatternArranger.eRectangularArrg, m_StrutData.BoltDiameter + 2, eBeamEnd.eStartOfBeam, CSBraceStartEnd)
             ThirdPurWebHole.SetRectangularArrangerInfo(0, PurlinData.GaugeLine2, 1, 1)

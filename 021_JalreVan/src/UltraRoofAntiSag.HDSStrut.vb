@@ -391,10 +391,10 @@ Partial Public Class UltraRoofAntiSag
         Call originPoint.Add(FaceVector)
         Call FaceVector.setFrom(fileSysCS.XAxis)
         Call FaceVector.Normalize()
-        Call FaceVector.Multiply(StrutData.Cleat.Offset)
+        Call FaceVector.Multiply(-StrutData.Cleat.Offset)
         Call originPoint.Add(FaceVector)
         ' This is the mirror of the first hole origin for the PurlinBeam2 end: -CSRotation along Y
-        ' and +Cleat.Offset along X from the second purlin hit.
+        ' and -Cleat.Offset along X from the second purlin hit.
         CleatCS.Origin = originPoint
 
         Dim StrutBHolePattern As Hole = Strut.CreateHolePattern(HoleRole, eHoleType.EHT_ROUND, ePatternArranger.EPA_RECTANGULAR, StrutData.BoltDiameter + 2, eBeamEnd.EB_START, CleatCS)

@@ -985,7 +985,7 @@ Public Class UltraRoofApexTie
 		End If
 
 		'create role for  half god engineering
-		m_ApexStrutRole = ConstructionHelpers.ConstructRole(ApexStrutCleatModelRoleName + "#2" & CStr(m_RowCount), AstSTEELAUTOMATIONLib.eClassType.ClassProfileSect, False)
+		m_ApexStrutRole = ConstructionHelpers.ConstructRole(ApexStrutModelRoleName + "#2" & CStr(m_RowCount), AstSTEELAUTOMATIONLib.eClassType.ClassProfileSect, False)
 		RoofAntiSagBase1.EnableBeamAttributes(m_ApexStrutRole)
         CreationHUCBottomCleat1 = ThisJoint.CreateStraightBeam(m_ApexStrutData.TieClassName, m_ApexStrutData.TieSectionName, m_ApexStrutRole, Point1_2, Point2_2, CreationSystemCs3d)
         CreationHUCBottomCleat1.refAxis = AstSTEELAUTOMATIONLib.eProfRefAxis.eAxisBotCentre1
@@ -994,7 +994,7 @@ Public Class UltraRoofApexTie
         CreationHUCBottomCleat1.Material = ApexStrutMaterial
         CreationHUCBottomCleat1.Coating = ApexStrutCoating
         CreationHUCBottomCleat1.Denotation = ApexStrutName
-        CreationHUCBottomCleat1.Note = ApexStrutName
+        CreationHUCBottomCleat1.Note = ApexStrutOthers
         If ApexStrutCommodity <> "" Then
             CreationHUCBottomCleat1.ItemNumber = ApexStrutCommodity
         End If
@@ -1359,7 +1359,7 @@ Public Class UltraRoofApexTie
 			CreationNotching11 = ApexTieObject1.addBeamShortening(AstSTEELAUTOMATIONLib.eBeamEnd.END1, PlaneWeb)
 			ResultObjects.Add(CType(CreationNotching11, AstSTEELAUTOMATIONLib.IAstObject))
 
-			CreationCS3d = CType(ApexTieTRCObject2.GetMiterCS(ApexTieObject1, AstSTEELAUTOMATIONLib.eBeamEnd.END1), DSCGEOMCOMLib.CS3d)
+			CreationCS3d = CType(ApexTieTRCObject2.GetMiterCS(ApexTieObject1, AstSTEELAUTOMATIONLib.eBeamEnd.END2), DSCGEOMCOMLib.CS3d)
 			PlaneWeb.CreateFromPointAndNormal(CreationCS3d.Origin, CreationCS3d.ZAxis)
 			CreationNotching2 = ApexTieObject1.addBeamShortening(AstSTEELAUTOMATIONLib.eBeamEnd.END2, PlaneWeb)
 			ResultObjects.Add(CType(CreationNotching2, AstSTEELAUTOMATIONLib.IAstObject))

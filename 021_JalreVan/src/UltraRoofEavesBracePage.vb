@@ -25,6 +25,7 @@ Public Class UltraRoofEavesBracePage
         ' writes values into the controls. Without it, each assignment could fire ValueChanged or
         ' SelChange and start a nested save, rebuild and refresh.
         m_IsInitialising = True
+        Try
         ' The rule is reloaded from the joint first, so the page shows the stored values rather
         ' than whatever the rule object held before.
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -68,6 +69,9 @@ Public Class UltraRoofEavesBracePage
                 TypeList.Enabled = False
                 EavesBraceCSKboltCheck.Enabled = False
                 StiffenerCleatCheck.Enabled = False
+            Else
+                TypeList.Enabled = True
+                EavesBraceCSKboltCheck.Enabled = True
             End If
         End If
 
@@ -87,7 +91,9 @@ Public Class UltraRoofEavesBracePage
         Else
             EavesTieTypeTopList.Enabled = False
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub TypeList_SelChange(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TypeList.SelChange

@@ -1457,7 +1457,7 @@ Partial Public Class UltraSideRailAntiSag
                                         bAddJambPresentforEnert = True Then
                                         If (m_RowCount + 1) Mod 2 = 0 Then
                                             CreateUltraSideVerticalRail(
-                                                dblDistFromFirstPt, oldVrailStrut, True, False)
+                                                dblDistFromFirstPt, oldVrailStrut, False, True)
                                         Else
                                             CreateUltraSideVerticalRailPCR(
                                                 dblDistFromFirstPt, m_PCRStrutData, True)

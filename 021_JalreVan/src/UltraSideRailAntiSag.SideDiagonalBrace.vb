@@ -189,7 +189,7 @@ Partial Public Class UltraSideRailAntiSag
                         If SideDiagonalBraceTopFixingRight = "RailCleatFirewall" Then
                             checkspaceBoltExist = Me.GetNearestBolt(pSupT, 50, temPoint, False, Nothing, Nothing, True)
                         ElseIf SideDiagonalBraceTopFixingRight = "RailCleatNonStandard" Then
-                            checkspaceBoltExist = Me.GetNearestBolt(pSupT, Me.SideDiagonalBraceBoltPositionXLeft, temPoint, False, Nothing, Nothing, True)
+                            checkspaceBoltExist = Me.GetNearestBolt(pSupT, Me.SideDiagonalBraceBoltPositionXRight, temPoint, False, Nothing, Nothing, True)
                         Else
                             checkspaceBoltExist = Me.GetNearestBolt(pSupT, 33, temPoint, False, Nothing, Nothing, True)
                         End If

@@ -160,10 +160,10 @@ Public Overrides Sub CreateObjects()
             m_EavesBeam = m_LeftEavesBeam
         End If
 
-        ' Both sides are sized whatever the handing, because the RailCleat search below fills the
-        ' left and right arrays.
-        ReDim m_StrutFixingBoltsLeft(CInt(m_LeftSideRails.Count))
-        ReDim m_StrutFixingBoltsRight(CInt(m_RightSideRails.Count))
+        ' Both sides are sized whatever the handing, and to the side with more rails, because the
+        ' RailCleat search below fills the left and right arrays for the handed side's rails.
+        ReDim m_StrutFixingBoltsLeft(Math.Max(m_LeftSideRails.Count, m_RightSideRails.Count))
+        ReDim m_StrutFixingBoltsRight(Math.Max(m_LeftSideRails.Count, m_RightSideRails.Count))
 
         ' Only rail sections whose standard key starts with "Ultra_BM" are accepted; any other
         ' section cancels the rule with a message naming the first side rail's section.
@@ -257,8 +257,12 @@ Private Sub CreateUltraVRCObjects()
         For m_RailCount = 0 To vNoOfLoops - 1
             ' If neither side has a bolt for a rail, the user sees the 1-based rail number, the
             ' method drops to FinPlate for the rest of this run, and the search stops.
-            m_StrutFixingBoltsLeft(m_RailCount) = GetNearestBolt(m_LeftSideRails(m_RailCount), 33, Nothing, False, Nothing, Nothing, False)
-            m_StrutFixingBoltsRight(m_RailCount) = GetNearestBolt(m_RightSideRails(m_RailCount), 33, Nothing, False, Nothing, Nothing, True)
+            If m_RailCount < m_LeftSideRails.Count Then
+                m_StrutFixingBoltsLeft(m_RailCount) = GetNearestBolt(m_LeftSideRails(m_RailCount), 33, Nothing, False, Nothing, Nothing, False)
+            End If
+            If m_RailCount < m_RightSideRails.Count Then
+                m_StrutFixingBoltsRight(m_RailCount) = GetNearestBolt(m_RightSideRails(m_RailCount), 33, Nothing, False, Nothing, Nothing, True)
+            End If
             If m_StrutFixingBoltsLeft(m_RailCount) Is Nothing AndAlso m_StrutFixingBoltsRight(m_RailCount) Is Nothing Then
                 MsgBox(ASBaseLibrary.GeneralHelpers.DatabaseUtilities.GetGUIString(83609) & " """ & (m_RailCount + 1) & """. " & ASBaseLibrary.GeneralHelpers.DatabaseUtilities.GetGUIString(83610), MsgBoxStyle.Information, ApplicationTitle)
                 VRatColumnFixingMethod = "FinPlate"

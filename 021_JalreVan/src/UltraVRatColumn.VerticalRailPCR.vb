@@ -498,12 +498,12 @@ Partial Public Class UltraVRatColumn
         tmpVector3D.Normalize()
 
         ' The end-shortening plane is pushed past the Rail face. With RailThickness 2,
-        ' CleatThickness 3 and EndGap 5 on a non-C section that is 2 + 3 + 10 = 15.
+        ' CleatThickness 3, EndGap 5 and CSRotation 4 on a non-C section that is 2 + 3 + 5 + 4 = 14.
         If railFlangeRailOk = True Then
             If (Me.IsCSection) Then
                 tmpVector3D.Multiply(RailThickness + StrutData.EndGap + StrutData.CSRotation)
             Else
-                tmpVector3D.Multiply(RailThickness + CleatThickness + StrutData.EndGap * 2)
+                tmpVector3D.Multiply(RailThickness + CleatThickness + StrutData.EndGap + StrutData.CSRotation)
             End If
         Else
             If Me.IsCSection Then

@@ -74,6 +74,7 @@ Public Class CleatPage
     Public Overrides Sub UpdateDisplay()
 
         m_IsInitialising = True
+        Try
 
         ' Refreshes the rule from the joint so the controls show the stored values rather than any
         ' unsaved ones.
@@ -117,7 +118,9 @@ Public Class CleatPage
         If Not m_ThisRule.equalAngle And Not m_ThisRule.StandardCleat Then
             SwapCleatOrientCheck.Enabled = True
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub StdCleatCheck_ClickEvent(ByVal sender As Object, ByVal e As System.EventArgs) Handles StdCleatCheck.ClickEvent

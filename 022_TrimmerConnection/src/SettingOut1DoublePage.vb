@@ -28,6 +28,7 @@ Public Class SettingOut1DoublePage
         ' Load the joint's stored data into the rule first so the controls show saved values, not
         ' stale ones.
         m_IsInitialising = True
+        Try
 
         'load rule data into the jointr
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -135,7 +136,9 @@ Public Class SettingOut1DoublePage
         If m_ThisRule.SwapCleatSide Then
             UseCSK1Check.Enabled = False
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
 
@@ -294,12 +297,19 @@ Public Class SettingOut1DoublePage
 
         m_ThisRule.SwapCleatSide = SwapCleatCheck.Value
 
-        'Save data in the jointr
-        m_ThisRule.Joint.SaveData(m_ThisRule)
+        Try
+            'Save data in the jointr
+            m_ThisRule.Joint.SaveData(m_ThisRule)
 
-        m_ThisRule.Joint.UpdateDrivenConstruction()
-        ' Refresh the page because the cleat side changes whether the countersink box is enabled.
-        UpdateDisplay()
+            m_ThisRule.Joint.UpdateDrivenConstruction()
+            ' Refresh the page because the cleat side changes whether the countersink box is enabled.
+            UpdateDisplay()
+
+            InvalidInputIndicator.SetError(SwapCleatCheck, "")
+
+        Catch ex As Exception
+            InvalidInputIndicator.SetError(SwapCleatCheck, ex.Message)
+        End Try
 
     End Sub
 

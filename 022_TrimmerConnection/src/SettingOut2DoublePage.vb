@@ -22,6 +22,7 @@ Public Class SettingOut2DoublePage
     Public Overrides Sub UpdateDisplay()
 
         m_IsInitialising = True
+        Try
 
         ' Loads the joint's stored values into the rule before the controls read them.
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -95,7 +96,7 @@ Public Class SettingOut2DoublePage
             UseCSK2Check.Enabled = True
         End If
 
-        If m_ThisRule.WCPExist1 = True Then
+        If m_ThisRule.WCPExist1 = True OrElse m_ThisRule.WCPExist2 = True OrElse m_ThisRule.UseRCR = True Then
             UseCSK2Check.Enabled = False
         Else
             UseCSK2Check.Enabled = True
@@ -112,7 +113,9 @@ Public Class SettingOut2DoublePage
             UseCSK2Check.Enabled = False
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

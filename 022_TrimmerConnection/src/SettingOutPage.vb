@@ -32,6 +32,7 @@ Public Class SettingOutPage
         ' Hold this flag for the whole refresh. The control values below are set in code, not by
         ' the user.
         m_IsInitialising = True
+        Try
         ' Load the stored joint data first, so the controls show the saved values rather than
         ' stale fields on the rule.
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -104,7 +105,9 @@ Public Class SettingOutPage
             BoltInvertSec_Check.Enabled = True
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 
@@ -233,10 +236,15 @@ Public Class SettingOutPage
         If m_ThisRule.SwapCleatSide = SwapCleatCheck.Value Then
             Exit Sub
         End If
-        m_ThisRule.SwapCleatSide = SwapCleatCheck.Value
-        m_ThisRule.Joint.SaveData(m_ThisRule)
-        m_ThisRule.Joint.UpdateDrivenConstruction()
-        ' Refresh the whole page because the cleat side changes whether UseCSKSecCheck is enabled.
-        UpdateDisplay()
+        Try
+            m_ThisRule.SwapCleatSide = SwapCleatCheck.Value
+            m_ThisRule.Joint.SaveData(m_ThisRule)
+            m_ThisRule.Joint.UpdateDrivenConstruction()
+            InvalidInputIndicator.SetError(SwapCleatCheck, "")
+            ' Refresh the whole page because the cleat side changes whether UseCSKSecCheck is enabled.
+            UpdateDisplay()
+        Catch ex As Exception
+            InvalidInputIndicator.SetError(SwapCleatCheck, ex.Message)
+        End Try
     End Sub
 End Class

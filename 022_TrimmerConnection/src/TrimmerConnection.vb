@@ -2466,7 +2466,7 @@ WeldStrategy:
                     End If
 
 
-                    If BoltInvertMain = True Then
+                    If BoltInvertMain = True And UseCSKBoltMain = False Then
                         vMirroredMainMem.Multiply(-1)
                     End If
 
@@ -2563,8 +2563,8 @@ WeldStrategy:
                 If TempUseCSKBoltMain = True And CleatMatch.PlateName = "none" And Not TrimmerBeamType Then
                     Dim holedefinition As AstSTEELAUTOMATIONLib.BoltHoleDefinition
                     holedefinition = ThisJoint.CreateBoltHoleParameter
-                    ' The tolerance is HPlateHoleDia less 12, so an HPlateHoleDia of 14 gives 2.
-                    holedefinition.HoleTolerance = (HPlateHoleDia - 12)
+                    ' The tolerance is HPlateHoleDia less the bolt: 14 with BoltFlangeDia 12 gives 2.
+                    holedefinition.HoleTolerance = (HPlateHoleDia - CleatMatch.BoltFlangeDia)
                     InfixBolt.ChangeHole(Plate, holedefinition)
                 End If
 
@@ -2669,7 +2669,7 @@ WeldStrategy:
                     If TempUseCSKBoltSec = True And CleatMatch.PlateName = "none" And Not TrimmerBeamType Then
                         Dim holedefinition As AstSTEELAUTOMATIONLib.BoltHoleDefinition
                         holedefinition = ThisJoint.CreateBoltHoleParameter
-                        holedefinition.HoleTolerance = HPlateHoleDia - 12
+                        holedefinition.HoleTolerance = HPlateHoleDia - CleatMatch.BoltFlangeDia
                         Infixbolt1.ChangeHole(Plate2, holedefinition)
                     End If
                 Else ' RCR
@@ -2709,9 +2709,9 @@ WeldStrategy:
                     WeldLastCreated = ThisJoint.CreateWeld(RoleOfWeld, AstSTEELAUTOMATIONLib.eWeldType.fFillet, 6, CType(ptWeld, AstSTEELAUTOMATIONLib.IPoint3d), CS_Weld)
                     WeldLastCreated.AssemblyLocation = eAssembleLocation.gAssyAssm
 
-                    WeldLastCreated.ChangeSeamType(eWeldSeam.gLowerWeld, UW_WeldType, UW_SurfaceShape, UW_WeldPreparation, UW_Thickness, LW_DistFromUpper)
+                    WeldLastCreated.ChangeSeamType(eWeldSeam.gUpperWeld, UW_WeldType, UW_SurfaceShape, UW_WeldPreparation, UW_Thickness, LW_DistFromUpper)
 
-                    WeldLastCreated.ChangeSeamType(eWeldSeam.gUpperWeld, LW_WeldType, LW_SurfaceShape, LW_WeldPreparation, LW_Thickness, LW_DistFromUpper)
+                    WeldLastCreated.ChangeSeamType(eWeldSeam.gLowerWeld, LW_WeldType, LW_SurfaceShape, LW_WeldPreparation, LW_Thickness, LW_DistFromUpper)
 
                     WeldLastCreated.ChangeWeldInfos(WeldSingleLength, WeldContinuous, WeldText)
 
@@ -2764,14 +2764,14 @@ WeldStrategy:
     ''' <summary>
     ''' The checks run in order and stop at the first failure, filling in the caption and message.
     ''' The secondary must be found as a cold-rolled section. A section-name comparison follows when
-    ''' the HotRolledExist property is False. Both members' X axes must be perpendicular. For a
-    ''' cold-rolled main member without WCP, the tops must be flush. Returns True when all checks
-    ''' pass.
+    ''' the HotRolledExist property is False and the secondary is no HIS WCP. Both members' X axes
+    ''' must be perpendicular. For a cold-rolled main member without WCP, the tops must be flush.
+    ''' Returns True when all checks pass.
     ''' </summary>
     Public Function Validations(ByVal MainMember As AstSTEELAUTOMATIONLib.StraightBeam, ByVal SecondaryMember As AstSTEELAUTOMATIONLib.StraightBeam, Optional ByVal HotRolledExist As Boolean = False, Optional ByVal WCPExist As Boolean = False, Optional ByRef ErrorMsgBoxCaption As String = "", Optional ByRef ErrorString As String = "") As Boolean
 
         Dim trimmerName As String = SecondaryMember.getProfType.getSectionName
-        Dim m_Main_Name As String = SecondaryMember.getProfType.getSectionName
+        Dim m_Main_Name As String = MainMember.getProfType.getSectionName
 
         'Trimmer must be cold rolled profile
         If Not MemberAvailability(SecondaryMember) Then
@@ -2781,7 +2781,7 @@ WeldStrategy:
         End If
 
         'Main Member must be equal to the Cold Roll Member
-        If Not Me.HotRolledExist Then
+        If Not Me.HotRolledExist And Not trimmerName = "HIS WCP" Then
             If Not m_Main_Name.Substring(1, 3) = trimmerName.Substring(1, 3) Then
                 ErrorMsgBoxCaption = DatabaseUtilities.GetGUIString(91017)
                 ErrorString = DatabaseUtilities.GetGUIString(91016)

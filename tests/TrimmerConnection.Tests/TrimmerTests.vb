@@ -228,4 +228,35 @@ Public Class TrimmerTests
             Assert.True(Through(Bolt, Bolt.ConnectedParts.OfType(Of PlateClass)().Single()))
         Next
     End Sub
+
+    ''' <summary>
+    ''' A trimmer of another depth than the main member, its top flush, is refused: the user declines
+    ''' another pick.
+    ''' </summary>
+    <Fact>
+    Public Sub ATrimmerOfAnotherDepthThanTheMainMemberIsRefused()
+        Dim Rule As New Global.TrimmerConnection.TrimmerConnection
+        Rule.Joint = New JointClass
+        Using User As New MessageBoxAnswer(2)
+            Assert.Throws(Of ASBaseLibrary.CancelRuleException)(Sub() Rule.Query(New AstUIClass(New Object() {Main(), New StraightBeamClass("CR_C", "C23220", Pt(3000, 50, 2914), Pt(3000, 4000, 2914), Nothing)})))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' With the cleat swapped and the main bolts inverted and countersunk, the main bolts still run
+    ''' through the cleat; the holes of the packing plates take the plate hole less the bolt.
+    ''' </summary>
+    <Fact>
+    Public Sub CountersunkMainBoltsKeepToTheCleatAndThePlateHoles()
+        Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnection, 2, New Object() {Main(), Beam("CR_C", "C20216", 50, 4000)}, _
+                                        "SwapCleatSide", True, "BoltInvertMain", True, "UseCSKBoltMain", True, "HPlateThickness", 3.0, "HPlateWidth", 60.0)
+        Dim MainBolt As BoltClass = Bolts(Joint).Single(Function(B) B.BoltType = "CSK")
+        Assert.True(Through(MainBolt, Assert.Single(Parts(Joint, "L80x80x8"))))
+
+        Dim Larger As JointClass = Place(New Global.TrimmerConnection.TrimmerConnection, 2, New Object() {New StraightBeamClass("CR_Z", "Z23220", Pt(0, 0, 2899), Pt(6000, 0, 2899), Nothing), Beam("CR_C", "C23220", 50, 4000)}, _
+                                         "UseCSKBoltMain", True, "UseCSKBoltSec", True, "HPlateThickness", 3.0, "HPlateWidth", 70.0, "HPlateHoleDia", 18.0)
+        Dim PlateHoles As List(Of IBoltHoleDefinition) = Bolts(Larger).SelectMany(Function(B) B.Holes.Where(Function(H) TypeOf H.Key Is PlateClass).Select(Function(H) H.Value)).ToList()
+        Assert.Equal(2, PlateHoles.Count)
+        Assert.All(PlateHoles, Sub(H) Assert.Equal(2.0, H.HoleTolerance))
+    End Sub
 End Class

@@ -2086,11 +2086,11 @@ Public Class TrimmerConnectionBaseCleat
                     ' The bolt connects the main member, then any packer, then the cleat.
                     ' ChangeHole below only targets the packer that was added to this list, and it
                     ' runs after Connect.
-                    If UsePlateForCSK And Not (CleatMatch.PlateName = "none") Then
+                    If UsePlateForCSK And Not WCPExist And Not (CleatMatch.PlateName = "none") Then
                         objectsarrforbolt.Add(CSKPlate)
                     End If
 
-                    If UsePlateForCSK And CleatMatch.PlateName = "none" And Not NewSecMem Then
+                    If UsePlateForCSK And Not WCPExist And CleatMatch.PlateName = "none" And Not NewSecMem Then
                         objectsarrforbolt.Add(PackerSpecial)
                     End If
 
@@ -2103,7 +2103,7 @@ Public Class TrimmerConnectionBaseCleat
                     Dim BoltHolePM As BoltHoleDefinition
                     Dim BoltHoleAng As BoltHoleDefinition
 
-                    If UsePlateForCSK And Not (CleatMatch.PlateName = "none") Then
+                    If UsePlateForCSK And Not WCPExist And Not (CleatMatch.PlateName = "none") Then
                         BoltHolePM = ThisJoint.CreateBoltHoleParameter()
                         ' The packer hole is widened by the difference between the catalogue hole
                         ' and bolt diameters. For example, 22 - 20 gives a tolerance of 2.
@@ -2111,9 +2111,9 @@ Public Class TrimmerConnectionBaseCleat
                         Main_Member_bolt.ChangeHole(CSKPlate, BoltHolePM)
                     End If
 
-                    If UsePlateForCSK And CleatMatch.PlateName = "none" And Not NewSecMem Then
+                    If UsePlateForCSK And Not WCPExist And CleatMatch.PlateName = "none" And Not NewSecMem Then
                         BoltHoleAng = ThisJoint.CreateBoltHoleParameter()
-                        BoltHoleAng.HoleTolerance = HPlateHoleDia - 12
+                        BoltHoleAng.HoleTolerance = HPlateHoleDia - CleatMatch.BoltFlangeDia
                         Main_Member_bolt.ChangeHole(PackerSpecial, BoltHoleAng)
                     End If
 
@@ -2303,10 +2303,10 @@ Public Class TrimmerConnectionBaseCleat
                                 FixingDia, _
                                 MainMemberBoltCS)
 
-                MainMemberBolt.BoltSet = BoltAssembly
-                MainMemberBolt.Coating = BoltCoating
+                MainMemberBolt.BoltSet = BoltFixingAssembly
+                MainMemberBolt.Coating = BoltFixingCoating
                 MainMemberBolt.AssemblyLocation = eAssembleLocation.eAssembleLocDefault
-                MainMemberBolt.BoltSet = BoltAssembly
+                MainMemberBolt.BoltSet = BoltFixingAssembly
                 MainMemberBolt.SetHoleTolerance(2, True)
 
                 Dim MainMemberObjectsArray As AstObjectsArr

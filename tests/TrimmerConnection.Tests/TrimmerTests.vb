@@ -259,4 +259,18 @@ Public Class TrimmerTests
         Assert.Equal(2, PlateHoles.Count)
         Assert.All(PlateHoles, Sub(H) Assert.Equal(2.0, H.HoleTolerance))
     End Sub
+
+    ''' <summary>
+    ''' The base cleat of a wall channel with countersunk bolts asked for is a formed end, and the
+    ''' fixing bolts take the fixing bolt assembly.
+    ''' </summary>
+    <Fact>
+    Public Sub TheBaseCleatOfAWallChannelWithCountersunkBoltsTakesItsFixingBoltSettings()
+        Dim Member As StraightBeamClass = Beam("HIS", "HIS WCP", 0, 4000)
+        Dim Joint As JointClass = Place(New Global.TrimmerConnection.TrimmerConnectionBaseCleat, 2, New Object() {New AstUIPick(Member, Pt(3000, 100, 2899))}, _
+                                        "UseCSKBoltSec", True, "BoltFixingAssembly", "Nut Washer")
+        Assert.Single(Parts(Joint, "HIS FE"))
+        Dim Fixing As BoltClass = Bolts(Joint).Single(Function(B) Not B.ConnectedParts.Contains(Member))
+        Assert.Equal("Nut Washer", Fixing.BoltSet)
+    End Sub
 End Class

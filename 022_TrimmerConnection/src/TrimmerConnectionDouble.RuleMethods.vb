@@ -118,13 +118,15 @@ Partial Public Class TrimmerConnectionDouble
             Dim pOdbcTable As OdbcTable
             pOdbcTable = New OdbcTable
             pOdbcTable.SetCurrent("UK_SPT_ColdRolled_Profiles")
-            ' Both lookups use the same table object, and column 4 of the matched row is read as
-            ' the thickness.
+            ' Each lookup uses a fresh table object, and column 4 of the matched row is read as the
+            ' thickness.
             pOdbcTable.AddSearchCriteria(2, SecMember1Name)
             pOdbcTable.Search()
             thick1 = pOdbcTable.GetAt(4)
 
 
+            pOdbcTable = New OdbcTable
+            pOdbcTable.SetCurrent("UK_SPT_ColdRolled_Profiles")
             pOdbcTable.AddSearchCriteria(2, SecMember2Name)
             pOdbcTable.Search()
             thick2 = pOdbcTable.GetAt(4)
@@ -246,7 +248,8 @@ Partial Public Class TrimmerConnectionDouble
             Dialogs.UpdateDisplays()
         Catch ex As Exception
             ' Every failure, including the validation cancels above, leaves as
-            ' CancelRuleException, and the original message is dropped.
+            ' CancelRuleException, after the original message is shown on the command prompt.
+            AsBaseAcadCommandPrompt(ex.Message)
             Throw New CancelRuleException
         End Try
     End Sub

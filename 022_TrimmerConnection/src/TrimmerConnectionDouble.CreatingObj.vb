@@ -1291,7 +1291,7 @@ Partial Public Class TrimmerConnectionDouble
                     Dim hole2Parameter As AstSTEELAUTOMATIONLib.BoltHoleDefinition
                     hole2Parameter = ThisJoint.CreateBoltHoleParameter()
 
-                    hole2Parameter.HoleTolerance = HPlateHoleDia - 12
+                    hole2Parameter.HoleTolerance = HPlateHoleDia - CleatMatch.BoltFlangeDia
                     CSK1.ChangeHole(oPack, hole2Parameter)
 
                 End If

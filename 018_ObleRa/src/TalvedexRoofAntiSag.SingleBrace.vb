@@ -140,6 +140,7 @@ Partial Public Class TalvedexRoofAntiSag
 
         'Create Shorten Plane at End
         'calculate vector
+        diagV.setFrom(BracePoint2.Subtract(BracePoint1))
         diagV.Normalize()
         diagV.Multiply(m_DiagonalBrace.ShortenAtEnd * -1)
         'Point

@@ -39,6 +39,7 @@ Public Class AutoFormDoublePage
     Public Overrides Sub UpdateDisplay()
 
         m_IsInitialising = True
+        Try
         ' UpdateDisplay needs a rule already set, since it reaches the joint through m_ThisRule.
         CType(m_ThisRule.Joint, IJoint).LoadData(CType(m_ThisRule, IRule))
 
@@ -49,7 +50,9 @@ Public Class AutoFormDoublePage
         TypeWNoOfBoltsDList.Enabled = False
 
         AutoformDirDList.Enabled = False
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub AutoformDirDList_SelChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles AutoformDirDList.SelChange

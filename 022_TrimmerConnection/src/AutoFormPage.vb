@@ -51,6 +51,7 @@ Public Class AutoFormPage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         Dim IsMainJtype As Boolean
 
         ' Reload the rule from the joint first, so that SecondaryMember and BoltArrangement
@@ -99,7 +100,9 @@ Public Class AutoFormPage
             Me.TypeWNoOfBoltsList.Enabled = False
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

@@ -71,6 +71,7 @@ Public Class DoubleCleatPage
     ''' </summary>
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         ' Loads first so the controls show the values stored on the joint, not whatever the rule
         ' object held before.
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -130,7 +131,9 @@ Public Class DoubleCleatPage
 
 
         ' Cleared only at the end, so no handler acts on a half-filled page.
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     ''' <summary>

@@ -64,6 +64,7 @@ Public Class DoubleCleatPage2
         ' assignment would save and rebuild the connection, and the handlers' own call back here
         ' would recurse.
         m_IsInitialising = True
+        Try
         ' Refresh the rule from the joint first so the controls show the stored values, not stale
         ' ones.
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -86,7 +87,9 @@ Public Class DoubleCleatPage2
                 SwapCleatOrientCheck.Enabled = True
             End If
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub CleatProfileList_ProfileChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CleatProfileList.ProfileChanged

@@ -38,6 +38,7 @@ Public Class FixingBoltsPage
         '              to causes a form update disabled so looking at a better method of setting the
         '              initial loading variables.
         m_IsInitialising = True
+        Try
 
         ' 11/02/2010 the values on the property page were not being updated correctly, prehaps because the refresh on
         'the rules is outsde the standard
@@ -72,7 +73,9 @@ Public Class FixingBoltsPage
         End If
 
         ' Initialising complete.
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 #End Region

@@ -37,6 +37,7 @@ Public Class PackerBasePage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         ' Reload the rule from the joint first so the fields show the stored values rather than
         ' stale ones.
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -60,7 +61,9 @@ Public Class PackerBasePage
             HoleDiaHplateText.Enabled = False
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     ''' <summary>

@@ -42,6 +42,7 @@ Public Class PackerDoublePage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         ' Reload from the joint first so the fields show the stored values, not stale ones on the
         ' rule.
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -64,7 +65,9 @@ Public Class PackerDoublePage
             HoleDiaHplateText.Enabled = False
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
 

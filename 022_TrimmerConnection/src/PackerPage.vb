@@ -36,6 +36,7 @@ Public Class PackerPage
     Public Overrides Sub UpdateDisplay()
 
         m_IsInitialising = True
+        Try
 
         'Update the joint in case it is modified while the dialog box is active
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -57,7 +58,9 @@ Public Class PackerPage
             HoleDiaHplateText.Enabled = False
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub ThickHplateText_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ThickHplateText.ValueChanged

@@ -33,6 +33,7 @@ Public Class SettingOutBaseCleatPage
     Public Overrides Sub UpdateDisplay()
 
         m_IsInitialising = True
+        Try
         'AST values
         m_ThisRule.Joint.LoadData(m_ThisRule)
         'Page specific
@@ -113,7 +114,9 @@ Public Class SettingOutBaseCleatPage
         Else
             VerbackmarkText.Enabled = True
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub SecEndSetoutList_SelChange(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SecEndSetoutList.SelChange

@@ -70,6 +70,7 @@ Public Class SingleCleatPage
     ''' </summary>
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
 
         m_ThisRule.Joint.LoadData(m_ThisRule)
 
@@ -122,7 +123,9 @@ Public Class SingleCleatPage
             BackMarkSecondaryText.Enabled = True
             BackMarkMain_Text.Enabled = True
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
 #Region "Event Functions"

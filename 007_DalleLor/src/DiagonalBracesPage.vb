@@ -64,6 +64,7 @@ Public Class DiagonalBracesPage
     Public Overrides Sub UpdateDisplay()
 
         m_IsInitialising = True
+        Try
         ' The rule is reloaded from the joint so the display reflects its stored data.
         m_CurrentRule.Joint.LoadData(m_CurrentRule)
         Dim Temp As String
@@ -219,7 +220,9 @@ Public Class DiagonalBracesPage
                 End If
             End If
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub SetResourceStrings()

@@ -43,6 +43,7 @@ Partial Public Class MineliaRoofCantileverSystemPage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
 
         ' Reload from the joint first so the controls show what it holds.
         m_CurrentRule.Joint.LoadData(m_CurrentRule)
@@ -66,7 +67,9 @@ Partial Public Class MineliaRoofCantileverSystemPage
         Else
             CantileverTypeList.Enabled = False
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
     Private Sub CantileverTypeList_SelChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles CantileverTypeList.SelChange
         'This code is required for the StateChange to set the new Value (as a string) everything else is custom

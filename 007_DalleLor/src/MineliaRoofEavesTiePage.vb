@@ -36,6 +36,7 @@ Partial Public Class MineliaRoofEavesTiePage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
 
         m_CurrentRule.Joint.LoadData(m_CurrentRule)
 
@@ -53,7 +54,9 @@ Partial Public Class MineliaRoofEavesTiePage
 
                 EavesTiePicture.Key = 20974
         End Select
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub EavesTiePositionList_SelChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles EavesTiePositionList.SelChange

@@ -118,6 +118,7 @@ Public Class MineliaRoofRestraintSystemPage
     Public Overrides Sub UpdateDisplay()
 
         m_IsInitialising = True
+        Try
 
         RestraintStaggerPositionList.stringKey = m_CurrentRule.Values("RestraintStaggerPosition").Value
 
@@ -133,7 +134,9 @@ Public Class MineliaRoofRestraintSystemPage
         End If
 
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

@@ -46,6 +46,7 @@ Public Class MineliaSideRailDiagonalBraceTopFixingPage
         ' Filling the controls below raises their ValueChanged and SelChange events, and this flag
         ' keeps those handlers from writing the loaded values back and rebuilding the joint.
         m_IsInitialising = True
+        Try
 
         ' Reloads the rule items from the joint so that the controls show its current state rather
         ' than stale item values.
@@ -114,7 +115,9 @@ Public Class MineliaSideRailDiagonalBraceTopFixingPage
                 TopFixingBitmap2.Key = 20968
         End Select
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

@@ -21,6 +21,7 @@ Public Class TalvedexCantileverSystemPage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         m_ThisRule.Joint.LoadData(m_ThisRule)
 
         CantiLeverPositionList.stringKey = m_ThisRule.CantileverPosition
@@ -28,7 +29,9 @@ Public Class TalvedexCantileverSystemPage
         ' The position is chosen only when both sides are stubs.
         CantiLeverPositionList.Enabled = m_ThisRule.IsCantileverLeftStub AndAlso m_ThisRule.IsCantileverRightStub
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub CantiLeverPositionList_SelChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles CantiLeverPositionList.SelChange

@@ -42,6 +42,7 @@ Public Class TalvedexLatticeBeamPage1
 		' Set while the controls are filled so their change and click handlers return early;
 		' otherwise each handler would save, rebuild and call back into this method.
 		m_IsInitialising = True
+		Try
 		' Loads the joint's stored values into the rule first, so the controls show what was saved
 		' rather than unsaved edits.
 		m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -53,7 +54,9 @@ Public Class TalvedexLatticeBeamPage1
 		Me.FabricationToleranceEdit.DoubleValue = m_ThisRule.FabricationTolerance
 		Me.TrimSystemLinesCheck.Value = m_ThisRule.TrimSystemLinesToChordFace
 
-		m_IsInitialising = False
+		Finally
+		    m_IsInitialising = False
+		End Try
 	End Sub
 
 	Private Sub LacingProfileList_ProfileChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LacingProfileList.ProfileChanged

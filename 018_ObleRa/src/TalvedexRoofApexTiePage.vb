@@ -21,6 +21,7 @@ Public Class TalvedexRoofApexTiePage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         m_ThisRule.Joint.LoadData(m_ThisRule)
 
         RestraintTypeList.stringKey = m_ThisRule.ApexSystemType
@@ -38,7 +39,9 @@ Public Class TalvedexRoofApexTiePage
         CladdingTypeList.Enabled = RestraintTypeList.Enabled
         MirrorApexTieCheck.Enabled = CladdingTypeList.stringKey <> "Restrained"
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub RestraintTypeList_SelChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles RestraintTypeList.SelChange

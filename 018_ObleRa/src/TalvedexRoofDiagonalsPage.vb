@@ -35,6 +35,7 @@ Partial Public Class TalvedexRoofDiagonalsPage
         ' Handlers fired while the controls below are being set see this flag and return, so
         ' refreshing the display never saves back to the joint.
         m_IsInitialising = True
+        Try
         m_ThisRule.Joint.LoadData(m_ThisRule)
         DbDesignRuleCheck.Value = m_ThisRule.DiagonaBraceDesingRule
         DbPurlinLevelsList.Levels = m_ThisRule.DiagonalBracePurlinLevels
@@ -44,7 +45,9 @@ Partial Public Class TalvedexRoofDiagonalsPage
         Else
             DbPurlinLevelsList.Enabled = True
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub TalvedexRoofDiagonalsPage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Click

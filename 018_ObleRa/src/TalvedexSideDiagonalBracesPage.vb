@@ -25,6 +25,7 @@ Public Class TalvedexSideDiagonalBracesPage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         m_ThisRule.Joint.LoadData(m_ThisRule)
 
         DbDesignRuleCheck.Value = m_ThisRule.DiagonalBraceUseDesingRule
@@ -45,7 +46,9 @@ Public Class TalvedexSideDiagonalBracesPage
         BoltPositionXLeftEdit.Enabled = IsBraced AndAlso m_ThisRule.SideDiagonalBraceTopFixingLeft = "RailCleatNonStandard"
         BoltPositionXRightEdit.Enabled = TopFixingRightList.Enabled AndAlso m_ThisRule.SideDiagonalBraceTopFixingRight = "RailCleatNonStandard"
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub DbDesignRuleCheck_ClickEvent(ByVal sender As Object, ByVal e As System.EventArgs) Handles DbDesignRuleCheck.ClickEvent

@@ -21,6 +21,7 @@ Public Class TalvedexSideEavesHangerPage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         m_ThisRule.Joint.LoadData(m_ThisRule)
 
         EavesHangerStrutCheck.Value = m_ThisRule.EavesHangerStrut
@@ -32,7 +33,9 @@ Public Class TalvedexSideEavesHangerPage
         CounterSunkBoltsCheck.Enabled = m_ThisRule.EavesHangerStrut
         ChangeHandingCheck.Enabled = m_ThisRule.EavesHangerStrut AndAlso m_ThisRule.EavesBraceCleat
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub EavesHangerStrutCheck_ClickEvent(ByVal sender As Object, ByVal e As System.EventArgs) Handles EavesHangerStrutCheck.ClickEvent

@@ -21,6 +21,7 @@ Public Class TalvedexSideRestraintSystemPage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         m_ThisRule.Joint.LoadData(m_ThisRule)
 
         StrutTypeList.stringKey = m_ThisRule.SideRailRestraintType
@@ -39,7 +40,9 @@ Public Class TalvedexSideRestraintSystemPage
         ' Flush webs apply to C sections only.
         FlushWebList.Enabled = m_ThisRule.IsCSection
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub StrutTypeList_SelChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles StrutTypeList.SelChange

@@ -21,6 +21,7 @@ Public Class TalvedexSideVerticalRailsPage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         m_ThisRule.Joint.LoadData(m_ThisRule)
 
         VerticalRailFixingFaceList.stringKey = m_ThisRule.VerticalRailFixingFace
@@ -28,7 +29,9 @@ Public Class TalvedexSideVerticalRailsPage
         ' Which type comes first matters only when the fixing faces alternate.
         SwapFirstTypeCheck.Enabled = m_ThisRule.VerticalRailFixingFace = "Alternate"
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub VerticalRailFixingFaceList_SelChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles VerticalRailFixingFaceList.SelChange

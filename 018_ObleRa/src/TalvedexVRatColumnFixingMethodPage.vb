@@ -26,6 +26,7 @@ Public Class TalvedexVRatColumnFixingMethodPage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         m_ThisRule.Joint.LoadData(m_ThisRule)
 
         FixingMethodList.stringKey = m_ThisRule.VRatColumnFixingMethod
@@ -55,7 +56,9 @@ Public Class TalvedexVRatColumnFixingMethodPage
             OppositeHolesOnEavesBeamCheck.Enabled = True
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

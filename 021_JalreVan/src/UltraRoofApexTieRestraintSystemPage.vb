@@ -28,6 +28,7 @@ Public Class UltraRoofApexTieRestraintSystemPage
     Public Overrides Sub UpdateDisplay()
 
         m_IsInitialising = True
+        Try
 
         ' Reloads the rule from the joint first, so the controls show the stored values rather
         ' than stale ones.
@@ -86,7 +87,9 @@ Public Class UltraRoofApexTieRestraintSystemPage
         If (m_ThisRule.NumberOfExistingItems > 0) Then
             CladdingFixingList.Enabled = False
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
     Private Sub TypeList_SelChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles TypeList.SelChange

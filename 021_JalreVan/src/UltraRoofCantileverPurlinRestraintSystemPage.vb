@@ -31,6 +31,7 @@ Public Class UltraRoofCantileverPurlinRestraintSystemPage
         ' Setting control values below can raise SelChange or ValueChanged. This flag makes every
         ' handler ignore those events, so filling the page never saves back to the joint.
         m_IsInitialising = True
+        Try
 
         ' Reloads the rule from the joint before filling the controls, so after a save and rebuild
         ' the page shows what the joint actually stores.
@@ -63,7 +64,9 @@ Public Class UltraRoofCantileverPurlinRestraintSystemPage
         Else
             EavesTieTypeTopList.Enabled = False
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
 #End Region

@@ -32,6 +32,7 @@ Public Class UltraRoofDiagonalBracesPage
         ' Set while values are pushed into the controls, so the change events they raise return
         ' early and do not save back to the joint or trigger a rebuild.
         m_IsInitialising = True
+        Try
 
         ' Reloads the rule from its joint first, so the page always shows what the joint holds,
         ' including values changed by the last rebuild.
@@ -59,7 +60,9 @@ Public Class UltraRoofDiagonalBracesPage
             SettingOutYEdit.Enabled = False
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     ''' <summary>

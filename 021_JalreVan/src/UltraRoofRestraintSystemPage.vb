@@ -56,6 +56,7 @@ Public Class UltraRoofRestraintSystemPage
     Public Overrides Sub UpdateDisplay()
         ' Initialistation flag - used to prevent the combo boxes from processing selchange events
         m_IsInitialising = True
+        Try
 
         ' First load the joint in the AstControls object
         '**Standard code for almost every single rule (Line 1 of 3)
@@ -110,7 +111,9 @@ Public Class UltraRoofRestraintSystemPage
         End If
 
         'All data has been loaded so turn the initialising flag off again
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
 #End Region

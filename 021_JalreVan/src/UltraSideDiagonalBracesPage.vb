@@ -50,6 +50,7 @@ Public Class UltraSideDiagonalBracesPage
         ' Raised while the controls are loaded below, so the change handlers skip saving and
         ' rebuilding for values that come from the rule.
         m_IsInitialising = True
+        Try
 
         'load in the database for the joint
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -139,7 +140,9 @@ Public Class UltraSideDiagonalBracesPage
 
         End If
         ' Cleared only at the end, after every control and enabled state has been set.
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

@@ -34,6 +34,7 @@ Public Class UltraSideEavesHangerPage
         ' Keeps the click handlers from saving or rebuilding while values are written into the
         ' controls below.
         m_IsInitialising = True
+        Try
 
         ' Reload the rule from the joint so the display shows stored data.
         Me.m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -82,7 +83,9 @@ Public Class UltraSideEavesHangerPage
         End If
 
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
 

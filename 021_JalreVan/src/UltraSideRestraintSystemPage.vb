@@ -24,6 +24,7 @@ Public Class UltraSideRestraintSystemPage
 		'Here you have to set all the controls on your page with values from m_ThisRule
 		'Make sure you set the value m_IsInitialising to True during initialisation and False at the end
 		m_IsInitialising = True
+		Try
 		' Reloads the rule from the joint so the page shows stored values, not edits that were
 		' never saved.
 		m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -69,7 +70,9 @@ Public Class UltraSideRestraintSystemPage
 		ElseIf StrutTypeList.stringKey = "Tubular" Then
 			InvalidInputIndicator.SetError(StrutTypeList, CStr(GeneralHelpers.DatabaseUtilities.GetGUIString(83616)) + vbCr + CStr(GeneralHelpers.DatabaseUtilities.GetGUIString(83614)) + vbCr + CStr(GeneralHelpers.DatabaseUtilities.GetGUIString(83615)))
 		End If
-		m_IsInitialising = False
+		Finally
+		    m_IsInitialising = False
+		End Try
 	End Sub
 	Private Sub StrutTypeList_SelChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles StrutTypeList.SelChange
 		If m_IsInitialising Then Exit Sub

@@ -38,6 +38,7 @@ Public Class UltraSideVerticalRailsPage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
 
         ' Loads the joint's stored data into the rule before its properties are shown.
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -77,7 +78,9 @@ Public Class UltraSideVerticalRailsPage
             Me.SwapFirstTypeCheck.Enabled = False
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub VerticalRailFixingFaceList_SelChange(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VerticalRailFixingFaceList.SelChange

@@ -37,6 +37,7 @@ Public Class UltraVRatColumnFixingMethodPage : Inherits ASPropertyPageBase
         ' The flag stops the control change events, raised while values are written below, from
         ' saving and rebuilding the joint again.
         m_IsInitialising = True
+        Try
         ' Reload from the joint first so the controls show the stored values, not those held on
         ' the rule.
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -44,7 +45,9 @@ Public Class UltraVRatColumnFixingMethodPage : Inherits ASPropertyPageBase
         FixingMethodList.stringKey = CType(m_ThisRule.VRatColumnFixingMethod, String)
         ChangeHandingCheck.Value = m_ThisRule.VRatColumnChangeHanding
         OffsetEdit.DoubleValue = m_ThisRule.VRatColumnOffset
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

@@ -31,6 +31,7 @@ Public Class UltraVRatColumnFixingparametersPage : Inherits ASPropertyPageBase
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         m_ThisRule.Joint.LoadData(m_ThisRule)
 
         PlateThicknessEdit.DoubleValue = m_ThisRule.VRatColumnPlateThickness
@@ -48,7 +49,9 @@ Public Class UltraVRatColumnFixingparametersPage : Inherits ASPropertyPageBase
         WeldSizeEdit.Enabled = IsFinPlate
         VerticalRailGapEdit.Enabled = IsFinPlate
         VerticalRailEndDistanceEdit.Enabled = IsFinPlate
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

@@ -37,6 +37,7 @@ Public Class UltraVRatColumnVerticalRailsPage
         ' Raised while filling the controls, since setting stringKey or Value can fire SelChange
         ' or ClickEvent; the handlers skip those so a refresh never saves or rebuilds.
         m_IsInitialising = True
+        Try
         ' Reload from the joint first so the controls show stored values, not stale ones from this
         ' rule.
         m_ThisRule.Joint.LoadData(m_ThisRule)
@@ -54,7 +55,9 @@ Public Class UltraVRatColumnVerticalRailsPage
         Else
             FactoryAssembledCheck.Enabled = False
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
     Private Sub VerticalRailFixingFaceList_SelChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles VerticalRailFixingFaceList.SelChange
         If m_IsInitialising Then

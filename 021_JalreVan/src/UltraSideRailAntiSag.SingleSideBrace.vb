@@ -337,9 +337,9 @@ Partial Public Class UltraSideRailAntiSag
             DiagonalBraceBeam.SetBeamRefAxis(eProfRefAxis.eRefAxisCenterCenter)
             DiagonalBraceBeam.BeamOffsetX = -dbData.OffsetZ
 
-            ' vec still holds the start-shortening vector, so after normalising, the end plane is
-            ' placed ShortenAtEnd from point 2 in that same direction, and it follows the sign of
-            ' ShortenAtStart.
+            ' The end plane is placed ShortenAtEnd from point 2 along the brace, from point 1 to
+            ' point 2.
+            vec.setFrom(diagBracePoint2.Subtract(diagBracePoint1))
             vec.Normalize()
             vec.Multiply(dbData.ShortenAtEnd)
 

@@ -23,7 +23,7 @@ Partial Public Class UltraSideRailAntiSag
         thisAxis = New Axis
         thisAxis = New Axis(thisCS.YAxis, refPoint)
 
-        thisAxis.IntersectWithBeam(thisRail, tempRefPoint)
+        If Not thisAxis.IntersectWithBeam(thisRail, tempRefPoint) Then Return False
 
         dA = refPoint.DistanceTo(tempRefPoint)
 
@@ -36,7 +36,7 @@ Partial Public Class UltraSideRailAntiSag
         pPoint.Add(tVector)
 
         thisAxis = New Axis(thisCS.YAxis, pPoint)
-        thisAxis.IntersectWithBeam(thisRail, tempRefPoint)
+        If Not thisAxis.IntersectWithBeam(thisRail, tempRefPoint) Then Return False
 
         dB = pPoint.DistanceTo(tempRefPoint)
 

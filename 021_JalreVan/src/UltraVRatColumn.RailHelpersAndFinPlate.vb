@@ -218,7 +218,7 @@ Partial Public Class UltraVRatColumn
         thisAxis = New Axis
 
         thisAxis = New Axis(thisCS.YAxis, refPoint)
-        thisAxis.IntersectWithBeam(thisRail, pt, eBodyContext.eNormal, True, False)
+        If Not thisAxis.IntersectWithBeam(thisRail, pt, eBodyContext.eNormal, True, False) Then Return False
         dist1 = refPoint.DistanceTo(pt)
 
         SSLpt.setFrom(refPoint)
@@ -229,7 +229,7 @@ Partial Public Class UltraVRatColumn
         UnitVector.Multiply(dist)
         SSLpt.Add(UnitVector)
         thisAxis = New Axis(thisCS.YAxis, SSLpt)
-        thisAxis.IntersectWithBeam(thisRail, pt, eBodyContext.eNormal, True, False)
+        If Not thisAxis.IntersectWithBeam(thisRail, pt, eBodyContext.eNormal, True, False) Then Return False
         dist2 = SSLpt.DistanceTo(pt)
 
         'both values should be the same although there is an epsilon diff.

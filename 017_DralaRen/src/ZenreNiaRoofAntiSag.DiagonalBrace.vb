@@ -263,8 +263,8 @@ Partial Public Class ZenreNiaRoofAntiSag
         braceShortA = diagonalBraceBeam.addBeamShortening(eBeamEnd.eBeamEnd_kStart, shorteningPlane)
         ResultObjects.Add(braceShortA)
 
-        ' newOffset still has length ShortenAtStart here, so it is normalized again before
-        ' being scaled for the end cut.
+        ' newOffset was scaled for the start cut, so the end cut takes the brace's direction again.
+        newOffset.setFrom(location2.Subtract(location1))
         newOffset.Normalize()
         ' The end plane sits ShortenAtEnd back from location2 and its normal points toward the
         ' start, the opposite of the start plane.

@@ -287,6 +287,7 @@ SkipClampPlatesCreation:
         bottomBeamShort = DiagonalBrace.addBeamShortening(AstSTEELAUTOMATIONLib.eBeamEnd.STRAIGHT_BEAM_START, cleatPlaneBT)
         ResultObjects.Add(bottomBeamShort)
 
+        tempVec.setFrom(topPoint7.Subtract(bottomPoint7))
         tempVec.Normalize()
         tempVec.Multiply(m_DiagonalBrace.ShortenAtEnd * -1)
         pointBT.setFrom(topPoint7)

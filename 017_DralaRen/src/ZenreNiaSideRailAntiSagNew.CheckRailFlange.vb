@@ -31,7 +31,7 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
         myAxis = New ASBaseLibrary.Axis()
         'check the flange at the refpoint
         myAxis = New ASBaseLibrary.Axis(thisCS.YAxis, refPoint) ' y dirxn from the antisag pt is the rail orientation
-        myAxis.IntersectWithBeam(thisRail, myIntPt, 0, True, False)
+        If Not myAxis.IntersectWithBeam(thisRail, myIntPt, 0, True, False) Then Return False
         ' dist from thisPt to rail
         firstDist = refPoint.DistanceTo(myIntPt)
         'check the second flange
@@ -44,7 +44,7 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
         firstPt2.Add(ptOffset2)
         myAxis = New ASBaseLibrary.Axis(thisCS.YAxis, firstPt2) ' y dirxn from the antisag pt is the rail orientation
         ' This call overwrites myIntPt, so firstDist must be taken before it.
-        myAxis.IntersectWithBeam(thisRail, myIntPt, 0, True, False)
+        If Not myAxis.IntersectWithBeam(thisRail, myIntPt, 0, True, False) Then Return False
         ' dist from thisPt to rail
         sndDist = firstPt2.DistanceTo(myIntPt)
         'at EoB check that the diff is < EPS

@@ -28,7 +28,7 @@ Partial Public Class ZenreNiaVCRatColumn
         Dim thisVector As New DSCGEOMCOMLib.Vector3d
 
         thisAxis = New ASBaseLibrary.Axis(thisCS.YAxis, refPoint)
-        thisAxis.IntersectWithBeam(thisRail, ip2)
+        If Not thisAxis.IntersectWithBeam(thisRail, ip2) Then Return False
 
         P1 = refPoint.DistanceTo(ip2)
         thisPoint.setFrom(refPoint)
@@ -40,7 +40,7 @@ Partial Public Class ZenreNiaVCRatColumn
         ' Uses the same Y direction as the first cast so that only the offset along Z differs
         ' between P1 and P2.
         thisAxis = New ASBaseLibrary.Axis(thisCS.YAxis, thisPoint)
-        thisAxis.IntersectWithBeam(thisRail, ip2)
+        If Not thisAxis.IntersectWithBeam(thisRail, ip2) Then Return False
 
         P2 = thisPoint.DistanceTo(ip2)
 

@@ -303,7 +303,9 @@ Partial Public Class UltraRoofAntiSag
                End If
                Throw New CancelRuleException
            Catch ex As Exception
-               MsgBox(ex.Message, MsgBoxStyle.Exclamation, ApplicationTitle)
+               If ex.Message <> "" Then
+                   MsgBox(ex.Message, MsgBoxStyle.Exclamation, ApplicationTitle)
+               End If
                Throw New CancelRuleException
            End Try
        End Sub

@@ -36,6 +36,7 @@ Public Class ZenreNiaCantileverSystemPage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         ' Reload first so the controls show the stored values, not stale ones.
         CurrentRule.Joint.LoadData(CurrentRule)
 
@@ -51,7 +52,9 @@ Public Class ZenreNiaCantileverSystemPage
         End If
 
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub CantiLeverPositionList_SelChange(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CantiLeverPositionList.SelChange

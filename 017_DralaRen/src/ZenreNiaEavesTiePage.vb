@@ -34,6 +34,7 @@ Public Class ZenreNiaEavesTiePage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         CurrentRule.Joint.LoadData(CurrentRule)
 
         EavesTieTypeList.stringKey = m_ThisRule.EavesTieType
@@ -45,7 +46,9 @@ Public Class ZenreNiaEavesTiePage
             Sheet2Bitmap.Key = 21039
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub EavesTieTypeList_SelChange(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EavesTieTypeList.SelChange

@@ -50,6 +50,7 @@ Public Class ZenreNiaRestraintSystemPage
     Public Overrides Sub UpdateDisplay()
 
         m_IsInitialising = True
+        Try
 
         ' Reload the stored joint data first so the controls below show saved values.
         CurrentRule.Joint.LoadData(CurrentRule)
@@ -121,7 +122,9 @@ Public Class ZenreNiaRestraintSystemPage
             SystemCladdingTypeList.Enabled = False
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

@@ -25,6 +25,7 @@ Public Class ZenreNiaRoofApexPage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         ' Reloads the rule from the joint first, so the controls show the stored values.
         m_ThisRule.Joint.LoadData(m_ThisRule)
 
@@ -65,7 +66,9 @@ Public Class ZenreNiaRoofApexPage
         Else
             MirrorApexTieCheck.Enabled = True
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub RestraintTypeList_SelChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles RestraintTypeList.SelChange

@@ -35,6 +35,7 @@ Public Class ZenreNiaRoofDiagonalPage
         ' Blocks the change handlers while controls are set from code, so setting Value or
         ' stringKey does not save and rebuild again.
         m_IsInitialising = True
+        Try
 
         CurrentRule.Joint.LoadData(CurrentRule)
 
@@ -58,7 +59,9 @@ Public Class ZenreNiaRoofDiagonalPage
 
         DbProfileList.stringKey = m_ThisRule.DiagonalBraceProfile
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

@@ -45,6 +45,7 @@ Public Class ZenreNiaSideDiagonalsPage
     ''' </summary>
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         ' Reloads the rule from its joint before the controls are filled.
         m_ThisRule.Joint.LoadData(m_ThisRule)
         ' "-" is treated as no levels chosen, so the checks below disable the fixing controls.
@@ -99,7 +100,9 @@ Public Class ZenreNiaSideDiagonalsPage
             BoltPositionXLeftEdit.Enabled = False : BoltPositionXRightEdit.Enabled = False
             TopFixingEqualBothSidesCheck.Enabled = False
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
     Private Sub ZenreNiaSideDiagonalsPage_Click( _
     ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Click

@@ -43,6 +43,7 @@ Public Class ZenreNiaSideEavesHangerPage
 
     Public Overrides Sub UpdateDisplay()
         m_IsInitialising = True
+        Try
         ' Reloads the rule from the joint so the boxes show the saved values.
         m_ThisRule.Joint.LoadData(m_ThisRule)
         EavesHangerStrutCheck.Value = m_ThisRule.EavesHangerStrut
@@ -61,7 +62,9 @@ Public Class ZenreNiaSideEavesHangerPage
             EavesBraceCleatCheck.Enabled = False
             ChangeHandingCheck.Enabled = False
         End If
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub EavesHangerStrutCheck_ClickEvent(ByVal sender As Object, ByVal e As System.EventArgs) Handles _

@@ -44,6 +44,7 @@ Public Class ZenreNiaSideRestraintSystemPage
     Public Overrides Sub UpdateDisplay()
 
         m_IsInitialising = True
+        Try
 
         ' Reload from the joint first so the page shows the stored values, including any changed
         ' by a handler's save and rebuild.
@@ -79,7 +80,9 @@ Public Class ZenreNiaSideRestraintSystemPage
         End If
 
         ' Cleared only here, so an exception above leaves every handler ignoring changes.
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

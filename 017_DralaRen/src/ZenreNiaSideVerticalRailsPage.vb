@@ -40,6 +40,7 @@ Public Class ZenreNiaSideVerticalRailsPage
         ' Raised while controls are filled so their change events do not write the same values
         ' back, save and rebuild the connection.
         m_IsInitialising = True
+        Try
 
         ' Reloads the rule from the joint before filling the controls, so the page shows what the
         ' joint stored.
@@ -75,7 +76,9 @@ Public Class ZenreNiaSideVerticalRailsPage
             TopHatUpperProjectionEdit.Enabled = False
         End If
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
 
     End Sub
 

@@ -68,6 +68,7 @@ Public Class ZenreNiaVCRatColumnFixingMethodPage
         'causes an update, resulting in a recursive mess
 
         m_IsInitialising = True
+        Try
 
         'Ensure that the connected steelwork supports the properties collected on this form.
 
@@ -109,7 +110,9 @@ Public Class ZenreNiaVCRatColumnFixingMethodPage
         End If
 
         'We have finished updating the display
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
     Private Sub FixingMethodList_SelChange(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FixingMethodList.SelChange

@@ -38,6 +38,7 @@ Partial Public Class ZenreNiaVCRatColumnFixingparametersPage
 		' Raise the flag before any control is assigned, otherwise each assignment would fire
 		' its handler and trigger a save and rebuild.
 		m_IsInitialising = True
+		Try
 
 		' Reload the rule from the joint first, so the page shows the stored values rather
 		' than stale fields.
@@ -69,7 +70,9 @@ Partial Public Class ZenreNiaVCRatColumnFixingparametersPage
 			VerticalRailEndDistanceEdit.Enabled = False
 		End If
 
-		m_IsInitialising = False
+		Finally
+		    m_IsInitialising = False
+		End Try
 
 	End Sub
 

@@ -31,6 +31,7 @@ Public Class ZenreNiaVCRatColumnVerticalRailsPage
         ' Set before any control is written, so the change events those writes raise exit at once
         ' instead of saving and rebuilding again.
         m_IsInitialising = True
+        Try
         ' Reload from the joint first, so the controls show stored values.
         m_ThisRule.Joint.LoadData(m_ThisRule)
 
@@ -53,7 +54,9 @@ Public Class ZenreNiaVCRatColumnVerticalRailsPage
         End If
 
 
-        m_IsInitialising = False
+        Finally
+            m_IsInitialising = False
+        End Try
     End Sub
 
 

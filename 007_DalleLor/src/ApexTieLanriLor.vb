@@ -431,7 +431,6 @@ Public MustInherit Class ApexTieLanriLor
 
             ReadValuesFromSPTTable()
 
-            'Changes for Issue #809
             'Initialize m_OffsetFactor
             If Me(J1_TIE_PLACEMENT).Value = "Left" Then
                 m_OffsetFactor = 1
@@ -709,7 +708,6 @@ Public MustInherit Class ApexTieLanriLor
                     Throw New Exception(DatabaseUtilities.GetGUIString(RAFTERS_NOT_PARALLEL))
                 End If
             Else
-                'Changes for Issue #65
                 m_NoOfTies = ThisJoint.InputObjects.Count - 2
             End If
 
@@ -920,7 +918,6 @@ Public MustInherit Class ApexTieLanriLor
         ' pitch of 70 gives +35 for Left and -35 otherwise.
         m_OffsetVector.Multiply(0.5 * m_PitchHolesColumn)
 
-        'Changes for Issue #809
         'Use the global m_OffsetFactor instead of the local variable defined in the setOut
 
         m_OffsetVector.Multiply(m_OffsetFactor)

@@ -39,7 +39,7 @@ Public Class Common
         Dim AcmProfType As IProfType = ActMember.getProfType()
 
         Dim SectionName As String
-        Dim SectionWidth As Double
+        Dim SectionHeight As Double
         Dim AcmMemberSysCS As Cs3d
 
         Dim AcmOriginPlane As plane
@@ -83,7 +83,7 @@ Public Class Common
             AcmOriginPlaneNormal.Normalize()
             AcmOriginPlane.CreateFromPointAndNormal(AcmOriginCS.Origin, AcmOriginPlaneNormal)
 
-            SectionWidth = CDbl(AcmProfType.getGeometricalData(eProfCommonData.pcdH))
+            SectionHeight = CDbl(AcmProfType.getGeometricalData(eProfCommonData.pcdH))
 
             Dim CheckedMember As StraightBeam
             ' The reference member is also checked, against itself.
@@ -114,7 +114,7 @@ Public Class Common
                 End If
 
                 ' The pcdH values must be exactly equal; no tolerance is used here.
-                If SectionWidth <> AcmCheckedMemberProfType.getGeometricalData(eProfCommonData.pcdH) Then
+                If SectionHeight <> AcmCheckedMemberProfType.getGeometricalData(eProfCommonData.pcdH) Then
                     StrError = String.Concat(NewLineString, DatabaseUtilities.GetGUIString(83551))
                     GoTo ExitLine
                 End If

@@ -75,7 +75,6 @@ Public Class Floor
 
 
                 'Set the Beam Profile
-                FloorConn = New System.Data.Odbc.OdbcConnection
                 ' This uses the shared rules-database connection, which this page does not
                 ' dispose.
                 FloorConn = RulesDbAccess.Connection

@@ -47,7 +47,6 @@ Public Class TieType
                 OddTiePositionList.stringKey = m_ThisRule("OddTiePosition").Value
                 SingleBeamTieOffsetEdit.DoubleValue = m_ThisRule("SingleBeamTieOffset").Value
                 PlacementOfOddTieList.stringKey = m_ThisRule("PlacementOfOddTie").Value
-                TiesConn = New OdbcConnection
                 TiesConn = ASBaseLibrary.RulesDbAccess.Connection
 
                 UpdateDisplay()

@@ -28,7 +28,6 @@ Partial Public Class ZenreNiaSideRailAntiSagNew
         Dim sndDist As Double
 
         firstPt2 = New DSCGEOMCOMLib.Point3d()
-        myAxis = New ASBaseLibrary.Axis()
         'check the flange at the refpoint
         myAxis = New ASBaseLibrary.Axis(thisCS.YAxis, refPoint) ' y dirxn from the antisag pt is the rail orientation
         If Not myAxis.IntersectWithBeam(thisRail, myIntPt, 0, True, False) Then Return False

@@ -70,7 +70,6 @@ Partial Public Class TalvedexSideRailAntiSag
         Dim yDist2 As Double
         yDist2 = 0
 
-        rayT = New Axis()
         rayT = New Axis(thisCS.YAxis, refPoint)
         If (Not rayT.IntersectWithBeam(CType(thisRail, AstSTEELAUTOMATIONLib.IBeam), pTmp)) Then
             CheckRailFlange = False

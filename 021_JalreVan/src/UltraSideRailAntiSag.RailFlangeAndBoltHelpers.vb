@@ -20,7 +20,6 @@ Partial Public Class UltraSideRailAntiSag
         Dim tVector As New Vector3d
 
         pPoint = New Point3d
-        thisAxis = New Axis
         thisAxis = New Axis(thisCS.YAxis, refPoint)
 
         If Not thisAxis.IntersectWithBeam(thisRail, tempRefPoint) Then Return False

@@ -215,7 +215,6 @@ Partial Public Class UltraVRatColumn
         Dim SSLpt As Point3d
         Dim UnitVector As New Vector3d
         SSLpt = New Point3d
-        thisAxis = New Axis
 
         thisAxis = New Axis(thisCS.YAxis, refPoint)
         If Not thisAxis.IntersectWithBeam(thisRail, pt, eBodyContext.eNormal, True, False) Then Return False

@@ -21,7 +21,6 @@ Partial Public Class TrimmerConnectionDouble
     'Additional validation for HSS and its child Connection - " Trimmer Angle Pair/MC Pair"
     Public Function validation2(ByVal Mainmember As StraightBeam, ByVal SecondaryMember1 As StraightBeam, ByVal SecondaryMember2 As StraightBeam, Optional ByRef ErrorString As String = "", Optional ByRef ErrorMsgBoxCaption As String = "") As Boolean
 
-        '27/02/2012 Issue 282019
         'Message if Secondary Memebers are of different Profile
         If SecMember1Name.Substring(1, 3) <> SecMember2Name.Substring(1, 3) Then
             ErrorMsgBoxCaption = GeneralHelpers.DatabaseUtilities.GetGUIString(91017)
@@ -138,9 +137,8 @@ Partial Public Class TrimmerConnectionDouble
         vector1.Multiply(SecondaryMember2Depth)
         point2.Add(vector1)
 
-        'For Issue 31149: When main member top flange is in the z axis of both the secondary members it will cross even if either of the
+        'When main member top flange is in the z axis of both the secondary members it will cross even if either of the
         'secondary is child of main member. Now we are checking if main member is child of any of the secondary member and updating logic as mentioned below
-        '24/09/2010 - 26834
         '1. Top flange of Main Member should be parallel to both Secondary Member's faces
         '2. SecondaryMember1/2 & MainMember XAxis alignment should be codirectional, OstS#Task#247872
         pPlane.CreateFromPointAndNormal(pntEndMainMember, vectorend)
@@ -172,8 +170,6 @@ Partial Public Class TrimmerConnectionDouble
             ErrorString = GeneralHelpers.DatabaseUtilities.GetGUIString(91031)
             Return False
         End If
-
-        'End Issue 26834 revision
 
         'Both of the secondary members must be identical and parallel
         Flangewidth = m_Secondary_Member1.getProfType.getGeometricalData(eProfCommonData.Depth)

@@ -1924,7 +1924,7 @@ Partial Public Class SideRailAntiSagType1
 
     Private Sub SortingRails(ByRef Members As AstObjectsArr)
 
-        'To fix the reported bug #9016 (Inconsistent Diagonal brace type out & Wrongly built members  )
+        'Sorting the rails keeps the diagonal brace types consistent and the members rightly built
 
         Dim iMember As Integer
         Dim Rails(Members.Count - 1) As StraightBeam

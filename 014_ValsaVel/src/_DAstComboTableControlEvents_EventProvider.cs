@@ -69,9 +69,9 @@ namespace ValsaVel
 			{
 				if (m_aEventSinkHelpers != null)
 				{
-					int num = m_aEventSinkHelpers.Count;
+					int sinkCount = m_aEventSinkHelpers.Count;
 					int index = 0;
-					if (0 < num)
+					if (0 < sinkCount)
 					{
 						while (true)
 						{
@@ -80,9 +80,9 @@ namespace ValsaVel
 							{
 								m_aEventSinkHelpers.RemoveAt(index);
 								m_ConnectionPoint.Unadvise(_DAstComboTableControlEvents_SinkHelper.m_dwCookie);
-								// num is the count before removal, so this runs when the list has
+								// sinkCount is the count before removal, so this runs when the list has
 								// just emptied; releasing here lets the next add call Init again.
-								if (num <= 1)
+								if (sinkCount <= 1)
 								{
 									Marshal.ReleaseComObject(m_ConnectionPoint);
 									m_ConnectionPoint = null;
@@ -91,7 +91,7 @@ namespace ValsaVel
 								break;
 							}
 							index++;
-							if (index >= num)
+							if (index >= sinkCount)
 							{
 								break;
 							}

@@ -69,9 +69,9 @@ namespace ValsaVel
 			{
 				if (m_aEventSinkHelpers != null)
 				{
-					int num = m_aEventSinkHelpers.Count;
+					int sinkCount = m_aEventSinkHelpers.Count;
 					int index = 0;
-					if (0 < num)
+					if (0 < sinkCount)
 					{
 						while (true)
 						{
@@ -83,7 +83,7 @@ namespace ValsaVel
 								// Count was read before removal, so this means the last
 								// subscription just ended; the connection point is released and
 								// the next add reconnects.
-								if (num <= 1)
+								if (sinkCount <= 1)
 								{
 									Marshal.ReleaseComObject(m_ConnectionPoint);
 									m_ConnectionPoint = null;
@@ -92,7 +92,7 @@ namespace ValsaVel
 								break;
 							}
 							index++;
-							if (index >= num)
+							if (index >= sinkCount)
 							{
 								break;
 							}

@@ -68,9 +68,9 @@ namespace ValsaVel
 			{
 				if (m_aEventSinkHelpers != null)
 				{
-					int num = m_aEventSinkHelpers.Count;
+					int sinkCount = m_aEventSinkHelpers.Count;
 					int index = 0;
-					if (0 < num)
+					if (0 < sinkCount)
 					{
 						while (true)
 						{
@@ -81,7 +81,7 @@ namespace ValsaVel
 								m_ConnectionPoint.Unadvise(_DAstMaterialControlEvents_SinkHelper.m_dwCookie);
 								// Last sink removed: release the connection point and null both
 								// fields so the provider returns to its unconnected state.
-								if (num <= 1)
+								if (sinkCount <= 1)
 								{
 									Marshal.ReleaseComObject(m_ConnectionPoint);
 									m_ConnectionPoint = null;
@@ -90,7 +90,7 @@ namespace ValsaVel
 								break;
 							}
 							index++;
-							if (index >= num)
+							if (index >= sinkCount)
 							{
 								break;
 							}

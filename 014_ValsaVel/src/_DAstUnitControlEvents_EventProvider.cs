@@ -67,11 +67,11 @@ namespace ValsaVel
 			{
 				if (m_aEventSinkHelpers != null)
 				{
-					// Count taken before RemoveAt; num <= 1 means the last sink just left, so the
+					// Count taken before RemoveAt; sinkCount <= 1 means the last sink just left, so the
 					// connection point is released and the next add reconnects.
-					int num = m_aEventSinkHelpers.Count;
+					int sinkCount = m_aEventSinkHelpers.Count;
 					int index = 0;
-					if (0 < num)
+					if (0 < sinkCount)
 					{
 						while (true)
 						{
@@ -80,7 +80,7 @@ namespace ValsaVel
 							{
 								m_aEventSinkHelpers.RemoveAt(index);
 								m_ConnectionPoint.Unadvise(_DAstUnitControlEvents_SinkHelper.m_dwCookie);
-								if (num <= 1)
+								if (sinkCount <= 1)
 								{
 									Marshal.ReleaseComObject(m_ConnectionPoint);
 									m_ConnectionPoint = null;
@@ -89,7 +89,7 @@ namespace ValsaVel
 								break;
 							}
 							index++;
-							if (index >= num)
+							if (index >= sinkCount)
 							{
 								break;
 							}

@@ -81,11 +81,11 @@ namespace ValsaVel
 			{
 				if (m_aEventSinkHelpers != null)
 				{
-					// Count is read before RemoveAt, so num <= 1 below means the list has just
+					// Count is read before RemoveAt, so sinkCount <= 1 below means the list has just
 					// become empty.
-					int num = m_aEventSinkHelpers.Count;
+					int sinkCount = m_aEventSinkHelpers.Count;
 					int index = 0;
-					if (0 < num)
+					if (0 < sinkCount)
 					{
 						while (true)
 						{
@@ -98,7 +98,7 @@ namespace ValsaVel
 								m_ConnectionPoint.Unadvise(_DBoltStandardsEvents_SinkHelper.m_dwCookie);
 								// Last sink gone: release the connection point and reset both
 								// fields so the next add runs Init again.
-								if (num <= 1)
+								if (sinkCount <= 1)
 								{
 									Marshal.ReleaseComObject(m_ConnectionPoint);
 									m_ConnectionPoint = null;
@@ -107,7 +107,7 @@ namespace ValsaVel
 								break;
 							}
 							index++;
-							if (index >= num)
+							if (index >= sinkCount)
 							{
 								break;
 							}
@@ -153,9 +153,9 @@ namespace ValsaVel
 			{
 				if (m_aEventSinkHelpers != null)
 				{
-					int num = m_aEventSinkHelpers.Count;
+					int sinkCount = m_aEventSinkHelpers.Count;
 					int index = 0;
-					if (0 < num)
+					if (0 < sinkCount)
 					{
 						while (true)
 						{
@@ -164,7 +164,7 @@ namespace ValsaVel
 							{
 								m_aEventSinkHelpers.RemoveAt(index);
 								m_ConnectionPoint.Unadvise(_DBoltStandardsEvents_SinkHelper.m_dwCookie);
-								if (num <= 1)
+								if (sinkCount <= 1)
 								{
 									Marshal.ReleaseComObject(m_ConnectionPoint);
 									m_ConnectionPoint = null;
@@ -173,7 +173,7 @@ namespace ValsaVel
 								break;
 							}
 							index++;
-							if (index >= num)
+							if (index >= sinkCount)
 							{
 								break;
 							}
@@ -219,9 +219,9 @@ namespace ValsaVel
 			{
 				if (m_aEventSinkHelpers != null)
 				{
-					int num = m_aEventSinkHelpers.Count;
+					int sinkCount = m_aEventSinkHelpers.Count;
 					int index = 0;
-					if (0 < num)
+					if (0 < sinkCount)
 					{
 						while (true)
 						{
@@ -230,7 +230,7 @@ namespace ValsaVel
 							{
 								m_aEventSinkHelpers.RemoveAt(index);
 								m_ConnectionPoint.Unadvise(_DBoltStandardsEvents_SinkHelper.m_dwCookie);
-								if (num <= 1)
+								if (sinkCount <= 1)
 								{
 									Marshal.ReleaseComObject(m_ConnectionPoint);
 									m_ConnectionPoint = null;
@@ -239,7 +239,7 @@ namespace ValsaVel
 								break;
 							}
 							index++;
-							if (index >= num)
+							if (index >= sinkCount)
 							{
 								break;
 							}
@@ -285,9 +285,9 @@ namespace ValsaVel
 			{
 				if (m_aEventSinkHelpers != null)
 				{
-					int num = m_aEventSinkHelpers.Count;
+					int sinkCount = m_aEventSinkHelpers.Count;
 					int index = 0;
-					if (0 < num)
+					if (0 < sinkCount)
 					{
 						while (true)
 						{
@@ -296,7 +296,7 @@ namespace ValsaVel
 							{
 								m_aEventSinkHelpers.RemoveAt(index);
 								m_ConnectionPoint.Unadvise(_DBoltStandardsEvents_SinkHelper.m_dwCookie);
-								if (num <= 1)
+								if (sinkCount <= 1)
 								{
 									Marshal.ReleaseComObject(m_ConnectionPoint);
 									m_ConnectionPoint = null;
@@ -305,7 +305,7 @@ namespace ValsaVel
 								break;
 							}
 							index++;
-							if (index >= num)
+							if (index >= sinkCount)
 							{
 								break;
 							}
@@ -351,9 +351,9 @@ namespace ValsaVel
 			{
 				if (m_aEventSinkHelpers != null)
 				{
-					int num = m_aEventSinkHelpers.Count;
+					int sinkCount = m_aEventSinkHelpers.Count;
 					int index = 0;
-					if (0 < num)
+					if (0 < sinkCount)
 					{
 						while (true)
 						{
@@ -362,7 +362,7 @@ namespace ValsaVel
 							{
 								m_aEventSinkHelpers.RemoveAt(index);
 								m_ConnectionPoint.Unadvise(_DBoltStandardsEvents_SinkHelper.m_dwCookie);
-								if (num <= 1)
+								if (sinkCount <= 1)
 								{
 									Marshal.ReleaseComObject(m_ConnectionPoint);
 									m_ConnectionPoint = null;
@@ -371,7 +371,7 @@ namespace ValsaVel
 								break;
 							}
 							index++;
-							if (index >= num)
+							if (index >= sinkCount)
 							{
 								break;
 							}

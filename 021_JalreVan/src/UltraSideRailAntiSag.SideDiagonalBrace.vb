@@ -90,20 +90,20 @@ Partial Public Class UltraSideRailAntiSag
         Dim Support1TopFlangeOffset As Double = 0
         Dim Support2TopFlangeOffset As Double = 0
         If SideDiagonalBraceTopFixingLeft = "ColumnFixing" OrElse SideDiagonalBraceTopFixingRight = "ColumnFixing" Then
-            Dim temp4 As Double
+            Dim SupportHeight As Double
             'Support1TopFlangeOffset
-            temp4 = Support1.getProfType().getGeometricalData(eProfCommonData.eSectionHeight)
+            SupportHeight = Support1.getProfType().getGeometricalData(eProfCommonData.eSectionHeight)
             temPoint = GeometryHelpers.CrossSectionCentre(Support1, eBeamEnd.eEndStart)
             temPoint.TransformBy(CS.Matrix3d.Inverse)
             ' This is the distance from the CS origin to the nearer face of the column. Example:
             ' section centre at Z -250 and height 200 give 250 - 100 = 150.
-            Support1TopFlangeOffset = Math.Abs(temPoint.z) - (temp4 / 2)
+            Support1TopFlangeOffset = Math.Abs(temPoint.z) - (SupportHeight / 2)
 
             'Support2TopFlangeOffset
-            temp4 = Support2.getProfType().getGeometricalData(eProfCommonData.eSectionHeight)
+            SupportHeight = Support2.getProfType().getGeometricalData(eProfCommonData.eSectionHeight)
             temPoint = GeometryHelpers.CrossSectionCentre(Support2, eBeamEnd.eEndStart)
             temPoint.TransformBy(CS.Matrix3d.Inverse)
-            Support2TopFlangeOffset = Math.Abs(temPoint.z) - (temp4 / 2)
+            Support2TopFlangeOffset = Math.Abs(temPoint.z) - (SupportHeight / 2)
 
             'must be moved down Me.RailData.GaugeLine1
             translate.setFrom(CS.ZAxis)

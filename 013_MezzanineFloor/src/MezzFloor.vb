@@ -927,11 +927,7 @@ Public MustInherit Class MezzFloor
         Dim dblCentersbwsets As Double
         ' The first tie line is centred between the first two beams. Example: start gap 50 and
         ' start centres 500 give 50 + 250 = 300 from the origin.
-        If CBool(Me.Item(J1_FIRSTFLOOR_BEAM_ORIENTATION).Value = 1) Then
-            dblCentersbwsets = Me.Item(J2_START_GAP).Value + (Me.Item(J2_START_CENTRES).Value * 0.5)
-        Else
-            dblCentersbwsets = Me.Item(J2_START_GAP).Value + (Me.Item(J2_START_CENTRES).Value * 0.5)
-        End If
+        dblCentersbwsets = Me.Item(J2_START_GAP).Value + (Me.Item(J2_START_CENTRES).Value * 0.5)
 
         Dim ptTieOrg As DSCGEOMCOMLib.Point3d
         Dim ptTieOnFloorbeamX As DSCGEOMCOMLib.Point3d

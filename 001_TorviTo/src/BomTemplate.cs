@@ -1987,15 +1987,15 @@ namespace TorviTo
 				case BomDbAccess.kMUnitExactWeight:
                 case BomDbAccess.kMTotalExactWeight:
                 case BomDbAccess.kMAExactWeight:
-                    // For main-part geometry fields, the flag goes to the main part's entry when
-                    // this object is the main part, and to the object's own entry otherwise.
+                    // For main-part geometry fields, the flag goes to the object's own entry when
+                    // this object is the main part, and to its main part's entry otherwise.
                     if (bIsMainElement)
                     {
-                        bMainElementHasGeometryTokens = true;
+                        bHasGeometryTokens = true;
                     }
                     else
                     {
-                        bHasGeometryTokens = true;
+                        bMainElementHasGeometryTokens = true;
                     }
                     break;
                 #endregion

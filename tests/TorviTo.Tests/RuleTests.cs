@@ -83,5 +83,21 @@ namespace TorviTo.Tests
             Assert.Contains("kMaterial", tokens);
             Assert.Equal(2, update.SelectionLength);
         }
+
+        [Fact]
+        public void MainPartWeightTagFlagsTheMainPartOnly()
+        {
+            // A DSTV tag "%MUnitWeight" evaluated for main part M1 and its attached part S1.
+            BomTemplate template = Model.Run(4);
+            BomUpdReqUsedObjDataTracker.resetAll();
+            foreach (string id in new[] { "M1", "S1" })
+                BomUpdReqUsedObjDataTracker.m_ObjsInfo.Add(id, new UpdReqUsedObjData { id = id, MainPartId = "M1", tokens = new System.Collections.ArrayList { "%MUnitWeight" } });
+            template.findAllDstvUsedTokens();
+            Dictionary<string, int> flags = new Dictionary<string, int>();
+            for (int i = 0; i < template.UpdDerivedObject().UsedObjLength; i++)
+                flags[template.UpdDerivedObject().get_UsedObj(i).ObjectId] = template.UpdDerivedObject().get_UsedObj(i).HasGeometryTokens;
+            Assert.True(flags.ContainsKey("M1") && flags["M1"] == 1);
+            Assert.False(flags.ContainsKey("S1"));
+        }
     }
 }

@@ -775,8 +775,8 @@ namespace TorviTo
 
         private void readTokens()
         {
-            // The token list is static and is filled once per process. The detail tokens are only
-            // loaded on the first call.
+            // The token list is static and is filled once per process. The detail and header tokens
+            // are only loaded on the first call.
             if (DstvTokens.Count == 0)
             {
                 BomDbAccess.LoadTokensFromValvonixProject(eTokenType.kTxtDetail, ref BomDbAccess.m_TokensCollection);
@@ -818,22 +818,20 @@ namespace TorviTo
                         }
                     }
                 }               
-            }
 
-            // This header loop is outside the Count check, so it runs on every LocalizeGui call.
-            // Each new control load appends another copy of the header tokens to the shared list.
-            foreach (DataRow dr in BomDbAccess.m_HeaderTokensCollection)
-            {
-                if ((dr["DStV"] != System.DBNull.Value) && (dr["Kernel"] != System.DBNull.Value) &&
-                    (dr["RunName"] != System.DBNull.Value) && (dr["Example"] != System.DBNull.Value) &&
-                    ((int)(dr["DStV"]) == 1))
+                foreach (DataRow dr in BomDbAccess.m_HeaderTokensCollection)
                 {
-                    TokenData tmpData = new TokenData();
-                    tmpData.eTemplPart = eDstvTemplatePart.kDstvTag_Header;
-                    tmpData.sRunName = (string)(dr["RunName"]);
-                    tmpData.sKernel = (string)(dr["Kernel"]);
-                    tmpData.sExample = (string)(dr["Example"]);
-                    DstvTokens.Add(tmpData);
+                    if ((dr["DStV"] != System.DBNull.Value) && (dr["Kernel"] != System.DBNull.Value) &&
+                        (dr["RunName"] != System.DBNull.Value) && (dr["Example"] != System.DBNull.Value) &&
+                        ((int)(dr["DStV"]) == 1))
+                    {
+                        TokenData tmpData = new TokenData();
+                        tmpData.eTemplPart = eDstvTemplatePart.kDstvTag_Header;
+                        tmpData.sRunName = (string)(dr["RunName"]);
+                        tmpData.sKernel = (string)(dr["Kernel"]);
+                        tmpData.sExample = (string)(dr["Example"]);
+                        DstvTokens.Add(tmpData);
+                    }
                 }
             }
         }

@@ -66,6 +66,30 @@ namespace TorviTo.Tests
         }
 
         [Fact]
+        public void DesignerDstvControlLoadedAgainOffersEachHeaderTokenOnce()
+        {
+            BomDstvTemplate dstv = Model.Run(4).m_DstvTemplate;
+            int[] offered = new int[2];
+            for (int i = 0; i < 2; i++)
+                using (Form form = new Form())
+                {
+                    frmDstvControl control = new frmDstvControl();
+                    form.Controls.Add(control);
+                    form.Show();
+                    // The header part's node sits on the designer tree's sixth level.
+                    TreeNode node = new TreeNode();
+                    for (int level = 0; level < 5; level++)
+                        node = node.Nodes.Add("");
+                    node.Tag = eDstvTemplatePart.kDstvTag_Header;
+                    control.DstvTemplate = dstv;
+                    control.CurrentNode = node;
+                    offered[i] = ((DataGridViewComboBoxColumn)((DataGridView)control.Controls.Find("dataGrid", true)[0]).Columns[1]).Items.Count;
+                }
+            Assert.True(offered[0] > 1);
+            Assert.Equal(offered[0], offered[1]);
+        }
+
+        [Fact]
         public void ViewerStaysOpenWhenTheSaveIsCancelled()
         {
             // Close, answer Yes to saving, cancel the file dialog: the report must stay; the second close answers No.

@@ -830,8 +830,8 @@ namespace TorviTo
 
                         rpt.Document.Pages[i].Draw(gr, rect);
 
-                        wmf.Dispose();
                         gr.Dispose();
+                        wmf.Dispose();
                     }
 
                     g.ReleaseHdc(hdc);

@@ -188,8 +188,9 @@ namespace AutoConnectionConfig
         }
         /// <summary>
         /// Swaps the current row with the one below it by exchanging the contents of the two table
-        /// rows while each keeps its own key. Row order therefore follows key order, and the reload
-        /// in fillGrid and the key sort in checkBoxUseFilter_CheckedChanged both rely on that.
+        /// rows while each keeps its own key; the rules' parameter rows go with the contents. Row
+        /// order therefore follows key order, and the reload in fillGrid and the key sort in
+        /// checkBoxUseFilter_CheckedChanged both rely on that.
         /// </summary>
         private void downBtn_Click(object sender, EventArgs e)
         {
@@ -214,6 +215,7 @@ namespace AutoConnectionConfig
             newRow1[0] = nKey0;
             row0.ItemArray = newRow1;
             row1.ItemArray = newRow0;
+            swapParamConfigKeys(nKey0, nKey1);
 
             // Only cells 1 to 3 are exchanged in the grid; the key cell stays, matching the table,
             // where keys stay put and content moves.
@@ -253,6 +255,7 @@ namespace AutoConnectionConfig
             newRow1[0] = nKey0;
             row0.ItemArray = newRow1;
             row1.ItemArray = newRow0;
+            swapParamConfigKeys(nKey0, nKey1);
 
             for (int i = 1; i < 4; i++)
             {
@@ -266,6 +269,27 @@ namespace AutoConnectionConfig
             dataGridView1.CurrentCell = dataGridView1.Rows[nIndex].Cells[1];
             setChanged();
             dataGridView1.ResumeLayout();
+        }
+        /// <summary>
+        /// The parameter rows are keyed by config key, so after a move they are moved to the key
+        /// that now holds their rule.
+        /// </summary>
+        private void swapParamConfigKeys(int nKey0, int nKey1)
+        {
+            foreach (System.Data.DataTable table in m_currentDb.Tables)
+            {
+                if (!(table is dsAdvance.AutoConnectionParamSetItemsDataTable))
+                    continue;
+                foreach (dsAdvance.AutoConnectionParamSetItemsRow param in table.Rows)
+                {
+                    if (param.RowState == System.Data.DataRowState.Deleted)
+                        continue;
+                    if (param.ConfigKey == nKey0)
+                        param.ConfigKey = nKey1;
+                    else if (param.ConfigKey == nKey1)
+                        param.ConfigKey = nKey0;
+                }
+            }
         }
         /// <summary>
         /// Deletes every selected row from both the table and the grid. Delete marks the row as

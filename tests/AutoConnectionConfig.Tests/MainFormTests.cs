@@ -266,6 +266,22 @@ namespace AutoConnectionConfig.Tests
         }
 
         [Fact]
+        public void MovingARowDownTakesItsRuleParametersAlong()
+        {
+            Open();
+            CopyToUser("My building", "Program data", "Cold-rolled building");
+            Apply();
+            Select("User data", "My building", "Purlin trimmers");
+            DataGridView grid = Find<DataGridView>(m_form, "dataGridView1");
+            grid.CurrentCell = grid.Rows[0].Cells[1];
+            ((ToolStrip)grid.Parent.Controls["toolStrip1"]).Items["downBtn"].PerformClick();
+            Apply();
+
+            object trimmer = Scalar(eDSN.kAddinDatabase, "SELECT [Key] FROM AutoConnectionConfig WHERE RuleInternalName = 'TrimmerConnection'");
+            Assert.Equal(3L, Convert.ToInt64(Scalar(eDSN.kAddinDatabase, "SELECT COUNT(*) FROM AutoConnectionParamSetItems_TrimmerConnection WHERE ConfigKey = " + trimmer)));
+        }
+
+        [Fact]
         public void TheOnlyRowOfACategoryCanBeMovedNeitherUpNorDown()
         {
             Open();

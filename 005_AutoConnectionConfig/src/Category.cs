@@ -217,14 +217,19 @@ namespace AutoConnectionConfig
             row1.ItemArray = newRow0;
             swapParamConfigKeys(nKey0, nKey1);
 
-            // Only cells 1 to 3 are exchanged in the grid; the key cell stays, matching the table,
-            // where keys stay put and content moves.
-            for (int i = 1; i < 4; i++)
+            // Cells 1 to 4 and the button's state are exchanged in the grid; the key cell stays,
+            // matching the table, where keys stay put and content moves.
+            for (int i = 1; i < 5; i++)
             {
                 object tmp = dataGridView1.CurrentRow.Cells[i].Value;
                 dataGridView1.CurrentRow.Cells[i].Value = dataGridView1.Rows[nIndex].Cells[i].Value;
                 dataGridView1.Rows[nIndex].Cells[i].Value = tmp;
             }
+            DataGridViewCustomButtonCell button0 = (DataGridViewCustomButtonCell)dataGridView1.CurrentRow.Cells[5];
+            DataGridViewCustomButtonCell button1 = (DataGridViewCustomButtonCell)dataGridView1.Rows[nIndex].Cells[5];
+            bool bEnabled = button0.Enabled;
+            button0.Enabled = button1.Enabled;
+            button1.Enabled = bEnabled;
 
             dataGridView1.ClearSelection();
             dataGridView1.Rows[nIndex].Selected = true;
@@ -257,12 +262,17 @@ namespace AutoConnectionConfig
             row1.ItemArray = newRow0;
             swapParamConfigKeys(nKey0, nKey1);
 
-            for (int i = 1; i < 4; i++)
+            for (int i = 1; i < 5; i++)
             {
                 object tmp = dataGridView1.CurrentRow.Cells[i].Value;
                 dataGridView1.CurrentRow.Cells[i].Value = dataGridView1.Rows[nIndex].Cells[i].Value;
                 dataGridView1.Rows[nIndex].Cells[i].Value = tmp;
             }
+            DataGridViewCustomButtonCell button0 = (DataGridViewCustomButtonCell)dataGridView1.CurrentRow.Cells[5];
+            DataGridViewCustomButtonCell button1 = (DataGridViewCustomButtonCell)dataGridView1.Rows[nIndex].Cells[5];
+            bool bEnabled = button0.Enabled;
+            button0.Enabled = button1.Enabled;
+            button1.Enabled = bEnabled;
 
             dataGridView1.ClearSelection();
             dataGridView1.Rows[nIndex].Selected = true;

@@ -266,8 +266,9 @@ namespace AutoConnectionConfig.Tests
         }
 
         [Fact]
-        public void MovingARowDownTakesItsRuleParametersAlong()
+        public void MovingARowDownTakesItsRuleParametersAndObjectOrderAlong()
         {
+            Scalar(eDSN.kRulesDatabase, "UPDATE AutoConnectionConfig SET ObjectsOrderForJoints = 2 WHERE [Key] = 2");
             Open();
             CopyToUser("My building", "Program data", "Cold-rolled building");
             Apply();
@@ -277,6 +278,8 @@ namespace AutoConnectionConfig.Tests
             ((ToolStrip)grid.Parent.Controls["toolStrip1"]).Items["downBtn"].PerformClick();
             Apply();
 
+            Assert.Equal(new[] { "Double trimmer connection", "Secondary, main", "Trimmer connection", "Main, secondary" },
+                grid.Rows.Cast<DataGridViewRow>().SelectMany(r => new[] { (string)r.Cells[3].Value, (string)r.Cells[4].Value }));
             object trimmer = Scalar(eDSN.kAddinDatabase, "SELECT [Key] FROM AutoConnectionConfig WHERE RuleInternalName = 'TrimmerConnection'");
             Assert.Equal(3L, Convert.ToInt64(Scalar(eDSN.kAddinDatabase, "SELECT COUNT(*) FROM AutoConnectionParamSetItems_TrimmerConnection WHERE ConfigKey = " + trimmer)));
         }

@@ -22,8 +22,8 @@ namespace EC3JointDesign
             m_dfTensileStrength = 0.0;
             m_dfYieldingStress = 0.0;
             m_dfElasticityModulus = 0.0;
-            // Strengths stay at 0.0 and the run name stays equal to the key when no row matches or
-            // the lookup throws.
+            // Strengths stay at 0.0 and the run name stays equal to the key when no row matches. A
+            // lookup that fails, or a matched row with an empty value, throws to the caller.
             setMaterialData();
         }
 
@@ -68,7 +68,7 @@ namespace EC3JointDesign
                     }
                     reader.Close();
                 }
-                catch (Exception) { }
+                catch (Exception) { throw; }
             }
         }
 

@@ -1,4 +1,5 @@
 using System;
+using System.Data.Odbc;
 using System.IO;
 using System.Linq;
 using AstSTEELAUTOMATIONLib;
@@ -114,6 +115,33 @@ namespace EC3JointDesign.Tests
             Assert.True((int)model.Joint.GetJointNSAModuleSpecificData(module, "ConnectionCapacityErrorsNumber") > 0);
             Assert.True((double)model.Joint.GetJointNSAModuleSpecificData(module, "ConnectionCapacityMaxRatio") > 100.0);
             Assert.Contains("Bolt verification - Bolt shear checking", report);
+        }
+
+        [Fact]
+        public void MaterialRowWithoutStrengthsStopsTheCheck()
+        {
+            // A copy of the materials database with a grade whose strengths and modulus are empty.
+            string materials = DotNetRoots.DataSources.getDBFilePath(DSCROOTSCOMLib.eDSN.DSN_MATERIALS);
+            string copy = Path.Combine(Path.GetTempPath(), "ec3-" + Path.GetRandomFileName() + ".sqlite");
+            File.Copy(materials, copy);
+            using (OdbcConnection connection = new OdbcConnection("Driver=SQLite3;Database=" + copy + ";NoCreat=1;"))
+            {
+                connection.Open();
+                new OdbcCommand("INSERT INTO Material ([Key], RunName) VALUES ('S235E', 'S235E')", connection).ExecuteNonQuery();
+            }
+            DotNetRoots.DataSources.registerDBFile(DSCROOTSCOMLib.eDSN.DSN_MATERIALS, copy);
+            try
+            {
+                ShearPlateDesign module = new ShearPlateDesign();
+                JointModel model = Model(module, 40);
+                ((IEqualPartObject)model.Joint.InputObjects[1]).Material = "S235E";
+                string report;
+                Assert.Throws<InvalidCastException>(() => model.Check(module, out report));
+            }
+            finally
+            {
+                DotNetRoots.DataSources.registerDBFile(DSCROOTSCOMLib.eDSN.DSN_MATERIALS, materials);
+            }
         }
 
         [Fact]

@@ -419,6 +419,7 @@ namespace EC3JointDesign
             }
             catch (Exception)
             {
+                throw;
             }
         }
 

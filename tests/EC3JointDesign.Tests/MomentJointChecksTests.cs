@@ -1,5 +1,6 @@
 using System;
 using System.Globalization;
+using System.IO;
 using System.Text.RegularExpressions;
 using Xunit;
 
@@ -22,6 +23,13 @@ namespace EC3JointDesign.Tests
         static string RunJoint(double n)
         {
             FlangeHaunchDesign module = new FlangeHaunchDesign();
+            string report;
+            Joint(module, n).Check(module, out report);
+            return report.Replace("\r", "");
+        }
+
+        static JointModel Joint(FlangeHaunchDesign module, double n)
+        {
             JointModel model = new JointModel("FlangeHaunch");
             model.Beam("HEB", "HEB300", "S355", new[] { 0.0, 0, -2000 }, new[] { 0.0, 0, 2000 });
             model.Beam("IPE", "IPE300", "S235", new[] { 4000.0, 0, 0 }, new[] { 150.0, 0, 0 });
@@ -32,9 +40,19 @@ namespace EC3JointDesign.Tests
             model.Param("EndPlateProjTop", 100.0);
             model.Param("ContinuousColumn", 1);
             model.Load(module, "SimpleMaxTorsor", 60, n, 80);
+            return model;
+        }
+
+        [Fact]
+        public void MomentRotationDiagramThatCannotBeSavedIsNotPassedOver()
+        {
+            // A folder stands where the diagram's picture is to be written.
+            FlangeHaunchDesign module = new FlangeHaunchDesign();
+            JointModel model = Joint(module, 20);
+            module.Joint = model.Joint;
+            Directory.CreateDirectory(model.Joint.GetModuleOutputFileName(module) + ".jpg");
             string report;
-            model.Check(module, out report);
-            return report.Replace("\r", "");
+            Assert.Throws<UnauthorizedAccessException>(() => model.Check(module, out report));
         }
 
         [Fact]

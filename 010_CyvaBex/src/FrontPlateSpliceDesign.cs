@@ -2463,9 +2463,7 @@ namespace CyvaBex
 			}
 			bool bColinearBeams;
 			bool bIsInOXYPlane;
-			// getBeamsPositions declares colinear first, so this call receives the arguments
-			// swapped.
-			getBeamsPositions (out bIsInOXYPlane, out bColinearBeams);
+			getBeamsPositions (out bColinearBeams, out bIsInOXYPlane);
 
 			
 			// if the direction is not OZ
@@ -2634,7 +2632,7 @@ namespace CyvaBex
 			int iOrientation = (int) Utils.getJointParameter (m_joint, "Orientation", 0); 
 			bool bColinearBeams;
 			bool bIsInOXYPlane;
-			getBeamsPositions (out bIsInOXYPlane, out bColinearBeams);
+			getBeamsPositions (out bColinearBeams, out bIsInOXYPlane);
 
 			if (1 == iOrientation || bIsInOXYPlane || bColinearBeams)
 			{

@@ -81,6 +81,24 @@ namespace CyvaBex.Tests
             Assert.Contains("10kN ≤ 325.79kN", report);
         }
 
+        [Fact]
+        public void FrontPlateSpliceOfBeamsMeetingAtAnAngleInPlanCarriesTheShear()
+        {
+            FrontPlateSpliceDesign m = new FrontPlateSpliceDesign();
+            JointModel model = new JointModel("FrontPlateSplice");
+            // Two W16X31 with their webs flat, meeting at x = 0 with a 20 degree kink in plan: not
+            // collinear, but in the XY plane.
+            model.Beam("W", "W16X31", "A992", new[] { -4000.0, 0, 0 }, new[] { 0.0, 0, 0 }, new[] { 0.0, -1, 0 });
+            model.Beam("W", "W16X31", "A992", new[] { 3758.77, 1368.08, 0 }, new[] { 0.0, 0, 0 }, new[] { -0.34202, 0.93969, 0 });
+            model.Load(m, 1, 0, 10, 60);
+            model.Load(m, 2, 0, 10, 60);
+            string report;
+            model.Check(m, out report);
+            // V = 60 kN reaches the bolts as it does on collinear beams, not 10 kN x sin 10 degrees.
+            Assert.Contains("60(P) is the maximum load capacity", report);
+            Assert.DoesNotContain("1.74kN", report);
+        }
+
         /// <summary>The report of an extended end plate of a W12X26 on a W14X90's flange under a moment in kN·m.</summary>
         static string ExtendedEndPlateOnAColumnFlange(double moment)
         {

@@ -43,14 +43,16 @@ namespace CyvaBex.Tests
             return p;
         }
 
-        /// <summary>An input member from start to end, its web vertical (horizontal members) or along x (columns).</summary>
-        public StraightBeamClass Beam(string sectionClass, string section, string material, double[] start, double[] end)
+        /// <summary>An input member from start to end, its web vertical (horizontal members) or along x (columns),
+        /// or its section's height along heightAxis where one is given.</summary>
+        public StraightBeamClass Beam(string sectionClass, string section, string material, double[] start, double[] end, double[] heightAxis = null)
         {
             CS3d cs = new CS3dClass();
             cs.Origin = P(new[] { 0.0, 0, 0 });
             bool vertical = Math.Abs(end[0] - start[0]) < 1e-9 && Math.Abs(end[1] - start[1]) < 1e-9;
             Vector3d z = new Vector3dClass();
-            if (vertical) z.Create(1, 0, 0); else z.Create(0, 0, 1);
+            if (heightAxis != null) z.Create(heightAxis[0], heightAxis[1], heightAxis[2]);
+            else if (vertical) z.Create(1, 0, 0); else z.Create(0, 0, 1);
             cs.ZAxis = z;
             StraightBeamClass beam = new StraightBeamClass(sectionClass, section, P(start), P(end), cs);
             beam.Material = material;

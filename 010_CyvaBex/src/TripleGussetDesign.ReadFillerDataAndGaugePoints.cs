@@ -361,7 +361,7 @@ namespace CyvaBex
                 }
                 else
                 {
-                    iBeamDiag.getRefAxisWCS(eProfRefAxis.eProfRefAxis_Beg, ref hbr, ref iVect);
+                    iBeamDiag.getRefAxisWCS(eProfRefAxis.eProfRefAxis_ResAxRight, ref hbr, ref iVect);
                 }
 
                 iVect = hbr.Subtract(hbl);

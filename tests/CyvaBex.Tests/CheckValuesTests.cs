@@ -54,6 +54,25 @@ namespace CyvaBex.Tests
         }
 
         [Fact]
+        public void TripleGussetBracesInAPlaneAtAnAngleHaveAnEdgeDistance()
+        {
+            TripleGussetDesign m = new TripleGussetDesign();
+            JointModel model = new JointModel("TripleGusset");
+            // The braces lie in the vertical plane at 45 degrees to x, the column's flanges face them.
+            double c = System.Math.Sqrt(0.5);
+            model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, -3000 }, new[] { 0.0, 0, 3000 }, new[] { c, c, 0 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 2000 * c, 2000 * c, 2000 }, new[] { 200 * c, 200 * c, 200 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 2800 * c, 2800 * c, 0 }, new[] { 200 * c, 200 * c, 0 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 2000 * c, 2000 * c, -2000 }, new[] { 200 * c, 200 * c, -200 });
+            for (int i = 1; i <= 3; i++)
+                model.Load(m, i, 0, 10, 60);
+            string report;
+            model.Check(m, out report);
+            // Half the span from the angle's corner to its centre, not 0 from the corner to itself.
+            Assert.DoesNotContain("≤ 0mm", report);
+        }
+
+        [Fact]
         public void SingleGussetWeldAtTheColumnTakesTheMomentAboutTheBraceAxis()
         {
             SingleGussetDesign m = new SingleGussetDesign();

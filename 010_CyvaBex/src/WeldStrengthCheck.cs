@@ -53,7 +53,7 @@ namespace CyvaBex
 		
 		/// <summary>
 		/// The metric design system selects the metric size tables. Additional welds, eccentricity
-		/// and polar values start at 0 and the identical-object count at 1, until the caller
+		/// and polar values start at 0 and both identical-object counts at 1, until the caller
 		/// changes them through the properties.
 		/// </summary>
 		public WeldStrengthCheck(NAJoints JointName, UnitsManager UM, JointDesignReport Report, 
@@ -83,7 +83,7 @@ namespace CyvaBex
 			m_dfRadialDistanceOnX = 0;
 			m_dfRadialDistanceOnY = 0;
 			m_nNumberOfIdenticalConnObjs = 1;
-			m_nNumberOfIdenticalConnObjsAdditional = 0;
+			m_nNumberOfIdenticalConnObjsAdditional = 1;
 			m_bCheckMaxWeldSize = true;
 			m_bStrengthCheck1Obj = false;
 			m_bDoAdditionalWeldCheck = bDoAdditionalWeldCheck;
@@ -195,9 +195,6 @@ namespace CyvaBex
 			   string line = GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldStrengthBracing2Vals"], 
 		   			P, dfPhi, m_nNumberOfIdenticalConnObjsAdditional, m_nNumberOfIdenticalConnObjs, nLayer, dfL, dfFexx);
 			   AddReportLine(line);
-			   // The additional identical-object count starts at 0 in the constructor, so unless
-			   // the caller sets NumberOfIdenticalConnObjsAdditional, this capacity is zero and
-			   // any positive P fails the check.
 			   State |= m_Report.Inequality1_GR("Inequality_Force", P, 
 			                                    dfPhi * m_nNumberOfIdenticalConnObjsAdditional * m_nNumberOfIdenticalConnObjs * nLayer * dfL * dfFexx);
 		   }

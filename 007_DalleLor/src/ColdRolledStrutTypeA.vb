@@ -800,7 +800,7 @@ Friend Class ColdRolledStrutTypeA
         ' Option Strict Off the 0 given for EavesTieSide becomes "0", which is not "None", so that
         ' call always takes the two-bolt branch.
         If IsPartOfSagBars Then
-            Call CreateStrut(SettingOut, TopMember, Nothing, SysCS, False, LevelCount, False, StrutText, StrutTopCleat, CremprAngle, RowCount, 0, False, True)
+            Call CreateStrut(SettingOut, TopMember, Nothing, SysCS, False, LevelCount, False, StrutText, StrutTopCleat, StrutSide, RowCount, 0, False, True)
         End If
 
     End Sub

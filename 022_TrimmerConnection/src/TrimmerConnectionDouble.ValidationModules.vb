@@ -123,6 +123,7 @@ Partial Public Class TrimmerConnectionDouble
         db.Search()
         SecondaryMember1Depth = CDbl(db.GetAt(4))
 
+        db.SetCurrent("UK_SPT_ColdRolled_Profiles")
         db.AddSearchCriteria(2, SecMember2Name)
         db.Search()
         SecondaryMember2Depth = CDbl(db.GetAt(4))

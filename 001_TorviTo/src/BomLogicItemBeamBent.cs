@@ -30,8 +30,8 @@ namespace TorviTo
             // Tokens are evaluated once and reused for every H, W, N and A line below.
             attrs.FillTokens( out resArray );
 
-            // A main part writes one H line; a sub-part writes a W line followed by an A line;
-            // either is followed by an N line when an NC file exists.
+            // A main part writes one H line, then an N line when an NC file exists; a sub-part
+            // writes a W line, then that N line, then an A line.
             if (m_myItem.IsMainPart)
             {
                 DstvTag[] H_tags = _dstvTemplate.getDstvTagAt(eDstvTemplatePart.kDstvTagH_Beam); // for main part

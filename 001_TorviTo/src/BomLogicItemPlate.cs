@@ -31,8 +31,8 @@ namespace TorviTo
 
 			
 		/// <summary>
-		/// Appends DSTV lines to writer. A main part gets an H line, other parts a W line followed
-		/// by an A line, and either gets an N line when an NC file name is set.
+		/// Appends DSTV lines to writer. A main part gets an H line, other parts a W line and an A
+		/// line, and an N line follows the H or W line when an NC file name is set.
 		/// </summary>
 		public override void writeDstv(ref string writer, BomLogicAttributeSet parentAttrs, ref BomUnits bomUnits, ref BomDstvTemplate _dstvTemplate) {
 

@@ -302,8 +302,8 @@ namespace AutoConnectionConfig
             }
         }
         /// <summary>
-        /// Deletes every selected row from both the table and the grid. Delete marks the row as
-        /// Deleted, and fillGrid and the parameter loop skip such rows.
+        /// Deletes every selected row, with its rule's parameter rows, from both the table and the
+        /// grid. Delete marks the row as Deleted, and fillGrid and the parameter loop skip such rows.
         /// </summary>
         private void delBtn_Click(object sender, EventArgs e)
         {
@@ -318,7 +318,12 @@ namespace AutoConnectionConfig
                 nKey = (int)(row.Cells[0].Value);
                 object_row = m_currentDb.AutoConnectionConfig.FindByKey(nKey);
                 if (object_row != null)
+                {
+                    ParamSetDeepCopy paramSet = new ParamSetDeepCopy(object_row.RuleInternalName, nKey);
+                    paramSet.loadDepends(ref m_currentDb);
+                    paramSet.deleteDependsNotUsedByOther(ref m_currentDb);
                     object_row.Delete();
+                }
                 dataGridView1.Rows.Remove(row);
             }
             setChanged();

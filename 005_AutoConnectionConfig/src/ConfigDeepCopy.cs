@@ -60,13 +60,15 @@ namespace AutoConnectionConfig
 
 
         /// <summary>
-        /// Only the config row itself is deleted here; shared dependencies are handled by their own
-        /// classes, which check category usage.
+        /// The config row and its own parameter rows are deleted here; shared dependencies are
+        /// handled by their own classes, which check category usage.
         /// </summary>
         public int deleteDependsNotUsedByOther(ref dsAdvance source, int categKey)
         {
             int ret = 1;
 
+            if (m_ParamSet != null)
+                m_ParamSet.deleteDependsNotUsedByOther(ref source);
 
             if (m_MyRow.RowState != System.Data.DataRowState.Deleted)
                 m_MyRow.Delete();

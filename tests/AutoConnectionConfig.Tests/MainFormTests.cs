@@ -199,6 +199,7 @@ namespace AutoConnectionConfig.Tests
             Assert.Equal(0L, Convert.ToInt64(Scalar(eDSN.kAddinDatabase, "SELECT COUNT(*) FROM AutoConnectionCategories WHERE [Key] = " + category)));
             Assert.Equal(0L, Convert.ToInt64(Scalar(eDSN.kAddinDatabase, "SELECT COUNT(*) FROM AutoConnectionConfig WHERE Category = " + category)));
             Assert.Equal(1L, Convert.ToInt64(Scalar(eDSN.kAddinDatabase, "SELECT COUNT(*) FROM AutoConnectionConfig")));
+            Assert.Equal(0L, Convert.ToInt64(Scalar(eDSN.kAddinDatabase, "SELECT COUNT(*) FROM AutoConnectionParamSetItems_TrimmerConnection")));
             Assert.Equal(new[] { "Roof apex" }, Select("User data", "My building").Nodes.Cast<TreeNode>().Select(n => n.Text));
         }
 
@@ -282,6 +283,21 @@ namespace AutoConnectionConfig.Tests
                 grid.Rows.Cast<DataGridViewRow>().SelectMany(r => new[] { (string)r.Cells[3].Value, (string)r.Cells[4].Value }));
             object trimmer = Scalar(eDSN.kAddinDatabase, "SELECT [Key] FROM AutoConnectionConfig WHERE RuleInternalName = 'TrimmerConnection'");
             Assert.Equal(3L, Convert.ToInt64(Scalar(eDSN.kAddinDatabase, "SELECT COUNT(*) FROM AutoConnectionParamSetItems_TrimmerConnection WHERE ConfigKey = " + trimmer)));
+        }
+
+        [Fact]
+        public void DeletingARowDeletesItsRuleParameters()
+        {
+            Open();
+            CopyToUser("My building", "Program data", "Cold-rolled building");
+            Apply();
+            Select("User data", "My building", "Purlin trimmers");
+            DataGridView grid = Find<DataGridView>(m_form, "dataGridView1");
+            grid.Rows[0].Selected = true;
+            ((ToolStrip)grid.Parent.Controls["toolStrip1"]).Items["delBtn"].PerformClick();
+            Apply();
+
+            Assert.Equal(0L, Convert.ToInt64(Scalar(eDSN.kAddinDatabase, "SELECT COUNT(*) FROM AutoConnectionParamSetItems_TrimmerConnection")));
         }
 
         [Fact]

@@ -116,6 +116,18 @@ namespace AutoConnectionConfig.Tests
             Find<Button>(m_form, "btnApply").PerformClick();
         }
 
+        /// <summary>
+        /// The category editor's grid of "Purlin trimmers" in a user copy of "Cold-rolled building".
+        /// </summary>
+        DataGridView TrimmerGridOfAUserCopy()
+        {
+            Open();
+            CopyToUser("My building", "Program data", "Cold-rolled building");
+            Apply();
+            Select("User data", "My building", "Purlin trimmers");
+            return Find<DataGridView>(m_form, "dataGridView1");
+        }
+
         void CopyToUser(string name, params string[] path)
         {
             Select(path);
@@ -248,11 +260,7 @@ namespace AutoConnectionConfig.Tests
         [Fact]
         public void CategoryEditorAddsAndMovesRowsAndApplyWritesThem()
         {
-            Open();
-            CopyToUser("My building", "Program data", "Cold-rolled building");
-            Apply();
-            Select("User data", "My building", "Purlin trimmers");
-            DataGridView grid = Find<DataGridView>(m_form, "dataGridView1");
+            DataGridView grid = TrimmerGridOfAUserCopy();
             ToolStrip tools = (ToolStrip)grid.Parent.Controls["toolStrip1"];
             tools.Items["addBtn"].PerformClick();
             grid.CurrentCell = grid.Rows[2].Cells[1];
@@ -270,11 +278,7 @@ namespace AutoConnectionConfig.Tests
         public void MovingARowDownTakesItsRuleParametersAndObjectOrderAlong()
         {
             Scalar(eDSN.kRulesDatabase, "UPDATE AutoConnectionConfig SET ObjectsOrderForJoints = 2 WHERE [Key] = 2");
-            Open();
-            CopyToUser("My building", "Program data", "Cold-rolled building");
-            Apply();
-            Select("User data", "My building", "Purlin trimmers");
-            DataGridView grid = Find<DataGridView>(m_form, "dataGridView1");
+            DataGridView grid = TrimmerGridOfAUserCopy();
             grid.CurrentCell = grid.Rows[0].Cells[1];
             ((ToolStrip)grid.Parent.Controls["toolStrip1"]).Items["downBtn"].PerformClick();
             Apply();
@@ -288,11 +292,7 @@ namespace AutoConnectionConfig.Tests
         [Fact]
         public void DeletingARowDeletesItsRuleParameters()
         {
-            Open();
-            CopyToUser("My building", "Program data", "Cold-rolled building");
-            Apply();
-            Select("User data", "My building", "Purlin trimmers");
-            DataGridView grid = Find<DataGridView>(m_form, "dataGridView1");
+            DataGridView grid = TrimmerGridOfAUserCopy();
             grid.Rows[0].Selected = true;
             ((ToolStrip)grid.Parent.Controls["toolStrip1"]).Items["delBtn"].PerformClick();
             Apply();

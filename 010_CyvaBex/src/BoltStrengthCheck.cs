@@ -898,7 +898,7 @@ namespace CyvaBex
                 m_NAJoint == NAJoints.TripleGusset) &&
                 !m_bBoltCheckingOnAdditionalObject)
             {
-                ReturnState |= BoltStrengthVerification_Bracing(P_proj, rn, false);
+                ReturnState |= BoltStrengthVerification_Bracing(P, rn, false);
             }
             else
             {

@@ -143,5 +143,20 @@ namespace CyvaBex.Tests
             Assert.NotEqual(CheckState.kOK, bearing(4.0));
             Assert.Equal(CheckState.kOK, bearing(12.0));
         }
+
+        [Fact]
+        public void BracingBoltsRateTheSameForceInShearAndBearing()
+        {
+            // The same three bolts on 20 mm plies: 300 kN exceeds their shear, 0.75 x 3 x 106 kN, though
+            // not their bearing, whatever smaller force is projected.
+            RectangularBoltPattern pattern = new RectangularBoltPattern(DesignSystem.Metric, 3, 1, 19.05, 2);
+            pattern.IntermedDistRows = new[] { 38.0, 76.2, 76.2, 38.0 };
+            pattern.IntermedDistCols = new[] { 38.0, 38.0 };
+            BoltStrengthCheck bolts = new BoltStrengthCheck(NAJoints.BracingToPlate, new UnitsManager(new StressModuleJointClass().Units), Report(),
+                NAStandard.LRFD, DesignSystem.Metric, pattern, new[] { 0.4482, 0.4482 }, new[] { 20.0, 20.0 }, false, 0.0);
+            bolts.BoltStandard = "A325";
+            bolts.VerfiyConditions = false;
+            Assert.NotEqual(CheckState.kOK, bolts.Check(300.0, 100.0, 0.0, 0.0));
+        }
     }
 }

@@ -109,7 +109,7 @@ namespace CyvaBex
                 status1 = (int)otherBoltChecking.VerifyConditions() == 0 ? eJointStatus.eJointStatus_Ok : eJointStatus.eJointStatus_Error;
                 status2 = status1;
                 status1 = status1 | ((int)endPlateBoltChecking.Check(this.m_dMb[nTorsorsIndex], this.m_dHb[nTorsorsIndex], this.m_dVb[nTorsorsIndex]) == 0 ? eJointStatus.eJointStatus_Ok : eJointStatus.eJointStatus_Error);
-                status1 = status1 | ((int)otherBoltChecking.BoltBearingVerification(this.m_dHb[nTorsorsIndex], 0.0, this.m_dHb[nTorsorsIndex], this.m_dVb[nTorsorsIndex], this.m_dVb[nTorsorsIndex]) == 0 ? eJointStatus.eJointStatus_Ok : eJointStatus.eJointStatus_Error);
+                status1 = status1 | ((int)otherBoltChecking.BoltBearingVerification(this.m_dVb[nTorsorsIndex], 0.0, this.m_dHb[nTorsorsIndex], this.m_dVb[nTorsorsIndex], this.m_dVb[nTorsorsIndex]) == 0 ? eJointStatus.eJointStatus_Ok : eJointStatus.eJointStatus_Error);
                 status2 |= status1;
                 // Only a failing pass raises the diameter. The new size is written both to the
                 // joint parameter and to fillerData, because the pattern builders read it from
@@ -164,7 +164,7 @@ namespace CyvaBex
                 status1 = (int)otherBoltChecking.VerifyConditions() == 0 ? eJointStatus.eJointStatus_Ok : eJointStatus.eJointStatus_Error;
                 status2 = status1;
                 status1 = status1 | ((int)endPlateBoltChecking.Check(this.m_dMb[nTorsorsIndex], this.m_dHb[nTorsorsIndex], this.m_dVb[nTorsorsIndex]) == 0 ? eJointStatus.eJointStatus_Ok : eJointStatus.eJointStatus_Error);
-                status1 = status1 | ((int)otherBoltChecking.BoltBearingVerification(this.m_dHb[nTorsorsIndex], 0.0, this.m_dHb[nTorsorsIndex], this.m_dVb[nTorsorsIndex], this.m_dVb[nTorsorsIndex]) == 0 ? eJointStatus.eJointStatus_Ok : eJointStatus.eJointStatus_Error);
+                status1 = status1 | ((int)otherBoltChecking.BoltBearingVerification(this.m_dVb[nTorsorsIndex], 0.0, this.m_dHb[nTorsorsIndex], this.m_dVb[nTorsorsIndex], this.m_dVb[nTorsorsIndex]) == 0 ? eJointStatus.eJointStatus_Ok : eJointStatus.eJointStatus_Error);
                 status2 |= status1;
             }
             else

@@ -367,7 +367,7 @@ namespace CyvaBex
             // vertical.
             if ((int)BoltCheck_Moment.Check(m_dMb[nTorsorsIndex], m_dHb[nTorsorsIndex], m_dVb[nTorsorsIndex]) != 0) //For the "T" effect, use vertical shears only
                 status |= eJointStatus.JointStatus_Fail;
-            if (BoltCheck.BoltBearingVerification(m_dHb[nTorsorsIndex], 0, m_dHb[nTorsorsIndex], m_dVb[nTorsorsIndex], m_dVb[nTorsorsIndex]) != 0)
+            if (BoltCheck.BoltBearingVerification(m_dVb[nTorsorsIndex], 0, m_dHb[nTorsorsIndex], m_dVb[nTorsorsIndex], m_dVb[nTorsorsIndex]) != 0)
                 status |= eJointStatus.JointStatus_Fail;
 
             return status;

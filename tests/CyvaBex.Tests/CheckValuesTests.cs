@@ -150,5 +150,28 @@ namespace CyvaBex.Tests
             // 400 kN·m leaves the tension bolts no shear strength: V meets the shear bolts' alone.
             Assert.Contains("60kN ≤ 271.43kN", report);
         }
+
+        [Fact]
+        public void BracingToPlateBoltsOnTheBeamBearTheShearTheirStrengthCheckTakes()
+        {
+            BracingToPlateDesign m = new BracingToPlateDesign();
+            JointModel model = new JointModel("BracingToPlate");
+            model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, 0 }, new[] { 0.0, 0, 4000 });
+            model.Beam("W", "W16X31", "A992", new[] { 0.0, 0, 3000 }, new[] { 5000.0, 0, 3000 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 3000.0, 0, 0 }, new[] { 200.0, 0, 2800 });
+            model.Param("NumberOfBoltsOblong", 1);
+            model.Param("BoltsOnGaugeLine", 1);
+            model.Param("ConnectionAtMember1", 1);
+            model.Param("ConnectionAtMember2", 3);
+            model.Load(m, 1, 0, 150, 0);
+            string report;
+            model.Check(m, out report);
+            // The bolts through the cleat into the beam take V = 71.8 kN of the 150 kN in shear and bear it as
+            // the column's bolts bear theirs; H = 42.77 kN is the force that pries them.
+            string bolts = report.Substring(report.IndexOf("\nBase pl connection"));
+            bolts = bolts.Substring(0, bolts.IndexOf("Angle or end plate"));
+            Assert.Contains("71.8kN ≤ 339.29kN", bolts);
+            Assert.Contains("71.8kN ≤ 676.71kN", bolts);
+        }
     }
 }

@@ -305,7 +305,8 @@ namespace TorviTo
 						case LogicItemType.kFoldedPlate:
 						{	
 							// a folded plate is handled like an ordinary plate
-							return ((BomLogicItemPlate) (BomLogicItemFoldedPlate) item).IsNoSortingMemberModifier;
+							bool plate = ((BomItemPlate) item.m_myItem).m_bIsIdentifier == false;
+							return plate && ((BomLogicItemPlate) (BomLogicItemFoldedPlate) item).IsNoSortingMemberModifier;
 						}
 
 						case LogicItemType.kGrating:        // dito
@@ -371,7 +372,9 @@ namespace TorviTo
 					case LogicItemType.kFoldedPlate:
 					{
 						// a folded plate is handled like an ordinary plate
-						return ((BomLogicItemPlate) (BomLogicItemFoldedPlate) item).IsNoSortingMemberModifier;
+						bool plate = ((BomItemPlate) item.m_myItem).m_bIsIdentifier == false;
+						return plate
+								&& ((BomLogicItemPlate) (BomLogicItemFoldedPlate) item).IsNoSortingMemberModifier;
 					}
 				}
 				

@@ -428,11 +428,12 @@ namespace TorviTo
                 XmlNode SumGrating = reportTypeNode.SelectSingleNode("//" + BomDbAccess.kSumGratingNode);
                 if (null != SumGrating) m_strSumGrating = SumGrating.InnerXml;
 
-                // The names are read only while SteelObjectNames is empty. Since the array is
-                // written by index, entries past its length would throw.
+                // The names are read only while SteelObjectNames is empty. The array is then made
+                // as long as the template's list and written by index.
                 if (BomDbAccess.SteelObjectNames.Length == 0)
                 {
                     XmlNodeList ObjectNodes = reportTypeNode.SelectNodes("//" + BomDbAccess.kObjectNamesNode + "/" + BomDbAccess.kObjectNode);
+                    BomDbAccess.SteelObjectNames = new string[ObjectNodes.Count];
                     for (int i = 0; i < ObjectNodes.Count; i++)
                     {
                         XmlAttribute attribute = BomUtils.FindAttributeByName(ObjectNodes[i].Attributes, BomDbAccess.kNameAttribute);

@@ -306,8 +306,8 @@ namespace TorviTo
         #region Model Extract methods
 
         /// <summary>
-        /// Returns false only when the extract file is missing. A failed XSL transform or XML load
-        /// still goes on and returns true.
+        /// Returns false only when the extract file is missing. A failed XSL transform throws; a
+        /// failed XML load still goes on and returns true.
         /// </summary>
         public bool ProcessModelExtract(string _extractFilePath)
         {
@@ -486,8 +486,8 @@ namespace TorviTo
         #region Template methods
         /// <summary>
         /// The output always goes to TemporaryXML.xml beside the extract, overwriting any earlier
-        /// one. Transform errors are ignored, so the path returned may not hold the transformed
-        /// data.
+        /// one. A transform error is passed on to the caller, so a returned path holds the
+        /// transformed data.
         /// </summary>
         private string TransformXSL(string modelExtractPath)
         {
@@ -509,6 +509,8 @@ namespace TorviTo
                 }
                 catch (Exception)
                 {
+                    Marshal.ReleaseComObject(util);
+                    throw;
                 }
 
                 // The COM object is released explicitly, so its handle is not held until

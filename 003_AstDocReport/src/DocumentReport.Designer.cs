@@ -305,6 +305,7 @@ namespace AstDocReport {
             }
             catch (System.Exception)
             {
+                bStatus = false;
             }
 
             tranformationXml.Close();

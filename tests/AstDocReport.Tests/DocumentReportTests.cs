@@ -68,6 +68,17 @@ namespace AstDocReport.Tests
         }
 
         [Fact]
+        public void ShortAndDetailedReportsFailWhenAParagraphIsNoMarkup()
+        {
+            // "<=" is no markup, so the report is no XML after the MathML substitutions.
+            DocumentReport report = JointReport();
+            report.AddParagraph("V = 42.0 kN <= F<sub>v,Rd</sub> = 60.3 kN");
+
+            Assert.False(report.GenerateShortReport(Path.Combine(m_Dir, "nomarkup.txt")));
+            Assert.False(report.GenerateDetailedReport(Path.Combine(m_Dir, "nomarkup.html")));
+        }
+
+        [Fact]
         public void DetailedRtfReportWritesHeadingsStatusFormatsFormulasAndThePicture()
         {
             string path = Path.Combine(m_Dir, "joint.rtf");

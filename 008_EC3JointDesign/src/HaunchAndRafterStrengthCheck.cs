@@ -101,6 +101,7 @@ namespace EC3JointDesign
 			CheckState rc = CheckState.kOK;
 			
 			double dFWbEd = 0;
+			double dFWbEdTop = 0;
 			
 			
 			if(m_bTopHaunch)
@@ -108,8 +109,9 @@ namespace EC3JointDesign
 				m_Report.AddChapter(Prompts.Instance["JCheck_Haunch_Top"]);
 				rc |= VerifyConditions(m_dAlphaTop, m_dBetaTop, profData_SecBeam.tw, m_dTopHaunchWeb, profData_SecBeam.tf, m_dTopHaunchFlange);
 				// dFWbEd is an out value that each haunch pass overwrites. When both haunches
-				// exist, the bottom pass runs last, so its force is the one CheckBeam receives.
+				// exist, the bottom pass runs last, so the top force is kept in dFWbEdTop.
 				rc |= CheckHaunch(dM, dN, dV, dN_proj, true, out dFWbEd); 
+				dFWbEdTop = dFWbEd;
 			}
 			if(m_bBottomHaunch)
 			{
@@ -122,7 +124,10 @@ namespace EC3JointDesign
 			// The rafter web check always runs, even with no haunch set. In that case dFWbEd stays
 			// 0 and CheckBeam takes its tension branch with zero load.
 			m_Report.AddChapter(Prompts.Instance["JCheck_Beam"]);
-			rc |= CheckBeam(dM, dN, dV, dN_proj, dFWbEd);
+			// With both haunches the rafter web is checked under each haunch, top first.
+			if(m_bTopHaunch && m_bBottomHaunch)
+				rc |= CheckBeam(dM, dN, dV, dN_proj, dFWbEdTop, true);
+			rc |= CheckBeam(dM, dN, dV, dN_proj, dFWbEd, m_bTopHaunch && !m_bBottomHaunch);
 
 			
 			return rc;
@@ -449,7 +454,7 @@ namespace EC3JointDesign
 		//**************************************************************************/
         //   CheckState CheckBeam()
         //**************************************************************************/
-        private CheckState CheckBeam(double dM, double dN, double dV, double dN_proj, double dFWbEd)
+        private CheckState CheckBeam(double dM, double dN, double dV, double dN_proj, double dFWbEd, bool bOnTop)
 		{	
 			CheckState rc = CheckState.kOK;
 			
@@ -461,9 +466,8 @@ namespace EC3JointDesign
 			
 			double dLW = 0;
 			
-			// The effective loaded length uses the top haunch flange whenever a top haunch exists,
-			// even if a bottom haunch also exists.
-			if(m_bTopHaunch)
+			// The effective loaded length uses the flange of the haunch whose force dFWbEd is.
+			if(bOnTop)
 			{
 				// Load spreads through the haunch flange, both weld legs (throat times sqrt 2 on
 				// each side) and the rafter flange plus root radius.

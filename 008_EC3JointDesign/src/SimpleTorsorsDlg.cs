@@ -558,6 +558,8 @@ namespace EC3JointDesign
                 jointLoadingCase.JointEfforts = jointEfforts;
                 jointLoadingCase.Name = sLoadingCaseName;
 
+                if (null == jointLoadingCases)
+                    jointLoadingCases = m_curJoint.CreateJointLoadingCases();
                 jointLoadingCases.Add(jointLoadingCase);
                 m_curJoint.SetJointNSAModuleLoadingCases(m_pCurSMRule, jointLoadingCases);
             }

@@ -59,6 +59,18 @@ namespace EC3JointDesign.Tests
         }
 
         [Fact]
+        public void SimpleTorsorPageStoresItsCaseWhenTheJointHoldsNoLoadingCases()
+        {
+            ShearPlateDesign module = new ShearPlateDesign();
+            JointModel model = Model(module);
+            model.Joint.SetJointNSAModuleLoadingCases(module, null);
+            RulePage page = new RulePageClass();
+            module.GetUserTorsorsPage(page);
+            module.FreeUserTorsorsPage();
+            Assert.Equal("SimpleMaxTorsor", model.Joint.GetJointNSAModuleLoadingCases(module)[0].Name);
+        }
+
+        [Fact]
         public void DetailedTorsorsPageListsTheLoadCases()
         {
             ShearPlateDesign module = new ShearPlateDesign();

@@ -746,6 +746,9 @@ public class SimpleTorsorsDlg : UserControl {
          pLoadingCase.JointEfforts = pEfforts;
          pLoadingCase.Name = sLoadingCaseName;
 
+         if (null == pLoadingCases) {
+            pLoadingCases = pJoint.CreateJointLoadingCases();
+         }
          pLoadingCases.Add(pLoadingCase);
 
          pJoint.SetJointNSAModuleLoadingCases(m_pCurSMRule, pLoadingCases);

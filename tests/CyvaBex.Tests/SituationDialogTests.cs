@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using AstSTEELAUTOMATIONLib;
 using Xunit;
 
 namespace CyvaBex.Tests
@@ -37,6 +38,21 @@ namespace CyvaBex.Tests
             // Its bolt box, checked for the overridden diameter, writes the whole bolt.
             Assert.Contains("override BoltsDiameter = 22 (attribute 1)", output.ToString());
             Assert.Contains("override BoltsStandard = ISO 4014 (attribute 1)", output.ToString());
+        }
+
+        [Fact]
+        public void SimpleTorsorPageStoresItsCaseWhenTheJointHoldsNoLoadingCases()
+        {
+            ShearPlateDesign module = new ShearPlateDesign();
+            JointModel model = new JointModel("ShearPlate");
+            model.Beam("W", "W16X31", "A992", new[] { -1500.0, 0, 0 }, new[] { 1500.0, 0, 0 });
+            model.Beam("W", "W12X26", "A992", new[] { 0.0, 4000, 0 }, new[] { 0.0, 0, 0 });
+            module.Joint = model.Joint;
+            model.Joint.SetJointNSAModuleLoadingCases(module, null);
+            RulePage page = new RulePageClass();
+            module.GetUserTorsorsPage(page);
+            module.FreeUserTorsorsPage();
+            Assert.Equal("SimpleMaxTorsor", model.Joint.GetJointNSAModuleLoadingCases(module)[0].Name);
         }
     }
 }

@@ -642,15 +642,15 @@ namespace CyvaBex
 			double dfStiffenerForce = 0.0;
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
-				// Force left for the stiffener: the gap between P and the largest reduced local
-				// strength, using the same factors as the local checks (0.9, 0.9, 1.0 and 0.75, or
-				// 1.67, 1.67, 1.5 and 2.0). Math.Abs makes this positive even when P is below that
-				// strength.
-				dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Max(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
+				// Force left for the stiffener: the gap between P and the smallest reduced local
+				// strength, the one that governs, using the same factors as the local checks (0.9,
+				// 0.9, 1.0 and 0.75, or 1.67, 1.67, 1.5 and 2.0). Math.Abs makes this positive even
+				// when P is below that strength.
+				dfStiffenerForce = Math.Abs(P - Math.Min(Math.Min(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Min(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
 			}
 			else
 			{
-				dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Max(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
+				dfStiffenerForce = Math.Abs(P - Math.Min(Math.Min(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Min(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
 			}
 			double dfStiffenerRn = 0.0;
 			// The effective stiffener length loses one corner clip, or two when bFullLen is set.
@@ -730,14 +730,14 @@ namespace CyvaBex
 			{
 				// The compression-side flange weld is sized for the same leftover force used in
 				// Check_TraStiff.
-				double dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Max(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
+				double dfStiffenerForce = Math.Abs(P - Math.Min(Math.Min(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Min(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
 				AddReportLine(Prompts.Instance["JCheck_LRFD_WeldCompStiffFormula"]);
 				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_LRFD_WeldCompStiffFormulaVals"], dfStiffenerForce, dfWeldRn));
 				checkState |= m_Report.Inequality1_GR("Inequality_Force", dfStiffenerForce, dfWeldRn * 0.75);
 			}
 			else
 			{
-				double dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Max(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
+				double dfStiffenerForce = Math.Abs(P - Math.Min(Math.Min(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Min(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
 				AddReportLine(Prompts.Instance["JCheck_ASD_WeldCompStiffFormula"]);
 				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldCompStiffFormulaVals"], dfStiffenerForce, dfWeldRn));
 				checkState |= m_Report.Inequality1_GR("Inequality_Force", dfStiffenerForce, dfWeldRn / 2.0);
@@ -781,7 +781,7 @@ namespace CyvaBex
 			AddReportSubSection(Prompts.Instance["JCheck_WeldStrengthCheck"]);
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
-				double dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Max(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
+				double dfStiffenerForce = Math.Abs(P - Math.Min(Math.Min(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Min(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
 				// The web weld is sized for the smallest of the leftover force, the stiffener
 				// axial and shear capacities, the panel shear Rn and the doubler shear.
 				double dfWebWeldForce = Math.Min(Math.Min(Math.Min(dfStiffenerForce, dfStiffenerAxialRn), Math.Min(dfStiffenerShearRn, dRn_web_shear)), dfDoublerShearRn);
@@ -791,7 +791,7 @@ namespace CyvaBex
 			}
 			else
 			{
-				double dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Max(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
+				double dfStiffenerForce = Math.Abs(P - Math.Min(Math.Min(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Min(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
 				double dfWebWeldForce = Math.Min(Math.Min(Math.Min(dfStiffenerForce, dfStiffenerAxialRn), Math.Min(dfStiffenerShearRn, dRn_web_shear)), dfDoublerShearRn);
 				AddReportLine(Prompts.Instance["JCheck_ASD_WeldTraStiffWebFormula"]);
 				AddReportLine(GenericString.Format(Prompts.Instance["JCheck_ASD_WeldTraStiffWebVals"], dfWebWeldForce, dfWeldRn));
@@ -839,11 +839,11 @@ namespace CyvaBex
 			double dfStiffenerForce = 0.0;
 			if (m_CheckStandard == NAStandard.LRFD)
 			{
-				dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Max(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
+				dfStiffenerForce = Math.Abs(P - Math.Min(Math.Min(dRn_web_buck * 0.9, dRn_fl_bend * 0.9), Math.Min(dRn_web_yield * 1.0, dRn_web_cripp * 0.75)));
 			}
 			else
 			{
-				dfStiffenerForce = Math.Abs(P - Math.Max(Math.Max(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Max(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
+				dfStiffenerForce = Math.Abs(P - Math.Min(Math.Min(dRn_web_buck / 1.67, dRn_fl_bend / 1.67), Math.Min(dRn_web_yield / 1.5, dRn_web_cripp / 2.0)));
 			}
 			// The extra shear check for the stiffener force runs only with transverse stiffeners,
 			// a nonzero leftover force and a positive top offset.

@@ -173,5 +173,25 @@ namespace CyvaBex.Tests
             Assert.Contains("71.8kN ≤ 339.29kN", bolts);
             Assert.Contains("71.8kN ≤ 676.71kN", bolts);
         }
+
+        [Fact]
+        public void MomentEndPlateColumnStiffenersTakeTheForceAboveTheGoverningLocalStrength()
+        {
+            MomentEndPlateDesign m = new MomentEndPlateDesign();
+            JointModel model = new JointModel("MomentEndPlate");
+            model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, -3000 }, new[] { 0.0, 0, 3000 });
+            model.Beam("W", "W12X26", "A992", new[] { 4000.0, 0, 0 }, new[] { 0.0, 0, 0 });
+            model.Param("OutsideBolts", 1);
+            model.Param("StiffenerTop", 1);
+            model.Param("StiffenerBottom", 1);
+            model.Load(m, 1, 200, 10, 60);
+            string report;
+            model.Check(m, out report);
+            // 670 kN exceeds only the flange local bending strength of 628.22 kN: the stiffeners take the
+            // 41.79 kN above it, not the 242.61 kN between P and the largest strength, web crippling's.
+            Assert.Contains("670kN ≤ 628.22kN", report);
+            Assert.Contains("41.79kN ≤", report);
+            Assert.DoesNotContain("242.61kN", report);
+        }
     }
 }

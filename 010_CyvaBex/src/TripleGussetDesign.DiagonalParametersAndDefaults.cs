@@ -244,9 +244,9 @@ namespace CyvaBex
             colVec.Multiply(dblTmp);
             ptUpperPlane.Add(colVec);
 
-            // The offset is projection 1 for diagonal 1 and projection 4 for diagonal 3. For
-            // diagonal 2 it stays 1.0, so the point moves one unit along Dir.
-            double offset = 1.0;
+            // The offset is projection 1 for diagonal 1 and projection 4 for diagonal 3. Diagonal
+            // 2 has no projection of its own, so it stays 0 and the point is not moved.
+            double offset = 0.0;
             if(1 == nDiagIndex)
                 offset = fillerData.dProjection1;
             else if (3== nDiagIndex)

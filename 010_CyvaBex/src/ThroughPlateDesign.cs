@@ -322,7 +322,7 @@ namespace CyvaBex
 					nError = eJointStatus.eJntStatus_Error;
 				}
 				// The axial check runs only for tension that is clearly above zero.
-				if(m_dfP_proj > 0.0 && false == Utils.Equals(m_dfP_proj, 0.0) && checkAxialLoad(Report, BoltPattern1) == eJointStatus.eJntStatus_Error)
+				if(m_dfP_proj > 0.0 && false == Utils.Equals(m_dfP_proj, 0.0) && checkAxialLoad(Report, BoltPattern1, 1) == eJointStatus.eJntStatus_Error)
 				{
 					nError = eJointStatus.eJntStatus_Error;
 				}
@@ -360,7 +360,7 @@ namespace CyvaBex
 				{
 					nError = eJointStatus.eJntStatus_Error;
 				}
-				if(m_dfP_proj > 0.0 && false == Utils.Equals(m_dfP_proj, 0.0) && checkAxialLoad(Report, BoltPattern2) == eJointStatus.eJntStatus_Error)
+				if(m_dfP_proj > 0.0 && false == Utils.Equals(m_dfP_proj, 0.0) && checkAxialLoad(Report, BoltPattern2, 2) == eJointStatus.eJntStatus_Error)
 				{
 					nError = eJointStatus.eJntStatus_Error;
 				}
@@ -492,7 +492,7 @@ namespace CyvaBex
 						{
 							nError = eJointStatus.eJntStatus_Error;
 						}
-						if(m_dfP_proj > 0.0 && false == Utils.Equals(m_dfP_proj, 0.0) && checkAxialLoad(Report, BoltPattern) == eJointStatus.eJntStatus_Error)
+						if(m_dfP_proj > 0.0 && false == Utils.Equals(m_dfP_proj, 0.0) && checkAxialLoad(Report, BoltPattern, nSide) == eJointStatus.eJntStatus_Error)
 						{
 							nError = eJointStatus.eJntStatus_Error;
 						}
@@ -917,10 +917,11 @@ namespace CyvaBex
 		//---------------------------------------------------------------------------
 		private eJointStatus checkAxialLoad(
 			JointDesignReport				Report,
-			RectangularBoltPattern			BoltPattern)
+			RectangularBoltPattern			BoltPattern,
+			int								nSide)
 		{
 			eJointStatus bRes = eJointStatus.eJntStatus_Nothing;
-			double dSecBeamWebThickness = ((IBeam)m_joint.InputObjects[1]).getProfType().getGeometricalData(eProfCommonData.CommonData_WebThickness); 
+			double dSecBeamWebThickness = ((IBeam)m_joint.InputObjects[nSide]).getProfType().getGeometricalData(eProfCommonData.CommonData_WebThickness); 
 
 			string sBoltStandard = (string)Utils.getJointParameter(m_joint, "BoltsStandard", Utils.getDefaultSTR("C401_Norm"));
 			AxialLoadCheck c = new AxialLoadCheck(	new UnitsManager(m_joint.Units), Report, m_NAStandard, 

@@ -21,7 +21,7 @@ namespace CyvaBex
 			// nTorsorsIndex. Returns eJointOk only when the weld check returns 0.
 			eJointStatus status = eJointStatus.eJointOk;
 			bool bMainMemberRotated = false;
-			// The rotation flag decides whether the diagonal's half width or its height is used as
+			// The rotation flag decides whether the diagonal's flange or its web thickness is used as
 			// the second connected thickness.
 			Utils.isMainBeamRotated((IBeam)m_joint.InputObjects[nDiagIndex] as IBeam, (IBeam)m_joint.InputObjects[0] as IBeam, out bMainMemberRotated, true);
 
@@ -60,8 +60,8 @@ namespace CyvaBex
 
 			elementThickness[0] = fillerData.dPlateThickness;
 			elementThickness[1] = bMainMemberRotated ? ((IBeam)m_joint.InputObjects[nDiagIndex]).getProfType().getGeometricalData(
-                eProfCommonData.ePCD_HALFWIDTH) : ((IBeam)m_joint.InputObjects[nDiagIndex]).getProfType().getGeometricalData(
-                eProfCommonData.ePCD_HEIGHT);
+                eProfCommonData.PROFDATA_THICK3) : ((IBeam)m_joint.InputObjects[nDiagIndex]).getProfType().getGeometricalData(
+                eProfCommonData.PROFDATA_THICK4);
             // elementDimension carries ultimate strengths (Fu), not dimensions: the plate first,
             // then the diagonal.
             elementDimension[0] = m_PlateMaterial.Fu;
@@ -128,8 +128,8 @@ namespace CyvaBex
 
 			elementThickness[0] = fillerData.dPlateThickness;										
             elementThickness[1] = bMainMemberRotated ? ((IBeam)m_joint.InputObjects[nBeamIndex]).getProfType().getGeometricalData(
-                eProfCommonData.ePCD_HALFWIDTH) : ((IBeam)m_joint.InputObjects[nBeamIndex]).getProfType().getGeometricalData(
-                eProfCommonData.ePCD_HEIGHT);
+                eProfCommonData.PROFDATA_THICK3) : ((IBeam)m_joint.InputObjects[nBeamIndex]).getProfType().getGeometricalData(
+                eProfCommonData.PROFDATA_THICK4);
 			elementDimension[0] =  m_PlateMaterial.Fu;
             elementDimension[1] = nBeamIndex == 1 ? m_Diagonal1Material.Fu : m_Diagonal2Material.Fu;
 
@@ -300,11 +300,11 @@ namespace CyvaBex
             Utils.isMainBeamRotated((IBeam)m_joint.InputObjects[0] as IBeam, (IBeam)m_joint.InputObjects[1] as IBeam, out bMainMemberRotated, true);
             Utils.isMainBeamRotated((IBeam)m_joint.InputObjects[0] as IBeam, (IBeam)m_joint.InputObjects[1] as IBeam, out bSecondaryMemberRotated, true);
 
-            // 2 (3) thickness of element nbr 2 * height or width
+            // 2 (3) thickness of element nbr 2: the column flange, or its web when rotated
             if (!bSecondaryMemberRotated)
-                elementThickness[1] = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.ePCD_HEIGHT);
+                elementThickness[1] = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.PROFCOMMON_thf);
             else
-                elementThickness[1] = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.ePCD_HALFWIDTH);
+                elementThickness[1] = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.PROFCOMMON_tw);
 
 			double dMaximalAbstractBoltLength;
 			int nSymHOrgl;
@@ -367,9 +367,9 @@ namespace CyvaBex
             Utils.isMainBeamRotated((IBeam)m_joint.InputObjects[0] as IBeam, (IBeam)m_joint.InputObjects[1] as IBeam, out bSecondaryMemberRotated, true);
 
             if (!bSecondaryMemberRotated)                            
-                elementThickness[1] = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.ePCD_HEIGHT);
+                elementThickness[1] = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.PROFCOMMON_thf);
             else
-                elementThickness[1] = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.ePCD_HALFWIDTH);
+                elementThickness[1] = ((IBeam)m_joint.InputObjects[0]).getProfType().getGeometricalData(eProfCommonData.PROFCOMMON_tw);
 
             JointDesignReport CurrentReport = new JointDesignReport(new UnitsManager(m_joint.Units));
             CurrentReport.Name = Prompts.Instance["CurrentReport"];

@@ -193,5 +193,54 @@ namespace CyvaBex.Tests
             Assert.Contains("41.79kN ≤", report);
             Assert.DoesNotContain("242.61kN", report);
         }
+
+        /// <summary>Two L100 braces on a W14X90 (100 kN tension, 60 kN compression), the gusset on an end plate
+        /// bolted to the column (five rows) or welded to the braces.</summary>
+        static string DoubleGussetReport(double[] columnHeightAxis, bool welded)
+        {
+            DoubleGussetDesign m = new DoubleGussetDesign();
+            JointModel model = new JointModel("DoubleGusset");
+            model.Beam("W", "W14X90", "A992", new[] { 0.0, 0, -3000 }, new[] { 0.0, 0, 3000 }, columnHeightAxis);
+            model.Beam("L", "L100x100x10", "A36", new[] { 2000.0, 0, 2000 }, new[] { 200.0, 0, 200 });
+            model.Beam("L", "L100x100x10", "A36", new[] { 2000.0, 0, -2000 }, new[] { 200.0, 0, -200 });
+            if (welded)
+            {
+                foreach (string key in new[] { "GDNoLinesDiag1", "GDNoLinesDiag2" })
+                    model.Param(key, 0);
+                foreach (string key in new[] { "Diag1GussetWeldLocation", "Diag2GussetWeldLocation" })
+                    model.Param(key, 1);
+            }
+            else
+            {
+                model.Param("CreateEndPlatePg9", 2);
+                model.Param("HeightLayoutPg9", 3);
+                model.Param("NumberOfBolts", 5);
+                model.Param("ThicknessPg9", 12.0);
+            }
+            model.Load(m, 1, 0, 100, 0);
+            model.Load(m, 2, 0, -60, 0);
+            model.Joint.SetJointNSAModuleSpecificData(m, 0, "AutomaticValues2");
+            string report;
+            model.Check(m, out report);
+            return report;
+        }
+
+        [Fact]
+        public void DoubleGussetEndPlateBoltsBearOnTheColumnFlangeOrWeb()
+        {
+            // A bolt's bearing on the column's 18 mm flange, not its 355.6 mm depth, and with its web facing
+            // the braces on its 11.2 mm web, not on nothing.
+            Assert.Contains("≤ 387.24kN", DoubleGussetReport(null, false));
+            string web = DoubleGussetReport(new[] { 0.0, 1, 0 }, false);
+            Assert.Contains("≤ 240.95kN", web);
+            Assert.DoesNotContain("≤ 0kN", web);
+        }
+
+        [Fact]
+        public void DoubleGussetWeldAtABraceTakesTheBraceThickness()
+        {
+            // The L100's 10 mm leg, not its 100 mm length.
+            Assert.Contains("100kN ≤ 360kN", DoubleGussetReport(null, true));
+        }
     }
 }

@@ -2804,7 +2804,7 @@ namespace CyvaBex
             bool bApplyPresize = true;
             // The starting diameter is kept so it can be restored if no available size passes.
             double dfActualDiameter = BoltPattern.BoltDiameter;
-            if (nConnectionType == 0 || nConnectionType == 2)
+            if (nConnectionType == 0 || nConnectionType == 1)
             {
                 do
                 {
@@ -2947,7 +2947,7 @@ namespace CyvaBex
             }
 
 
-            if (nConnectionType == 0 || nConnectionType == 2)
+            if (nConnectionType == 0 || nConnectionType == 1)
             {
                 // The beam check uses the final plate thickness.
                 if (checkBeamOnFlange(
@@ -2963,7 +2963,7 @@ namespace CyvaBex
                 }
             }
 
-            if (nConnectionType == 1 || nConnectionType == 3)
+            if (nConnectionType == 2 || nConnectionType == 3)
             {
                 // Weld size follows the same rule: up to 10 steps of 1 mm or 1/16 in, else the
                 // original size is restored.
@@ -3158,7 +3158,7 @@ namespace CyvaBex
             bool bApplyPresize = true;
 
             double dfActualDiameter = BoltPattern.BoltDiameter;
-            if (nConnectionType == 0 || nConnectionType == 2)
+            if (nConnectionType == 0 || nConnectionType == 1)
             {
                 do
                 {
@@ -3308,7 +3308,7 @@ namespace CyvaBex
             {
                 resultat = Status;
             }
-            if (nConnectionType == 0 || nConnectionType == 2)
+            if (nConnectionType == 0 || nConnectionType == 1)
             {
                 if (checkBeamOnFlange(
                                       Report,
@@ -3321,7 +3321,7 @@ namespace CyvaBex
                     resultat = eJointStatus.BAD;
                 }
             }
-            if (nConnectionType == 1 || nConnectionType == 3)
+            if (nConnectionType == 2 || nConnectionType == 3)
             {
                 double dfActualWeldThick = dfMainWeldThick;
                 Status = eJointStatus.NOT_CHECKED;
@@ -4029,7 +4029,7 @@ namespace CyvaBex
 
             bool bApplyToBeam = true;
             bool bApplyPresize;
-            if (nConnectionType == 0 || nConnectionType == 2)
+            if (nConnectionType == 0 || nConnectionType == 1)
             {
                 bApplyPresize = true;
                 double dfActualDiameter = BoltPattern.BoltDiameter;
@@ -4139,7 +4139,7 @@ namespace CyvaBex
                 resultat = eJointStatus.BAD;
             }
 
-            if (nConnectionType == 1 || nConnectionType == 3)
+            if (nConnectionType == 2 || nConnectionType == 3)
             {
                 double dfActualWeldThick = dfMainWeldThick;
                     
@@ -4229,7 +4229,7 @@ namespace CyvaBex
 
             bool bApplyToBeam = true;
             bool bApplyPresize;
-            if (nConnectionType == 0 || nConnectionType == 1)
+            if (nConnectionType == 0 || nConnectionType == 2)
             {
                 bApplyPresize = true;
                 double dfActualDiameter = BoltPattern.BoltDiameter;
@@ -4336,7 +4336,7 @@ namespace CyvaBex
                 resultat = eJointStatus.BAD;
             }
 
-            if (nConnectionType == 2 || nConnectionType == 3)
+            if (nConnectionType == 1 || nConnectionType == 3)
             {
                 double dfActualWeldThick = dfMainWeldThick;
                 

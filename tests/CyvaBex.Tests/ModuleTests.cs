@@ -214,6 +214,35 @@ namespace CyvaBex.Tests
             Assert.Contains("622.5N/mm² ≤ 217.2N/mm²", report);
         }
 
+        /// <summary>Two W16X31 spliced with 3 mm welds: connection type 1 bolts the main beam's side and welds the
+        /// second beam's, type 2 the other way round, as the check reads it. Presize sizes the welds of the welded
+        /// side alone, at the flanges and at the web.</summary>
+        [Theory]
+        [InlineData(1)]
+        [InlineData(2)]
+        public void SplicePresizeSizesTheWeldsOfTheWeldedSide(int type)
+        {
+            SpliceJointDesign m = new SpliceJointDesign();
+            JointModel model = Model(m, "splice", 60);
+            model.Param("FlangePlateConnectionTypeTop", type);
+            model.Param("FlangePlateConnectionTypeBottom", type);
+            model.Param("WebPlateConnectionType", type);
+            string[] welds = { "WeldsTopFlangePlate", "WeldsBottomFlangePlate", "WeldsWebPlate" };
+            foreach (string weld in welds)
+            {
+                model.Param(weld + "1stBeam", 3.0);
+                model.Param(weld + "2ndBeam", 3.0);
+            }
+            string report;
+            model.Presize(m, out report);
+            bool exists = false;
+            foreach (string weld in welds)
+            {
+                Assert.Equal(type == 2 ? 5.0 : 3.0, model.Joint.GetJointParam(weld + "1stBeam", ref exists));
+                Assert.Equal(type == 1 ? 5.0 : 3.0, model.Joint.GetJointParam(weld + "2ndBeam", ref exists));
+            }
+        }
+
         [Fact]
         public void FitterJointPresizeTakesTheSituationGap()
         {

@@ -4236,7 +4236,7 @@ namespace CyvaBex
                 while ((Status != eJointStatus.GOOD) && (bApplyPresize))
                 {
                     TMPReport.ConnectionCapacity.resetValues();
-                    Status = checkBoltsOnWeb(TMPReport, BoltPattern, true, "JCheck_BoltCheckingOnSecWeb", sBoltStandard, dfMainPlateThick, nTorsorsIndex);
+                    Status = checkBoltsOnWeb(TMPReport, BoltPattern, false, "JCheck_BoltCheckingOnSecWeb", sBoltStandard, dfMainPlateThick, nTorsorsIndex);
                     if (Status != eJointStatus.GOOD)
                     {
                         BoltPattern.BoltDiameter = Utils.getNextAvailableBoltDiameter(sBoltStandard, sBoltSet, sBoltMaterial, BoltPattern.BoltDiameter, out bApplyPresize);
@@ -4251,7 +4251,7 @@ namespace CyvaBex
                     m_joint.SetJointParam(BoltPattern.BoltDiameter, "WebBoltsDiameter");
                     getBoltPattern_SecWeb(out BoltPattern);
                     TMPReport.ConnectionCapacity.resetValues();
-                    Status = checkBoltsOnWeb(TMPReport, BoltPattern, true, "JCheck_BoltCheckingOnSecWeb", sBoltStandard, dfMainPlateThick, nTorsorsIndex);
+                    Status = checkBoltsOnWeb(TMPReport, BoltPattern, false, "JCheck_BoltCheckingOnSecWeb", sBoltStandard, dfMainPlateThick, nTorsorsIndex);
                 }
 
                 Report.ConnectionCapacity.setNecessaryValuesFrom(TMPReport.ConnectionCapacity);
@@ -4278,7 +4278,7 @@ namespace CyvaBex
                 Status = checkPlateOnWeb(
                              TMPReport,
                              BoltPattern,
-                             true,
+                             false,
                              "JCheck_PlateCheckingOnSecWeb",
                              dfMainPlateThick,
                              dfMainPlateWidth, nTorsorsIndex);
@@ -4308,7 +4308,7 @@ namespace CyvaBex
                 Status = checkPlateOnWeb(
                              TMPReport,
                              BoltPattern,
-                             true,
+                             false,
                              "JCheck_PlateCheckingOnSecWeb",
                              dfMainPlateThick,
                              dfMainPlateWidth, nTorsorsIndex);
@@ -4329,7 +4329,7 @@ namespace CyvaBex
             if (checkBeamOnWeb(
                      Report,
                      BoltPattern,
-                     true,
+                     false,
                      "JCheck_SecBeamCheckingOnWeb",
                      bApplyToBeam, nTorsorsIndex) == eJointStatus.BAD)
             {
@@ -4348,7 +4348,7 @@ namespace CyvaBex
                     Status = checkWeldOnWeb(
                                    TMPReport,
                                    false,
-                                   true,
+                                   false,
                                    "JCheck_WeldCheckingOnSecWeb",
                                    dfMainWeldThick,
                                    dfMainPlateThick,
@@ -4380,7 +4380,7 @@ namespace CyvaBex
                     Status = checkWeldOnWeb(
                            TMPReport,
                            false,
-                           true,
+                           false,
                            "JCheck_WeldCheckingOnSecWeb",
                            dfMainWeldThick,
                            dfMainPlateThick,

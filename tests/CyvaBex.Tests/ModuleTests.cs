@@ -243,6 +243,31 @@ namespace CyvaBex.Tests
             }
         }
 
+        /// <summary>A W16X31 of A992 spliced to one of A36, bolted: the bolts bear on the second beam's web with
+        /// the A36's Fu of 400 N/mm², 400 / 448.2 of the main beam's, in check and presize.</summary>
+        [Theory]
+        [InlineData(false, "Bolt checking on web", "142.86kN ≤ 150.38kN", "127.5kN ≤ 134.21kN")]
+        [InlineData(true, "Bolt checking on web", "146.43kN ≤ 143.24kN", "130.69kN ≤ 127.83kN")]
+        public void SpliceChecksTheSecondBeamWithItsOwnMaterial(bool presize, string chapter, string mainBearing, string secondBearing)
+        {
+            SpliceJointDesign m = new SpliceJointDesign();
+            JointModel model = new JointModel("SpliceJoint");
+            model.Beam("W", "W16X31", "A992", new[] { -4000.0, 0, 0 }, new[] { 0.0, 0, 0 });
+            model.Beam("W", "W16X31", "A36", new[] { 4000.0, 0, 0 }, new[] { 0.0, 0, 0 });
+            model.Param("FlangePlateConnectionTypeTop", 0);
+            model.Param("FlangePlateConnectionTypeBottom", 0);
+            model.Param("WebPlateConnectionType", 0);
+            model.Load(m, 1, 0, 10, 60);
+            model.Load(m, 2, 0, 10, 60);
+            string report;
+            if (presize) model.Presize(m, out report); else model.Check(m, out report);
+            string main = report.Substring(report.IndexOf(chapter));
+            string second = main.Substring(main.IndexOf(chapter, 1));
+            Func<string, string> beamBearing = text => text.Substring(text.IndexOf("(Spacing)(beam)")).Split('\n')[2].Trim();
+            Assert.Equal(mainBearing, beamBearing(main));
+            Assert.Equal(secondBearing, beamBearing(second));
+        }
+
         [Fact]
         public void FitterJointPresizeTakesTheSituationGap()
         {

@@ -4438,14 +4438,14 @@ namespace CyvaBex
             Point3d point8 = new Point3dClass();
             // Points 1 to 4 trace the outer rectangle and points 5 to 8 the inner one. The
             // resulting area is the thin strip between them.
-            point1.Create(      -dfLc,                        dfBw / 2 + dfConstToMm, 0);
-            point2.Create(dfPlateLength + dfConstToMm - dfLc, dfBw / 2 + dfConstToMm, 0);
-            point3.Create(dfPlateLength + dfConstToMm - dfLc,-dfBw / 2 - dfConstToMm, 0);
-            point4.Create(     -dfLc,                        -dfBw / 2 - dfConstToMm, 0);
-            point5.Create(-dfLc,                              -dfBw / 2, 0);
-            point6.Create(dfPlateLength - dfLc,               -dfBw / 2, 0);
-            point7.Create(dfPlateLength - dfLc,                dfBw / 2, 0);
-            point8.Create(     -dfLc,                          dfBw / 2, 0);
+            point1.Create(      -dfLc,                        dfBw + dfConstToMm, 0);
+            point2.Create(dfPlateLength + dfConstToMm - dfLc, dfBw + dfConstToMm, 0);
+            point3.Create(dfPlateLength + dfConstToMm - dfLc,-dfBw - dfConstToMm, 0);
+            point4.Create(     -dfLc,                        -dfBw - dfConstToMm, 0);
+            point5.Create(-dfLc,                              -dfBw, 0);
+            point6.Create(dfPlateLength - dfLc,               -dfBw, 0);
+            point7.Create(dfPlateLength - dfLc,                dfBw, 0);
+            point8.Create(     -dfLc,                          dfBw, 0);
             AugPolygon3d Poligon = new AugPolygon3dClass();
             Poligon.AppendVertex(point1);
             Poligon.AppendVertex(point2);

@@ -268,6 +268,19 @@ namespace CyvaBex.Tests
             Assert.Equal(secondBearing, beamBearing(second));
         }
 
+        /// <summary>Two W16X31 spliced with welded web plates (type 3) of 270 by 575 mm under 10 kN axial force and
+        /// 60 kN shear: the weld group's polar moment takes the plate's full 570 mm beside the gap.</summary>
+        [Fact]
+        public void SpliceWebWeldSpansTheWholePlate()
+        {
+            SpliceJointDesign m = new SpliceJointDesign();
+            JointModel model = Model(m, "splice", 60);
+            model.Param("WebPlateConnectionType", 3);
+            string report;
+            model.Check(m, out report);
+            Assert.Contains("41.7N/mm² ≤ 217.2N/mm²", report.Substring(report.IndexOf("Weld checking on web")));
+        }
+
         [Fact]
         public void FitterJointPresizeTakesTheSituationGap()
         {

@@ -1594,7 +1594,7 @@ namespace CyvaBex
             {
                 resultat = checkBoltsOnFlange(Report,
                                               BoltPattern,
-                                              true,
+                                              false,
                                               true,
                                               "JCheck_BoltCheckingOnSecFlangeTop",
                                               bCreateInnerPlates,
@@ -1615,7 +1615,7 @@ namespace CyvaBex
 
             if (checkPlateOnFlange(Report,
                                    BoltPattern,
-                                   true,
+                                   false,
                                    "JCheck_PlateCheckingOnSecFlangeTop",
                                    dfMainPlateThick,
                                    dfMainPlateWidth,
@@ -1631,7 +1631,7 @@ namespace CyvaBex
             {
                 if (checkBeamOnFlange(Report,
                                       BoltPattern,
-                                      true,
+                                      false,
                                       "JCheck_SecBeamCheckingOnFlangeTop",
                                       dfMainPlateThick,
                                       bApplyToBeam, 
@@ -1774,7 +1774,7 @@ namespace CyvaBex
             {
                 resultat = checkBoltsOnFlange(Report,
                                               BoltPattern,
-                                              true,
+                                              false,
                                               true,
                                               "JCheck_BoltCheckingOnSecFlangeBottom",
                                               bCreateInnerPlates,
@@ -1795,7 +1795,7 @@ namespace CyvaBex
 
             if (checkPlateOnFlange(Report,
                                    BoltPattern,
-                                   true,
+                                   false,
                                    "JCheck_PlateCheckingOnSecFlangeBottom",
                                    dfMainPlateThick,
                                    dfMainPlateWidth,
@@ -1811,7 +1811,7 @@ namespace CyvaBex
             {
                 if (checkBeamOnFlange(Report,
                                       BoltPattern,
-                                      true,
+                                      false,
                                       "JCheck_SecBeamCheckingOnFlangeBottom",
                                       dfMainPlateThick,
                                       bApplyToBeam, 
@@ -3449,7 +3449,7 @@ namespace CyvaBex
                     Status = checkBoltsOnFlange(
                                   TMPReport,
                                   BoltPattern,
-                                  true,
+                                  false,
                                   true,
                                   "JCheck_BoltCheckingOnSecFlangeTop",
                                   bCreateInnerPlates,
@@ -3477,7 +3477,7 @@ namespace CyvaBex
                     Status = checkBoltsOnFlange(
                                  TMPReport,
                                  BoltPattern,
-                                 true,
+                                 false,
                                  true,
                                  "JCheck_BoltCheckingOnSecFlangeTop",
                                  bCreateInnerPlates,
@@ -3512,7 +3512,7 @@ namespace CyvaBex
                 Status = checkPlateOnFlange(
                              TMPReport,
                              BoltPattern,
-                             true,
+                             false,
                              "JCheck_PlateCheckingOnSecFlangeTop",
                              dfMainPlateThick,
                              dfMainPlateWidth,
@@ -3546,7 +3546,7 @@ namespace CyvaBex
                 Status = checkPlateOnFlange(
                              TMPReport,
                              BoltPattern,
-                             true,
+                             false,
                              "JCheck_PlateCheckingOnSecFlangeTop",
                              dfMainPlateThick,
                              dfMainPlateWidth, 
@@ -3570,7 +3570,7 @@ namespace CyvaBex
                 if (checkBeamOnFlange(
                                       Report,
                                       BoltPattern,
-                                      true,
+                                      false,
                                       "JCheck_SecBeamCheckingOnFlangeTop",
                                       dfMainPlateThick,
                                       bApplyToBeam, 
@@ -3780,7 +3780,7 @@ namespace CyvaBex
                     Status = checkBoltsOnFlange(
                                   TMPReport,
                                   BoltPattern,
-                                  true,
+                                  false,
                                   true,
                                   "JCheck_BoltCheckingOnSecFlangeBottom",
                                   bCreateInnerPlates,
@@ -3824,7 +3824,7 @@ namespace CyvaBex
                     Status = checkBoltsOnFlange(
                                  TMPReport,
                                  BoltPattern,
-                                 true,
+                                 false,
                                  true,
                                  "JCheck_BoltCheckingOnSecFlangeBottom",
                                  bCreateInnerPlates,
@@ -3860,7 +3860,7 @@ namespace CyvaBex
                 Status = checkPlateOnFlange(
                              TMPReport,
                              BoltPattern,
-                             true,
+                             false,
                              "JCheck_PlateCheckingOnSecFlangeBottom",
                              dfMainPlateThick,
                              dfMainPlateWidth,
@@ -3894,7 +3894,7 @@ namespace CyvaBex
                 Status = checkPlateOnFlange(
                              TMPReport,
                              BoltPattern,
-                             true,
+                             false,
                              "JCheck_PlateCheckingOnSecFlangeBottom",
                              dfMainPlateThick,
                              dfMainPlateWidth,
@@ -3924,7 +3924,7 @@ namespace CyvaBex
                 if (checkBeamOnFlange(
                                       Report,
                                       BoltPattern,
-                                      true,
+                                      false,
                                       "JCheck_SecBeamCheckingOnFlangeBottom",
                                       dfMainPlateThick,
                                       bApplyToBeam, nTorsorsIndex) == eJointStatus.BAD)

@@ -243,11 +243,13 @@ namespace CyvaBex.Tests
             }
         }
 
-        /// <summary>A W16X31 of A992 spliced to one of A36, bolted: the bolts bear on the second beam's web with
-        /// the A36's Fu of 400 N/mm², 400 / 448.2 of the main beam's, in check and presize.</summary>
+        /// <summary>A W16X31 of A992 spliced to one of A36, bolted: the bolts bear on the second beam's web and
+        /// flange with the A36's Fu of 400 N/mm², 400 / 448.2 of the main beam's, in check and presize.</summary>
         [Theory]
         [InlineData(false, "Bolt checking on web", "142.86kN ≤ 150.38kN", "127.5kN ≤ 134.21kN")]
         [InlineData(true, "Bolt checking on web", "146.43kN ≤ 143.24kN", "130.69kN ≤ 127.83kN")]
+        [InlineData(false, "Bolt checking on flange (top side)", "228.9kN ≤ 240.95kN", "204.29kN ≤ 215.04kN")]
+        [InlineData(true, "Bolt checking on flange (top side)", "234.63kN ≤ 229.51kN", "209.4kN ≤ 204.83kN")]
         public void SpliceChecksTheSecondBeamWithItsOwnMaterial(bool presize, string chapter, string mainBearing, string secondBearing)
         {
             SpliceJointDesign m = new SpliceJointDesign();

@@ -86,11 +86,11 @@ namespace EC3JointDesign
             double dBeamSize = 0;
             if(!bBeamAxisRotated)
             {
-                dBeamSize = (m_joint.InputObjects[0] as IBeam).getProfType().getGeometricalData(eProfCommonData.eProfGeomDepth);
+                dBeamSize = (m_joint.InputObjects[0] as IBeam).getProfType().getGeometricalData(eProfCommonData.eProfGeomBottomFlangeWidth);
             }
             else
             {
-                dBeamSize = (m_joint.InputObjects[0] as IBeam).getProfType().getGeometricalData(eProfCommonData.eProfGeomBottomFlangeWidth);
+                dBeamSize = (m_joint.InputObjects[0] as IBeam).getProfType().getGeometricalData(eProfCommonData.eProfGeomDepth);
             }
 
             double dBoltsWidth = 0;

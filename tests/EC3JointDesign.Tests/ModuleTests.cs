@@ -173,11 +173,12 @@ namespace EC3JointDesign.Tests
         /// <summary>The default edge distance of an angle diagonal is taken from its gauge line, whatever its slope:
         /// the rising, the level and the falling angle get the same distance (e2), never one across the diagonal's
         /// length.</summary>
-        static string TripleGussetOfAngles()
+        static string TripleGussetOfAngles(string columnClass = "HEB", string column = "HEB300", int endPlate = 0)
         {
             TripleGussetDesign module = new TripleGussetDesign();
             JointModel model = new JointModel("TripleGusset");
-            model.Beam("HEB", "HEB300", "S355", new[] { 0.0, 0, -3000 }, new[] { 0.0, 0, 3000 });
+            model.Beam(columnClass, column, "S355", new[] { 0.0, 0, -3000 }, new[] { 0.0, 0, 3000 });
+            model.Param("CreateEndPlatePg9", endPlate);
             model.Beam("L", "L100x100x10", "S235", new[] { 2000.0, 0, 2000 }, new[] { 150.0, 0, 150 });
             model.Beam("L", "L100x100x10", "S235", new[] { 2800.0, 0, 0 }, new[] { 150.0, 0, 0 });
             model.Beam("L", "L100x100x10", "S235", new[] { 2000.0, 0, -2000 }, new[] { 150.0, 0, -150 });
@@ -208,6 +209,16 @@ namespace EC3JointDesign.Tests
         {
             string report = TripleGussetOfAngles().Replace("\r", "");
             Assert.Contains("Weld min weld length\n      36mm ≤ 556.7mm\n", report);
+        }
+
+        /// <summary>A bolted end plate on the flange of an HEA300 column (290 deep, 300 wide) spans the flange: with
+        /// the 150 mm gauge its bolts lie (300 - 150) / 2 = 75 mm from the plate's sides.</summary>
+        [Fact]
+        public void TripleGussetEndPlateOnAColumnFlangeSpansTheFlangeWidth()
+        {
+            string report = TripleGussetOfAngles("HEA", "HEA300", 2).Replace("\r", "");
+            report = report.Substring(report.IndexOf("Column guss connection ep"));
+            Assert.Contains("Bolts conditions2\n      30mm ≤ 75mm\n", report);
         }
     }
 }

@@ -598,7 +598,7 @@ namespace EC3JointDesign
 			if(!bOnTop)
 			{
             	// compression and shear acting on secondary beam cross section, at the cross section corresponding to the end of bottom haunch
-            	dFfBEd = dM/profData_SecBeam.H - dN/2;
+            	dFfBEd = 1000*dM/profData_SecBeam.H - dN/2;
             	dMEdHaunch = dM - dV/(m_dBottomHaunchLength + m_dColumnHeight/(2*Math.Cos(m_dAlphaBottom)));
 
 	            // tension acting on bottom haunch
@@ -614,7 +614,7 @@ namespace EC3JointDesign
 				}
 	            // The haunch flange force is the moment over the haunch lever arm, corrected by
 	            // half the projected axial force.
-	            dFfHEd = dM/dRefHeight - dN_proj/2;
+	            dFfHEd = 1000*dM/dRefHeight - dN_proj/2;
 
 	            // Converts to the force along the sloped haunch flange. For FfHEd = 100 and beta =
 	            // 0.2 rad, 100/0.980 = 102.0.
@@ -632,7 +632,7 @@ namespace EC3JointDesign
 			else
 			{
 				// compression and shear acting on top haunch cross section, end of top haunch
-            	dFfBEd = dM/profData_SecBeam.H + dN/2;
+            	dFfBEd = 1000*dM/profData_SecBeam.H + dN/2;
             	dMEdHaunch = dM - dV/(m_dBottomHaunchLength);
 
 	            // force acting on top haunch
@@ -647,7 +647,7 @@ namespace EC3JointDesign
 						// haunch, the same expression used in the bottom branch.
 						dRefHeight = profData_SecBeam.H/Math.Cos(m_dAlphaBottom) + (m_dBottomHaunchHeight - m_dBottomHaunchFlange/2) + (m_dTopHaunchHeight - m_dTopHaunchFlange/2);
 				}
-				dFfHEd = dM/dRefHeight + dN_proj/2;
+				dFfHEd = 1000*dM/dRefHeight + dN_proj/2;
 
 	            dFfHEd_sloped = dFfHEd/Math.Cos(m_dBetaTop);
 

@@ -65,9 +65,10 @@ namespace EC3JointDesign.Tests
         [Fact]
         public void HaunchFlangeInCompressionResistsWithItsSquashLoad()
         {
-            // N = -20 kN puts the haunch flange in compression: F_c = min(M_c,Rd / (h - t_f), (t_f + t_p) b f_y), where the
+            // With N = -20 kN the haunch flange takes 1000 M / z - N / 2 = 60000 / 586.74 + 10 = 112.26 kN of compression
+            // (z = 300 - 10.7 / 2 + 300 - 15.81 / 2): F_c = min(M_c,Rd / (h - t_f), (t_f + t_p) b f_y), where the
             // squash load 15.8 x 150 x 235 = 557.35 kN governs over M_c,Rd (kN m) / lever arm (mm) x 1000.
-            Assert.Matches("Haunch compression extended1: .*\n *10.1kN ≤ 557.35kN\n", RunJoint(-20));
+            Assert.Matches("Haunch compression extended1: .*\n *112.26kN ≤ 557.35kN\n", RunJoint(-20));
         }
 
         [Fact]

@@ -1332,10 +1332,10 @@ namespace AutoConnectionConfig
       private void btnOK_Click(object sender, EventArgs e)
       {
          m_ExitStatus = ExitStatus.eOk;
-         // OK writes only when there are pending changes. Settings are saved and the window closes
-         // either way.
-         if (btnApply.Enabled)
-            updateData();
+         // OK writes only when there are pending changes. If that write fails, the window stays
+         // open with Apply enabled, as after a failed Apply.
+         if (btnApply.Enabled && !updateData())
+            return;
          SaveUserSettings();
          Close();
       }
@@ -1350,8 +1350,10 @@ namespace AutoConnectionConfig
         /// <summary> Save configuration, without close window</summary>
       private void btnApply_Click(object sender, EventArgs e)
         {
-            // Apply writes every writable dataset and then allows Use again.
-            updateData();
+            // Apply writes every writable dataset and then allows Use again. If a table fails,
+            // Apply stays enabled and Use blocked, as the changes are not all saved.
+            if (!updateData())
+               return;
             btnApply.Enabled    = false;
             btnUse.Enabled      = true;
         }
@@ -1672,9 +1674,10 @@ namespace AutoConnectionConfig
         return bret;
       }
 
-      /// <summary> Write all DataSet to databases </summary>
-      private void updateData()
+      /// <summary> Write all DataSet to databases; false if any table failed </summary>
+      private bool updateData()
       {
+         bool bret = true;
          int k = 0;
          int n = 3;
          // The program database is skipped when read-only, so writing starts at slot 1.
@@ -1686,9 +1689,11 @@ namespace AutoConnectionConfig
          while (k < n)
          {
             eDSN eDS = getDataSourceFromIndex(k);
-            updateData(dsAdvanceArray[k], DotNetRoots.DataSources.getDBConnectionString(eDS));
+            if (!updateData(dsAdvanceArray[k], DotNetRoots.DataSources.getDBConnectionString(eDS)))
+               bret = false;
             k++;
          }
+         return bret;
       }
 
       /// <summary> Set enable to Apply button and Disable to use button </summary>

@@ -178,6 +178,25 @@ namespace AutoConnectionConfig.Tests
         }
 
         [Fact]
+        public void ApplyOrOkThatCannotWriteKeepTheChangesPendingAndTheWindowOpen()
+        {
+            Open();
+            CopyToUser("My building", "Program data", "Cold-rolled building");
+            // The user database refuses new profiles, as a locked or full file would.
+            Scalar(eDSN.kAddinDatabase, "CREATE TRIGGER Refuse BEFORE INSERT ON AutoConnectionProfiles BEGIN SELECT RAISE(ABORT, 'refused'); END");
+            Apply();
+            Assert.True(Find<Button>(m_form, "btnApply").Enabled);
+            Assert.False(Find<Button>(m_form, "btnUse").Enabled);
+            Find<Button>(m_form, "btnOK").PerformClick();
+            Assert.True(m_form.Visible);
+
+            Scalar(eDSN.kAddinDatabase, "DROP TRIGGER Refuse");
+            Apply();
+            Assert.False(Find<Button>(m_form, "btnApply").Enabled);
+            Assert.Equal("My building", Scalar(eDSN.kAddinDatabase, "SELECT RunName FROM AutoConnectionProfiles"));
+        }
+
+        [Fact]
         public void CopyToTheProjectDatabaseMakesItFromTheTemplateAndWritesThere()
         {
             Open();

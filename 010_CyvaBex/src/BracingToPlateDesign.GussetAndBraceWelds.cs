@@ -365,12 +365,11 @@ namespace CyvaBex
             }
             int nPlanes = 1;
             // Search first weld point with name equal number 
-            int nCombined = -1; // 0: Not Combined, 1: Combined
+            int nCombined = -1; // -1: Not Combined, else Combined
             for (int i = 0; i < m_joint.CreatedObjects.Count; i++)
             {
                 // Only the first created weld whose role is one of these two names is read.
-                // Whenever such a weld exists, two planes are used, whatever IsCombiWelding
-                // returns.
+                // Two planes are used when it is a combined weld (IsCombiWelding is not -1).
                 if (m_joint.CreatedObjects[i].RoleObject.Name.ToString() == "Weld#16" || m_joint.CreatedObjects[i].RoleObject.Name.ToString() == "Weld#5")//Limits to weld of Gusset Plate
                 {
                     nCombined = ((IWeld)m_joint.CreatedObjects[i]).IsCombiWelding();

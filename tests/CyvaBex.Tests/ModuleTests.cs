@@ -253,14 +253,11 @@ namespace CyvaBex.Tests
         public void SpliceChecksTheSecondBeamWithItsOwnMaterial(bool presize, string chapter, string mainBearing, string secondBearing)
         {
             SpliceJointDesign m = new SpliceJointDesign();
-            JointModel model = new JointModel("SpliceJoint");
-            model.Beam("W", "W16X31", "A992", new[] { -4000.0, 0, 0 }, new[] { 0.0, 0, 0 });
-            model.Beam("W", "W16X31", "A36", new[] { 4000.0, 0, 0 }, new[] { 0.0, 0, 0 });
+            JointModel model = Model(m, "splice", 60);
+            ((StraightBeamClass)model.Joint.InputObjects[1]).Material = "A36";
             model.Param("FlangePlateConnectionTypeTop", 0);
             model.Param("FlangePlateConnectionTypeBottom", 0);
             model.Param("WebPlateConnectionType", 0);
-            model.Load(m, 1, 0, 10, 60);
-            model.Load(m, 2, 0, 10, 60);
             string report;
             if (presize) model.Presize(m, out report); else model.Check(m, out report);
             string main = report.Substring(report.IndexOf(chapter));
